@@ -22,7 +22,7 @@ Public Class Basis
         dbUser = dbUserIMP
         dbPasswort = dbPasswortIMP
 
-        Dim AW As New frmConnector
+        Dim AW As New frmAutomatikWorker
         AW.ShowDialog()
         Return True
     End Function
@@ -36,7 +36,7 @@ Public Class Basis
         dbUser = dbUserIMP
         dbPasswort = dbPasswortIMP
 
-        Dim AW As New frmConnector
+        Dim AW As New frmAutomatikWorker
         Return True
     End Function
 

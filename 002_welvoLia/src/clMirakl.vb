@@ -116,7 +116,7 @@ Public Class clMirakl
 
 
         ' Column 5 serves as the base URL and column 4 as the Authorization value.
-        Dim client As RestClient = New RestClient(ALesen(0)(5))
+        Dim client As RestClient = New RestClient(CStr(ALesen(0)(5)))
 
         Dim request As RestRequest
         Dim response As RestResponse

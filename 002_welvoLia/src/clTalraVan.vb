@@ -350,7 +350,7 @@ Public Class clTalraVan
                 ' of this branch.
                 If ListAktuellerToken(0)(0) = "" Then
                     'Bisher kein Wert in der Spalte
-                    GetToken(ListKanalDetails(0)(4), hnSicherheit.Basis.Verschluessel(ListKanalDetails(0)(5), Schnittstelle))
+                    GetToken(ListKanalDetails(0)(4), solroTec.Basis.Verschluessel(ListKanalDetails(0)(5), Schnittstelle))
                     If TokenList.Count > 0 Then
                         For Each Eintrag In TokenList
                             ZeitS = Eintrag.access_token
@@ -368,7 +368,7 @@ Public Class clTalraVan
             Else
                 ' An expired row always triggers a new token request. If that request adds
                 ' nothing, execution falls through to the final empty return.
-                GetToken(ListKanalDetails(0)(4), hnSicherheit.Basis.Verschluessel(ListKanalDetails(0)(5), Schnittstelle))
+                GetToken(ListKanalDetails(0)(4), solroTec.Basis.Verschluessel(ListKanalDetails(0)(5), Schnittstelle))
                 If TokenList.Count > 0 Then
                     For Each Eintrag In TokenList
                         ZeitS = Eintrag.access_token
@@ -382,7 +382,7 @@ Public Class clTalraVan
         Else
             '2: Wenn nicht dann neuen anfordern. Hole Benutzer und Passwort aus der Abgleich_Config. Die Schnittstelle ist hierbei der eigene Shop
             'KanalDetails(0) = Kundennummer -> Username. KanalDetails(5) = Verschlüsseltes Passwort -> Encrypted Password
-            GetToken(ListKanalDetails(0)(4), hnSicherheit.Basis.Verschluessel(ListKanalDetails(0)(5), Schnittstelle))
+            GetToken(ListKanalDetails(0)(4), solroTec.Basis.Verschluessel(ListKanalDetails(0)(5), Schnittstelle))
             ' No stored row exists yet, so the UPDATE below only changes something if a config row
             ' for this interface and channel already exists.
             Dim Rückgabe As String = ""

@@ -53,7 +53,7 @@ Public Class frmArtikel
         ' failed check leaves dLetzterCheck unchanged, so it repeats on every load until one
         ' succeeds.
         If alAPIKEY(0)(2) < DateTime.Now.AddDays(-1) Then
-            If hnAPI.Basis.APIKeygueltig(alAPIKEY(0)(0), alAPIKEY(0)(1)) = False Then
+            If HN.API.Basis.APIKeygueltig(alAPIKEY(0)(0), alAPIKEY(0)(1)) = False Then
                 pelmeRa.Basis.dbUpdate(dbString, "UPDATE SYLADOR_api SET nPruefungen = '" & alAPIKEY(0)(3) + 1 & "'")
                 If alAPIKEY(0)(3) + 1 >= 10 Then
                     pelmeRa.Basis.dbUpdate(dbString, "UPDATE SYLADOR_api SET nPruefungen = '" & alAPIKEY(0)(3) + 1 & "'")

@@ -43,7 +43,7 @@ Public Class frmPlattformen
     End Sub
 
     Private Sub btnAbgleichStarten_Click(sender As Object, e As EventArgs) Handles btnAbgleichStarten.Click
-        Dim frm As New frmConnector
+        Dim frm As New frmAutomatikWorker
         frm.ShowDialog()
     End Sub
 

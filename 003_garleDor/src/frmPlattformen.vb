@@ -602,4 +602,16 @@ Public Class frmPlattformen
     Private Sub cmdAnlegen_Click(sender As Object, e As EventArgs) Handles cmdAnlegen.Click
         AttributeAnlegen()
     End Sub
+    ''' <summary>
+    ''' Creates the JTL attributes that the article sync reads (hn_color, hn_size) when they are
+    ''' missing.
+    ''' </summary>
+    Public Sub AttributeAnlegen()
+        For Each cName As String In {"hn_color", "hn_size"}
+            If CInt(dbAbfrageEinfach(dbString, "SELECT COUNT(*) FROM dbo.tAttributSprache WHERE cName = '" & cName & "'")) = 0 Then
+                pelmeRa.JTL.spAddAttribut(dbString, "", cName, "sylador", "Wird vom Artikelabgleich gelesen", 0, 1, 0, 0, "", 0)
+            End If
+        Next
+        MessageBox.Show("Attribute hn_color und hn_size sind angelegt.")
+    End Sub
 End Class

@@ -205,12 +205,12 @@ Public Class DBUpdaten
         V8()
     End Sub
     Public Sub V8()
-        dbUpdate(Variablen.DatenbankString, "IF  NOT EXISTS (SELECT * FROM sys.objects WHERE object_id = OBJECT_ID(N'[dbo].[SYLADOR_tDatenbankexporte]') AND type in (N'U')) BEGIN CREATE TABLE [dbo].[SYLADOR_tDatenbankexporte]( kDatenbankexport int IDENTITY PRIMARY KEY NOT NULL, cName varchar(250) not null, cAbfrage text not null) END")
-        dbUpdate(Variablen.DatenbankString, "UPDATE dbo.SYLADOR_version SET version='0.3.3'")
+        pelmeRa.Basis.dbUpdate(Variablen.DatenbankString, "IF  NOT EXISTS (SELECT * FROM sys.objects WHERE object_id = OBJECT_ID(N'[dbo].[SYLADOR_tDatenbankexporte]') AND type in (N'U')) BEGIN CREATE TABLE [dbo].[SYLADOR_tDatenbankexporte]( kDatenbankexport int IDENTITY PRIMARY KEY NOT NULL, cName varchar(250) not null, cAbfrage text not null) END")
+        pelmeRa.Basis.dbUpdate(Variablen.DatenbankString, "UPDATE dbo.SYLADOR_version SET version='0.3.3'")
         V9()
     End Sub
     Public Sub V9()
-        dbUpdate(Variablen.DatenbankString, "IF  NOT EXISTS (SELECT * FROM sys.objects WHERE object_id = OBJECT_ID(N'[dbo].[SYLADOR_tBestellung]') AND type in (N'U')) BEGIN CREATE TABLE [dbo].[SYLADOR_tBestellung]( 
+        pelmeRa.Basis.dbUpdate(Variablen.DatenbankString, "IF  NOT EXISTS (SELECT * FROM sys.objects WHERE object_id = OBJECT_ID(N'[dbo].[SYLADOR_tBestellung]') AND type in (N'U')) BEGIN CREATE TABLE [dbo].[SYLADOR_tBestellung]( 
             kID int IDENTITY PRIMARY KEY NOT NULL, 
             kShop int NOT NULL, 
             cSchnittstelle varchar(250) not null, 
@@ -227,7 +227,7 @@ Public Class DBUpdaten
             cKdNrMarktplatz varchar(250) NULL, 
             bTracking varchar(1) NOT NULL
             ) END")
-        dbUpdate(Variablen.DatenbankString, "IF  NOT EXISTS (SELECT * FROM sys.objects WHERE object_id = OBJECT_ID(N'[dbo].[SYLADOR_tArtikel]') AND type in (N'U')) BEGIN CREATE TABLE [dbo].[SYLADOR_tArtikel]( 
+        pelmeRa.Basis.dbUpdate(Variablen.DatenbankString, "IF  NOT EXISTS (SELECT * FROM sys.objects WHERE object_id = OBJECT_ID(N'[dbo].[SYLADOR_tArtikel]') AND type in (N'U')) BEGIN CREATE TABLE [dbo].[SYLADOR_tArtikel]( 
             kID int IDENTITY PRIMARY KEY NOT NULL, 
             kWawiArtikel int NOT NULL, 
             kStücklisteID int NULL, 
@@ -247,10 +247,10 @@ Public Class DBUpdaten
             dLetzterUpload DATETIME NULL,
             cCondition varchar(100) Not NULL
             ) END")
-        dbUpdate(Variablen.DatenbankString, "UPDATE dbo.SYLADOR_version SET version='0.3.4'")
+        pelmeRa.Basis.dbUpdate(Variablen.DatenbankString, "UPDATE dbo.SYLADOR_version SET version='0.3.4'")
         V10()
     End Sub
     Public Sub V10()
-        dbUpdate(Variablen.DatenbankString, "UPDATE dbo.SYLADOR_version SET version='1.1.0.2'")
+        pelmeRa.Basis.dbUpdate(Variablen.DatenbankString, "UPDATE dbo.SYLADOR_version SET version='1.1.0.2'")
     End Sub
 End Class

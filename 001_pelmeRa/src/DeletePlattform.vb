@@ -1,0 +1,31 @@
+Imports System.Data.SqlClient
+
+Public Class DeletePlattform
+
+    ''' <summary>
+    ''' Deletes a JTL shop with its languages, customer groups and articles, and the sylador rows
+    ''' that belong to it: the platform rows (var1 = kShop), the marketplace and dropshipping rows
+    ''' (var3 = kShop), their sync settings, articles and orders.
+    ''' </summary>
+    Public Shared Sub ShopDelete(ByVal dbString As String, ByVal kShop As String)
+        Dim sql As String() = {
+            "DELETE FROM dbo.SYLADOR_tAbgleichConfig WHERE cSchnittstelle IN (SELECT name FROM dbo.SYLADOR_schnittstellen WHERE var1 = @kShop) OR cSchnittstelleName IN (SELECT name FROM dbo.SYLADOR_schnittstellen WHERE var3 = @kShop AND var2 IN ('MARKT', 'DROP'))",
+            "DELETE FROM dbo.SYLADOR_schnittstellen WHERE var1 = @kShop OR (var3 = @kShop AND var2 IN ('MARKT', 'DROP'))",
+            "DELETE FROM dbo.SYLADOR_tArtikel WHERE kShop = @kShop",
+            "DELETE FROM dbo.SYLADOR_tBestellung WHERE kShop = @kShop",
+            "DELETE FROM dbo.tArtikelShop WHERE kShop = @kShop",
+            "DELETE FROM dbo.tShopSprache WHERE kWebShop = @kShop",
+            "DELETE FROM dbo.tShopKundenGruppe WHERE kWebShop = @kShop",
+            "DELETE FROM dbo.tShop WHERE kShop = @kShop"}
+        Using cn As New SqlConnection(dbString)
+            cn.Open()
+            For Each befehl As String In sql
+                Using cmd As New SqlCommand(befehl, cn)
+                    cmd.Parameters.AddWithValue("@kShop", kShop)
+                    cmd.ExecuteNonQuery()
+                End Using
+            Next
+        End Using
+    End Sub
+
+End Class

@@ -1,0 +1,30 @@
+' W11 price and text helpers, W15 One DC order: jobs that need no server.
+Public Class WelvoLiaHelfer
+
+    <Fact>
+    Public Sub Brutto2NettoCalc_rechnetNettoAufZweiStellen()
+        Assert.Equal(10.08D, welvoLia.Tools.Brutto2NettoCalc("12", "19"))
+    End Sub
+
+    <Fact>
+    Public Sub SplitHousenumberAndStreet_nimmtDieHausnummerAmEnde()
+        Assert.Equal("12a", welvoLia.Tools.SplitHousenumberAndStreet("Hauptstraße 12a"))
+        Assert.Equal("5-7", welvoLia.Tools.SplitHousenumberAndStreet("Weg 5-7"))
+        Assert.Equal("", welvoLia.Tools.SplitHousenumberAndStreet("Am Markt"))
+    End Sub
+
+    <Fact>
+    Public Sub CreateXMLOrder_schreibtEinenArtikelJeStueckUndDieAdresse()
+        Dim auftrag As New ArrayList From {New ArrayList From {"AU-100"}}
+        Dim positionen As New ArrayList From {New ArrayList From {"A1", 2}, New ArrayList From {"B2", 1}}
+        Dim adresse As New ArrayList From {New ArrayList From {"Anna", DBNull.Value, "Muster", "GmbH", "x", "12345", "Berlin", "AT", "anna@example.org"}}
+        Dim xml As XDocument = XDocument.Parse(welvoLia.clOne_DC.CreateXMLOrder(auftrag, positionen, adresse))
+        Dim empfaenger As XElement = xml.Root.Element("receiver")
+        Assert.Equal("Anna Muster GmbH", empfaenger.Element("name").Value)
+        Assert.Equal("7", empfaenger.Element("country").Value)
+        Assert.Equal("AU-100", empfaenger.Element("own_ordernumber").Value)
+        Assert.Null(empfaenger.Element("dhl_postid"))
+        Assert.Equal({"A1", "A1", "B2"}, xml.Root.Element("products").Elements("products").Select(Function(p) p.Element("artnr").Value).ToArray())
+    End Sub
+
+End Class
