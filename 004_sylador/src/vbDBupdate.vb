@@ -55,6 +55,8 @@ Partial Public Class DBUpdate
 
             ElseIf version = "0.3.4" Then
                 _DB.V10()
+            ElseIf version = "1.1.0.2" Then
+                _DB.V11()
             Else
                 Me.Close()
             End If
@@ -76,7 +78,7 @@ Partial Public Class DBUpdate
 End Class
 
 ''' <summary>
-''' Migration steps V1 to V10. Each step runs its statements without a transaction, writes the next
+''' Migration steps V1 to V11. Each step runs its statements without a transaction, writes the next
 ''' version string, then calls the next step. If a statement fails, the earlier statements of that
 ''' step stay applied while the stored version is still the old one. The next start then runs that
 ''' step again from its beginning.
@@ -252,5 +254,30 @@ Public Class DBUpdaten
     End Sub
     Public Sub V10()
         pelmeRa.Basis.dbUpdate(Variablen.DatenbankString, "UPDATE dbo.SYLADOR_version SET version='1.1.0.2'")
+        V11()
+    End Sub
+    Public Sub V11()
+        pelmeRa.Basis.dbUpdate(Variablen.DatenbankString, "IF  NOT EXISTS (SELECT * FROM sys.objects WHERE object_id = OBJECT_ID(N'[dbo].[SYLADOR_tAbgleichConfig]') AND type in (N'U')) BEGIN CREATE TABLE [dbo].[SYLADOR_tAbgleichConfig]( 
+            cSchnittstelle varchar(250) NOT NULL, 
+            cArtikelKomplettTime varchar(250) NULL, 
+            cArtikelKomplettMenge varchar(250) NULL, 
+            cArtikelUpdateTime varchar(250) NULL, 
+            cArtikelUpdateMenge varchar(250) NULL, 
+            cSchnittstelleName varchar(250) NULL, 
+            cToken varchar(max) NULL, 
+            dTokenAblauf DATETIME NULL,
+            dLastImport DATETIME NULL
+            ) END")
+        pelmeRa.Basis.dbUpdate(Variablen.DatenbankString, "IF  NOT EXISTS (SELECT * FROM sys.objects WHERE object_id = OBJECT_ID(N'[dbo].[SYLADOR_tLogging]') AND type in (N'U')) BEGIN CREATE TABLE [dbo].[SYLADOR_tLogging]( 
+            kID int IDENTITY PRIMARY KEY NOT NULL, 
+            cVorgang varchar(250) NOT NULL, 
+            cStatus varchar(250) NULL, 
+            cVorgangID varchar(250) NULL, 
+            cMessage text NULL, 
+            dErstellt DATETIME NULL
+            ) END")
+        pelmeRa.Basis.dbUpdate(Variablen.DatenbankString, "ALTER TABLE dbo.SYLADOR_api ADD dLetzterCheck DATETIME NULL, nPruefungen int NULL")
+        pelmeRa.Basis.dbUpdate(Variablen.DatenbankString, "ALTER TABLE dbo.SYLADOR_tArtikel ADD cProductHash varchar(250) NULL, cArtikelnummerHash varchar(250) NULL")
+        pelmeRa.Basis.dbUpdate(Variablen.DatenbankString, "UPDATE dbo.SYLADOR_version SET version='1.1.0.3'")
     End Sub
 End Class

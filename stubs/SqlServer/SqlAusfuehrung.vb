@@ -34,7 +34,7 @@ Public Class SqlAusfuehrung
     ''' </summary>
     Public Shared Sub DatenbankAnlegen(ByVal datei As String)
         If IO.File.Exists(datei) AndAlso New IO.FileInfo(datei).Length > 0 Then Return
-        Dim schema As String = IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "jtl.sql"))
+        Dim schema As String = IO.File.ReadAllText(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(SqlAusfuehrung).Assembly.Location), "jtl.sql"))
         Using s As New SqlAusfuehrung(datei)
             s.Roh("PRAGMA journal_mode = WAL")
             s.Ausfuehren(schema, New Dictionary(Of String, Object))
@@ -258,6 +258,7 @@ Public Class SqlAusfuehrung
         If Regex.IsMatch(s, "^\s*(CREATE|ALTER)\s+TABLE\b", o) Then
             s = Regex.Replace(s, "\b\w*int\s+IDENTITY(\s*\(\s*\d+\s*,\s*\d+\s*\))?(\s+NOT\s+NULL)?\s+PRIMARY\s+KEY", "INTEGER PRIMARY KEY AUTOINCREMENT", o)
             s = Regex.Replace(s, "\bIDENTITY\s*\(\s*\d+\s*,\s*\d+\s*\)", "", o)
+            s = Regex.Replace(s, "\(\s*max\s*\)", "(8000)", o)
             s = Regex.Replace(s, "\b(n?varchar|n?char|n?text)\b(\s*\(\s*(\d+|max)\s*\))?", "$0 COLLATE NOCASE", o)
             Dim m As Match = Regex.Match(s, "^\s*ALTER\s+TABLE\s+(\S+)\s+ADD\s+(?!COLUMN\b)(.*)$", o Or RegexOptions.Singleline)
             If m.Success Then

@@ -131,6 +131,9 @@ Public Class TdsLeser
                 t.Laenge = Int32() : Bytes(5)
             Case &H22
                 t.Laenge = Int32()
+            Case &HF1
+                If Byte1() = 1 Then BVarChar() : BVarChar() : Unicode(UInt16())
+                t.Laenge = &HFFFF
             Case &H30, &H32 : t.Laenge = 1
             Case &H34 : t.Laenge = 2
             Case &H38, &H3A, &H3B, &H7A : t.Laenge = 4
@@ -191,6 +194,9 @@ Public Class TdsLeser
 
     Private Function WertLesen(ByVal t As TypInfo) As Object
         Select Case t.Code
+            Case &HF1
+                Dim xml As Byte() = Plp()
+                Return If(xml Is Nothing, CObj(DBNull.Value), Encoding.Unicode.GetString(xml))
             Case &HA7, &HAF, &HE7, &HEF, &HA5, &HAD
                 Dim roh As Byte()
                 If t.Laenge = &HFFFF Then
