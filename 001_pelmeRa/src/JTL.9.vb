@@ -532,7 +532,9 @@ Partial Public Class JTL
                         ' one-element array sends exactly one row.
                         parBestarray.SqlValue = New SqlDataRecord() {RowDaten}
                         Kommando.Parameters.Add(parBestarray)
+                        Kommando.Parameters.Add("@ReturnValue", SqlDbType.Int).Direction = ParameterDirection.ReturnValue
                         Kommando.ExecuteNonQuery()
+                        kKunde = CInt(Kommando.Parameters("@ReturnValue").Value)
                     End Using
                 Catch e As Exception
                     Console.WriteLine(e.ToString())

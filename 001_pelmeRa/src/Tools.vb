@@ -40,7 +40,7 @@ Public Class Tools
             End If
         Else : Ergebnis = "0"
         End If
-        Return False
+        Return Ergebnis
     End Function
 
 End Class

@@ -31,7 +31,7 @@ Namespace spZahlungErstellen
             Dim rec As Microsoft.SqlServer.Server.SqlDataRecord = New Microsoft.SqlServer.Server.SqlDataRecord(
                 New Microsoft.SqlServer.Server.SqlMetaData("cName", SqlDbType.VarChar, 255),
                 New Microsoft.SqlServer.Server.SqlMetaData("dDatum", SqlDbType.DateTime),
-                New Microsoft.SqlServer.Server.SqlMetaData("fBetrag", SqlDbType.Decimal),
+                New Microsoft.SqlServer.Server.SqlMetaData("fBetrag", SqlDbType.Decimal, 28, 15),
                 New Microsoft.SqlServer.Server.SqlMetaData("kBestellung", SqlDbType.Int),
                 New Microsoft.SqlServer.Server.SqlMetaData("kBenutzer", SqlDbType.Int),
                 New Microsoft.SqlServer.Server.SqlMetaData("nAnzahlung", SqlDbType.TinyInt),
@@ -45,14 +45,14 @@ Namespace spZahlungErstellen
                 New Microsoft.SqlServer.Server.SqlMetaData("nZahlungstyp", SqlDbType.TinyInt),
                 New Microsoft.SqlServer.Server.SqlMetaData("cZuweisungsinfo", SqlDbType.NVarChar, 128),
                 New Microsoft.SqlServer.Server.SqlMetaData("nZuweisungswertung", SqlDbType.Int),
-                New Microsoft.SqlServer.Server.SqlMetaData("fOffenerBetrag", SqlDbType.Decimal)
+                New Microsoft.SqlServer.Server.SqlMetaData("fOffenerBetrag", SqlDbType.Decimal, 28, 15)
             )
 
             ' Values are assigned by position, so this argument order must match the metadata
             ' order exactly. Adding or moving a property means changing both lists. The TinyInt
-            ' columns only hold 0 to 255, and the string columns are declared with a 255 or 128
-            ' character limit.
-            rec.SetValues(cName, dDatum, fBetrag, kBestellung, kBenutzer, nAnzahlung, cHinweis, kZahlungsart, nKeinExport, cSKRManuell, cExternalTransactionId, kZahlungsabgleichUmsatz, nZuweisungstyp, nZahlungstyp, cZuweisungsinfo, nZuweisungswertung, fOffenerBetrag)
+            ' columns take a Byte and only hold 0 to 255, and the string columns are declared with
+            ' a 255 or 128 character limit.
+            rec.SetValues(cName, dDatum, fBetrag, kBestellung, kBenutzer, CType(nAnzahlung, Byte?), cHinweis, kZahlungsart, CType(nKeinExport, Byte?), cSKRManuell, cExternalTransactionId, kZahlungsabgleichUmsatz, CType(nZuweisungstyp, Byte?), CType(nZahlungstyp, Byte?), cZuweisungsinfo, nZuweisungswertung, fOffenerBetrag)
 
             Return rec
         End Function
