@@ -70,6 +70,12 @@ Public Class Automat
 
         lblStatus.Text = duospiellbl
 
+        If duospielaktiv <> "0" Then
+            Dim export As New duoexport
+            export.export()
+            progressSchn.Value = progressSchn.Maximum
+        End If
+
 
     End Sub
     Private Sub cmdStop_Click(sender As Object, e As EventArgs) Handles cmdStop.Click

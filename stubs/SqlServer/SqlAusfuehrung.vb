@@ -13,7 +13,7 @@ Public Class SqlAusfuehrung
     Private ReadOnly _cn As SqliteConnection
     Private Shared ReadOnly Inv As CultureInfo = CultureInfo.InvariantCulture
     Public Const DatumsFormat As String = "yyyy-MM-dd HH:mm:ss"
-    Private Shared ReadOnly Schemas As String = "Verkauf|Kunde|Steuern|Zahlungsabgleich|Lieferantenbestellung|Artikel|Versand"
+    Private Shared ReadOnly Schemas As String = "Verkauf|Kunde|Steuern|Zahlungsabgleich|Lieferantenbestellung"
 
     Shared Sub New()
         SqliteFunction.RegisterFunction(GetType(FnGetDate))
@@ -247,12 +247,13 @@ Public Class SqlAusfuehrung
         s = Regex.Replace(s, "\bsys\.objects\b", "(SELECT name AS object_id, name, CASE type WHEN 'table' THEN 'U' ELSE 'V' END AS type FROM sqlite_master WHERE type IN ('table','view'))", o)
         s = Regex.Replace(s, "\b\w+\.dbo\.", "", o)
         s = Regex.Replace(s, "\bdbo\.", "", o)
-        s = Regex.Replace(s, "\b(" & Schemas & ")\.(?=[A-Za-z_""])", "$1_", o)
+        s = Regex.Replace(s, "\b(" & Schemas & ")\.(?=[A-Za-z_""])", "$1_")
         s = Regex.Replace(s, "\b(CONVERT|DATEADD)\s*\(\s*([A-Za-z]\w*(\s*\(\s*[\d,\s]*\s*\))?)\s*,", "$1('$2',", o)
         s = Regex.Replace(s, "\bISNULL\s*\(", "IFNULL(", o)
         s = Regex.Replace(s, "\bSCOPE_IDENTITY\s*\(\s*\)|@@IDENTITY\b", "last_insert_rowid()", o)
         s = Regex.Replace(s, "(\x01\d+\x01)\s*\+", "$1 ||")
         s = Regex.Replace(s, "\+\s*(\x01\d+\x01)", "|| $1")
+        If Regex.IsMatch(s, "^\s*SELECT\b", o) Then s = Regex.Replace(s, "((?:\bSELECT\s+(?:DISTINCT\s+)?|,)\s*)(\w+)\s*=\s*(CASE\b.*?\bEND\b)", "$1$3 AS $2", o Or RegexOptions.Singleline)
         s = TopZuLimit(s)
         Dim liste As New List(Of String)
         If Regex.IsMatch(s, "^\s*(CREATE|ALTER)\s+TABLE\b", o) Then
