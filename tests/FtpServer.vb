@@ -7,9 +7,10 @@ Public Class FtpServer
     Public ReadOnly Port As Integer
     Private ReadOnly _prozess As Process
 
-    Public Sub New()
+    ''' <summary>Port 0 takes a free port; the code's FluentFTP calls name no port and need 21.</summary>
+    Public Sub New(Optional ByVal anschluss As Integer = 0)
         IO.Directory.CreateDirectory(Ordner)
-        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, anschluss)
         l.Start()
         Port = CType(l.LocalEndpoint, Net.IPEndPoint).Port
         l.Stop()
