@@ -7,7 +7,7 @@ Public Class TalraVan
     ''' False.
     ''' </summary>
     Public Shared Function AddAPIConfig(ByVal apikey As String, ByVal ftp_url As String, ByVal ftp_user As String, ByVal ftp_pass As String, ByVal ftp_updir As String, ByVal ftp_downdir As String, ByVal sync_products As String, ByVal sync_orders As String)
-        Dim client As New RestClient("https://api.shopsync-service.example")
+        Dim client As New RestClient(My.Settings.ShopsyncUrl)
         Dim request As New RestRequest("api/v1/apiconfig", Method.POST)
         request.AddParameter("apikey", apikey)
         request.AddParameter("ftp_url", ftp_url)
@@ -31,7 +31,7 @@ Public Class TalraVan
         End If
     End Function
     Public Shared Function UpdateAPIConfig(ByVal apikey As String, ByVal ftp_url As String, ByVal ftp_user As String, ByVal ftp_pass As String, ByVal ftp_updir As String, ByVal ftp_downdir As String, ByVal sync_products As String, ByVal sync_orders As String)
-        Dim client As New RestClient("https://api.shopsync-service.example")
+        Dim client As New RestClient(My.Settings.ShopsyncUrl)
         ' Targets the existing configuration by putting apikey into the path, appended as given.
         ' The same apikey is also sent as a field.
         Dim request As New RestRequest("api/v1/apiconfig/" & apikey, Method.PATCH)

@@ -92,7 +92,7 @@ Public Class clAllgemein
 
         '=================== api aufruf
 
-        Dim client As New RestClient("https://api." & cSchnittstellenNameURL & ".marketplace-hub.example")
+        Dim client As New RestClient(String.Format(My.Settings.MarktplatzHubUrl, cSchnittstellenNameURL))
         Dim request As New RestRequest("api/v1/products", Method.POST)
 
         request.AddParameter("name", cBezeichnung)
@@ -160,7 +160,7 @@ Public Class clAllgemein
 
         '=================== api call
 
-        Dim client As New RestClient("https://api." & cSchnittstellenNameURL & ".marketplace-hub.example")
+        Dim client As New RestClient(String.Format(My.Settings.MarktplatzHubUrl, cSchnittstellenNameURL))
         Dim request As New RestRequest("api/v1/productdetails", Method.POST)
 
         request.AddParameter("producthash", cArtikelnummerHash)
@@ -275,7 +275,7 @@ Public Class clAllgemein
 
         '=================== api call
 
-        Dim client As New RestClient("https://api." & cSchnittstellenNameURL & ".marketplace-hub.example")
+        Dim client As New RestClient(String.Format(My.Settings.MarktplatzHubUrl, cSchnittstellenNameURL))
         Dim request As New RestRequest("api/v1/products/" & cArtikelnummerHash, Method.PATCH)
 
         request.AddParameter("name", cBezeichnung)
@@ -343,7 +343,7 @@ Public Class clAllgemein
 
         '=================== api call
 
-        Dim client As New RestClient("https://api." & cSchnittstellenNameURL & ".marketplace-hub.example")
+        Dim client As New RestClient(String.Format(My.Settings.MarktplatzHubUrl, cSchnittstellenNameURL))
         Dim request As New RestRequest("api/v1/productdetails/" & cArtikelnummerHash, Method.PATCH)
 
         request.AddParameter("producthash", cArtikelnummerHash)
@@ -388,7 +388,7 @@ Public Class clAllgemein
         Dim cArtikelnummerHash As String
         cArtikelnummerHash = pelmeRa.Basis.dbAbfrageEinfach(dbString, "SELECT cProductHash FROM dbo.SYLADOR_tArtikel WHERE kWawiArtikel = '" & CInt(kArtikel) & "'")
 
-        Dim client As New RestClient("https://api." & cSchnittstellenNameURL & ".marketplace-hub.example")
+        Dim client As New RestClient(String.Format(My.Settings.MarktplatzHubUrl, cSchnittstellenNameURL))
         Dim request As New RestRequest("api/v1/products/" & cArtikelnummerHash, Method.DELETE)
         Dim request2 As New RestRequest("api/v1/productdetails/" & cArtikelnummerHash, Method.DELETE)
 
@@ -695,7 +695,7 @@ Public Class clAllgemein
 
         '=================== api call
 
-        Dim client As New RestClient("https://api." & Schnittstelle & ".marketplace-hub.example")
+        Dim client As New RestClient(String.Format(My.Settings.MarktplatzHubUrl, Schnittstelle))
         Dim request As New RestRequest("api/v1/apiconfig", Method.POST)
 
         request.AddParameter("apikey", apikey)
@@ -726,7 +726,7 @@ Public Class clAllgemein
 
         '=================== api call
 
-        Dim client As New RestClient("https://api." & Schnittstelle & ".marketplace-hub.example")
+        Dim client As New RestClient(String.Format(My.Settings.MarktplatzHubUrl, Schnittstelle))
         Dim request As New RestRequest("api/v1/apiconfig/" & apikey, Method.PATCH)
 
         request.AddParameter("apikey", apikey)

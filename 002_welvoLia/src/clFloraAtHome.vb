@@ -19,7 +19,7 @@ Public Class clFloraAtHome
         Dim ThisObeject As Object
 
         'RestSharp Client
-        Dim client = New RestClient("https://api.floraathome.nl/v2.0")
+        Dim client = New RestClient(My.Settings.FloraAtHomeUrl)
 
         Dim request = New RestRequest("products/availability", Method.GET)
 
@@ -62,7 +62,7 @@ Public Class clFloraAtHome
         Dim ThisObeject As Object
 
         'RestSharp Client
-        Dim client = New RestClient("https://api.floraathome.nl/v2.0")
+        Dim client = New RestClient(My.Settings.FloraAtHomeUrl)
 
         Dim request = New RestRequest("products/get", Method.GET)
 
@@ -149,7 +149,7 @@ Public Class clFloraAtHome
 
         Dim ThisObject As Object
 
-        Dim client = New RestClient("https://api.floraathome.nl/v2.0")
+        Dim client = New RestClient(My.Settings.FloraAtHomeUrl)
 
         Dim request = New RestRequest("products/recent", Method.GET)
 
@@ -246,7 +246,7 @@ Public Class clFloraAtHome
 
         Dim ThisObject As Object
 
-        Dim client = New RestClient("https://api.floraathome.nl/v2.0")
+        Dim client = New RestClient(My.Settings.FloraAtHomeUrl)
 
         Dim request = New RestRequest("products/recent", Method.GET)
 
@@ -335,7 +335,7 @@ Public Class clFloraAtHome
 
         Dim ThisObject As Object
 
-        Dim client = New RestClient("https://api.floraathome.nl/v2.0")
+        Dim client = New RestClient(My.Settings.FloraAtHomeUrl)
 
         Dim request = New RestRequest("products/recent", Method.GET)
 
@@ -427,7 +427,7 @@ Public Class clFloraAtHome
         Dim ThisObject As Object
 
         'RestSharp Client
-        Dim client = New RestClient("https://api.floraathome.nl/v2.0")
+        Dim client = New RestClient(My.Settings.FloraAtHomeUrl)
 
         Dim request = New RestRequest("orders/create", Method.POST)
 
@@ -549,7 +549,7 @@ Public Class clFloraAtHome
         Dim ThisObject As Object
 
         'RestSharp Client
-        Dim client = New RestClient("https://api.floraathome.nl/v2.0")
+        Dim client = New RestClient(My.Settings.FloraAtHomeUrl)
 
         Dim request = New RestRequest("orders/barcodes", Method.POST)
 

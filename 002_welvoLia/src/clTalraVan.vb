@@ -297,7 +297,7 @@ Public Class clTalraVan
     Public Shared Function GetToken(username As String, password As String)
         'Diese Funktion dient nur dazu Tokens zu besorgen
         If Not TokenList Is Nothing Then TokenList.Clear()
-        Dim _Client As New RestSharp.RestClient("https://abcmarketplaceapi.azurewebsites.net")
+        Dim _Client As New RestSharp.RestClient(My.Settings.TalraVanUrl)
         Dim request As New RestSharp.RestRequest("token", Method.POST)
         request.AddHeader("content-type", "application/x-www-form-urlencoded")
         request.AddParameter("application/x-www-form-urlencoded", "grant_type=password&username=" & username & "&password=" & password & "", ParameterType.RequestBody)
@@ -441,7 +441,7 @@ Public Class clTalraVan
             Key .OfferIdentifier = CStr(ArtikelData(0)(2)),
             Key .Sku = CStr(ArtikelData(0)(3))
         })
-        Dim _Client As New RestSharp.RestClient("https://abcmarketplaceapi.azurewebsites.net")
+        Dim _Client As New RestSharp.RestClient(My.Settings.TalraVanUrl)
         Dim request As New RestSharp.RestRequest("/api/v2/Seller/Offers/Single/CreateOrUpdate", Method.PUT)
         request.AddHeader("content-type", "application/json")
         request.AddHeader("Acept", "application/json")
@@ -470,7 +470,7 @@ Public Class clTalraVan
                                                           Key .sku = ArtikelData(0)(3)
                                                           }, Formatting.None)
 
-        Dim _Client As New RestSharp.RestClient("https://abcmarketplaceapi.azurewebsites.net")
+        Dim _Client As New RestSharp.RestClient(My.Settings.TalraVanUrl)
         Dim request As New RestSharp.RestRequest("/api/v1/offers/single/Delete", Method.DELETE) 'Nur V1 verwenden für delete, da bei v2 alles 1 mal löscht!
         request.AddHeader("content-type", "application/json")
         request.AddHeader("Acept", "application/json")
@@ -508,7 +508,7 @@ Public Class clTalraVan
                                                          Key .[From] = AbrufDatum.ToString("u"),
                                                          Key .[To] = Date.Now.ToString("u")
                                                          })
-        Dim _Client As New RestSharp.RestClient("https://abcmarketplaceapi.azurewebsites.net")
+        Dim _Client As New RestSharp.RestClient(My.Settings.TalraVanUrl)
         Dim request As New RestSharp.RestRequest("/api/v2/ExternalSystem/Orders/Export", Method.POST)
         request.AddHeader("content-type", "application/json")
         request.AddHeader("Acept", "application/json")

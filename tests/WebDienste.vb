@@ -1,0 +1,27 @@
+' Test helper: the web service stand-in in this process, on a free port, with the data folder
+' of stubs/WebServices, and welvoLia's address settings pointed at it.
+Public Class WebDienste
+    Implements IDisposable
+
+    Public ReadOnly Dienste As WebServices.Dienste
+
+    Public Sub New()
+        Dim daten As String = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(WebDienste).Assembly.Location), "..", "..", "..", "..", "stubs", "WebServices", "daten"))
+        Dienste = New WebServices.Dienste(0, daten)
+        Dim basis As String = "http://127.0.0.1:" & Dienste.Port
+        Dim einstellungen = Type.GetType("welvoLia.My.MySettings, welvoLia").GetProperty("Default").GetValue(Nothing)
+        For Each e In {({"FloraAtHomeUrl", basis & "/floraathome/v2.0"}), ({"TalraVanUrl", basis & "/talravan"}), ({"MarktplatzHubUrl", basis & "/hub/{0}"}), ({"ShopsyncUrl", basis & "/shopsync"})}
+            CallByName(einstellungen, "Item", CallType.Let, e(0), e(1))
+        Next
+    End Sub
+
+    Public ReadOnly Property Adresse As String
+        Get
+            Return "http://127.0.0.1:" & Dienste.Port
+        End Get
+    End Property
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Dienste.Beenden()
+    End Sub
+End Class
