@@ -19,6 +19,17 @@ Public Class Datenbank
         schritte.V1()
     End Sub
 
+    ''' <summary>Sets welvoLia.Basis as the program's start does.</summary>
+    Public Sub WelvoLiaVerbinden()
+        welvoLia.Basis.dbString = Verbindung
+        welvoLia.Basis.dbServer = "127.0.0.1," & Server.Port
+        welvoLia.Basis.dbName = "eazybusiness"
+        welvoLia.Basis.dbUser = "sa"
+        welvoLia.Basis.dbPasswort = "sylador"
+        welvoLia.Basis.ERPSystem = "JTL"
+        welvoLia.Basis.ERPVersion = pelmeRa.JTL.getJTLdbVersion(Verbindung)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Server.Beenden()
     End Sub

@@ -2,8 +2,10 @@
 Public Class WelvoLiaHelfer
 
     <Fact>
-    Public Sub Brutto2NettoCalc_rechnetNettoAufZweiStellen()
+    Public Sub NettoUndBrutto_rechnenAufZweiStellen()
         Assert.Equal(10.08D, welvoLia.Tools.Brutto2NettoCalc("12", "19"))
+        Assert.Equal(11.84D, welvoLia.Tools.Netto2BruttoCalc("9.95", "19"))
+        Assert.Equal(10.7D, CDec(welvoLia.Tools.Netto2BruttoCalc("10", "7")))
     End Sub
 
     <Fact>

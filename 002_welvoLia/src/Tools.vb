@@ -326,8 +326,8 @@ Public Class Tools
         div = MwstInt / 100 + 1
         ' Berechnung Bruttofloat
         Dim Brutto As Decimal = NettoFloat * div
-        ' Runden
-        Brutto = Math.Round(Brutto)
+        ' Auf den zweiten Platz genau runden
+        Brutto = Math.Round(Brutto, 2)
         ' Komma durch Punkt ersetzen
         Brutto = Replace(CStr(Brutto), ",", ".")
         ' Als Zahl zurückgeben

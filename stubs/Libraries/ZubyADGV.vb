@@ -9,6 +9,32 @@ Namespace Zuby.ADGV
         Public Property FilterStringChangedInvokeBeforeDatasourceUpdate As Boolean
         Public Property SortStringChangedInvokeBeforeDatasourceUpdate As Boolean
 
+        Private _beobachtet As BindingSource
+        Private _bindet As Boolean
+
+        ''' <summary>
+        ''' A grid bound to a BindingSource binds again when the BindingSource gets new data, so
+        ''' the new rows show (Mono's DataGridView does not do that by itself).
+        ''' </summary>
+        Protected Overrides Sub OnDataSourceChanged(ByVal e As EventArgs)
+            MyBase.OnDataSourceChanged(e)
+            If _bindet Then Return
+            If _beobachtet IsNot Nothing Then RemoveHandler _beobachtet.DataSourceChanged, AddressOf NeuBinden
+            _beobachtet = TryCast(DataSource, BindingSource)
+            If _beobachtet IsNot Nothing Then AddHandler _beobachtet.DataSourceChanged, AddressOf NeuBinden
+        End Sub
+
+        Private Sub NeuBinden(ByVal sender As Object, ByVal e As EventArgs)
+            _bindet = True
+            Try
+                Dim quelle As Object = DataSource
+                DataSource = Nothing
+                DataSource = quelle
+            Finally
+                _bindet = False
+            End Try
+        End Sub
+
         Public Sub DisableFilterAndSort(ByVal column As DataGridViewColumn)
             If column IsNot Nothing Then column.SortMode = DataGridViewColumnSortMode.NotSortable
         End Sub

@@ -247,6 +247,9 @@ Public Class SqlAusfuehrung
         s = Regex.Replace(s, "\bsys\.objects\b", "(SELECT name AS object_id, name, CASE type WHEN 'table' THEN 'U' ELSE 'V' END AS type FROM sqlite_master WHERE type IN ('table','view'))", o)
         s = Regex.Replace(s, "\b\w+\.dbo\.", "", o)
         s = Regex.Replace(s, "\bdbo\.", "", o)
+        ' A schema table without an alias keeps its own name as alias, as SQL Server lets
+        ' tAuftrag.cAuftragsNr name Verkauf.tAuftrag.
+        s = Regex.Replace(s, "\b(FROM|JOIN)\s+(" & Schemas & ")\.(\w+)\b(?!\s*\.)(?!\s+(AS\s+)?(?!(ON|WHERE|LEFT|RIGHT|INNER|OUTER|CROSS|JOIN|ORDER|GROUP|WITH|UNION|HAVING|SET)\b)[A-Za-z_])", "$1 $2_$3 AS $3", o)
         s = Regex.Replace(s, "\b(" & Schemas & ")\.(?=[A-Za-z_""])", "$1_")
         s = Regex.Replace(s, "\b(CONVERT|DATEADD)\s*\(\s*([A-Za-z]\w*(\s*\(\s*[\d,\s]*\s*\))?)\s*,", "$1('$2',", o)
         s = Regex.Replace(s, "\bISNULL\s*\(", "IFNULL(", o)

@@ -1,0 +1,54 @@
+' W5 dropshipping orders with Flora@Home through frmDropshippingOrders.
+Public Class Dropshipping
+    Implements IClassFixture(Of WebDienste)
+
+    Public Sub New(ByVal web As WebDienste)
+    End Sub
+
+    Private Shared Sub Lieferantenbestellung(ByVal cs As String)
+        pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.SYLADOR_schnittstellen (name, var1, var2, var3, var4, var5, var6, var7, var8, var9, var10, var11) VALUES ('Flora Kanal', 'Flora@Home', 'DROP', '5', 'flora-token', 'test-token', 'False', '5', '1', '1', 'True', 'FAH-')")
+        pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tkunde (kKunde, cKundenNr) VALUES (7, 'K-7')")
+        pelmeRa.Basis.dbUpdate(cs, "INSERT INTO Verkauf.tAuftrag (kAuftrag, kKunde, cAuftragsNr, cExterneAuftragsnummer, cWaehrung) VALUES (1, 7, 'AU-1', 'EXT-1', 'EUR')")
+        pelmeRa.Basis.dbUpdate(cs, "INSERT INTO Verkauf.tAuftragEckdaten (kAuftrag, fWertNetto, fWertBrutto) VALUES (1, 19.90, 23.68)")
+        pelmeRa.Basis.dbUpdate(cs, "INSERT INTO Verkauf.tAuftragAdresse (kAuftrag, kKunde, nTyp, cVorname, cName, cStrasse, cPLZ, cOrt, cISO, cMail) VALUES (1, 7, 0, 'Anna', 'Muster', 'Gartenweg 5', '10115', 'Berlin', 'DE', 'anna@example.org')")
+        pelmeRa.Basis.dbUpdate(cs, "INSERT INTO Verkauf.tAuftragPosition (kAuftragPosition, kAuftrag, cName, fAnzahl, fVkNetto, fMwSt) VALUES (41, 1, 'Ficus', 2, 9.95, 19)")
+        pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tLieferschein (kLieferschein, kBestellung, cLieferscheinNr) VALUES (11, 1, 'LS-1')")
+        pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tLieferscheinPos (kLieferscheinPos, kLieferschein, kBestellPos, fAnzahl) VALUES (31, 11, 41, 2)")
+        pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tLieferantenBestellung (kLieferantenBestellung, kLieferant, kFirma, kKunde, kLieferschein, cEigeneBestellnummer, cBezugsAuftragsNummer, cWaehrungISO, nStatus, dErstellt) VALUES (21, 5, 1, 7, 11, 'LB-1', 'AU-1', 'EUR', 600, GETDATE())")
+        pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tLieferantenBestellungPos (kLieferantenBestellung, cLieferantenArtNr, fMenge, fEKNetto, kLieferscheinPos) VALUES (21, 'FAH-1001', 2, 9.95, 31)")
+    End Sub
+
+    Private Shared Sub Waehlen(ByVal f As Object, ByVal status As Integer)
+        CType(Element(f, "cmbStatus"), ComboBox).SelectedIndex = status
+        Application.DoEvents()
+        Dim grid = CType(Element(f, "adgvDropshippingOrders"), DataGridView)
+        grid.CurrentCell = grid.Rows(0).Cells(0)
+        grid.Rows(0).Selected = True
+    End Sub
+
+    <Fact>
+    Public Sub Bestellung_senden_und_Tracking_buchen()
+        Using db As New Datenbank()
+            db.SyladorTabellenAnlegen()
+            db.WelvoLiaVerbinden()
+            Lieferantenbestellung(db.Verbindung)
+            Using f As New welvoLia.frmDropshippingOrders()
+                f.Show()
+                CType(Element(f, "cmbDropshippingInterface"), ComboBox).SelectedIndex = 1
+                CType(Element(f, "cmbDropshippingKanalName"), ComboBox).SelectedIndex = 0
+                Application.DoEvents()
+                Waehlen(f, 0)
+                Assert.Equal("LB-1", CType(Element(f, "adgvDropshippingOrders"), DataGridView).Rows(0).Cells(1).Value)
+                Dim gesendet = MitAntwort(Sub() Klicken(f, "btnDropshippingOrderSend_Click"), "OK")
+                Assert.StartsWith("Bestellung wurde erfolgreich übermittelt.", Assert.Single(gesendet))
+                Assert.Equal("650", pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, "SELECT nStatus FROM dbo.tLieferantenBestellung WHERE kLieferantenBestellung = 21"))
+                Waehlen(f, 1)
+                Dim tracking = MitAntwort(Sub() Klicken(f, "btnDropshippingOrderGetTracking_Click"), "OK")
+                Assert.StartsWith("Bestellung wurde erfolgreich versendet.", Assert.Single(tracking))
+            End Using
+            Assert.Equal("700", pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, "SELECT nStatus FROM dbo.tLieferantenBestellung WHERE kLieferantenBestellung = 21"))
+            Assert.StartsWith("3SFAH", pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, "SELECT cIdentCode FROM dbo.tVersand WHERE kLieferschein = 11"))
+        End Using
+    End Sub
+
+End Class
