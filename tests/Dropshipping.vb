@@ -45,6 +45,13 @@ Public Class Dropshipping
                 Waehlen(f, 1)
                 Dim tracking = MitAntwort(Sub() Klicken(f, "btnDropshippingOrderGetTracking_Click"), "OK")
                 Assert.StartsWith("Bestellung wurde erfolgreich versendet.", Assert.Single(tracking))
+                Waehlen(f, 2)
+                Dim status = Geoeffnet(Of welvoLia.frmStatusWindow)(Sub() Klicken(f, "btnOrderStatus_Click"))
+                Assert.Equal("AU-1", Element(status, "lblNummer").Text)
+                Assert.Contains("""productcode"": ""FAH-1001""", Element(status, "txtJSON").Text)
+                Assert.Contains("""sales_price_item"": 11.84", Element(status, "txtJSON").Text)
+                Dim log = CType(Element(status, "ListView1"), ListView).Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(0).Text & "/" & i.SubItems(1).Text).ToList()
+                Assert.Contains("OrderUpload/OK", log)
             End Using
             Assert.Equal("700", pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, "SELECT nStatus FROM dbo.tLieferantenBestellung WHERE kLieferantenBestellung = 21"))
             Assert.StartsWith("3SFAH", pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, "SELECT cIdentCode FROM dbo.tVersand WHERE kLieferschein = 11"))

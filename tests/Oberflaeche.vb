@@ -41,6 +41,26 @@ Public Module Oberflaeche
         Return texte
     End Function
 
+    ''' <summary>Runs the action and closes the first window of type T that it opens; returns it.</summary>
+    Public Function Geoeffnet(Of T As Form)(ByVal aktion As Action) As T
+        Dim fenster As T = Nothing
+        Dim uhr As New Timer With {.Interval = 100}
+        AddHandler uhr.Tick, Sub()
+                                 Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
+                                 If f IsNot Nothing AndAlso fenster Is Nothing Then
+                                     fenster = f
+                                     f.Close()
+                                 End If
+                             End Sub
+        uhr.Start()
+        Try
+            aktion()
+        Finally
+            uhr.Stop()
+        End Try
+        Return fenster
+    End Function
+
     Private Function Alle(ByVal c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control)().SelectMany(Function(k) {k}.Concat(Alle(k)))
     End Function

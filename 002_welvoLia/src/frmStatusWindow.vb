@@ -66,8 +66,23 @@ Public Class frmStatusWindow
         lblObjekt.Text = Objekt
     End Sub
 
+    ''' <summary>
+    ''' Fills the log tab with the SYLADOR_tLogging rows of the process and its ID, oldest first.
+    ''' </summary>
     Private Sub StatusList(cVorgang As String, cVorgangID As String)
-
+        ListView1.Items.Clear()
+        Using cn As New SqlClient.SqlConnection(dbString)
+            cn.Open()
+            Using cmd As New SqlClient.SqlCommand("SELECT cVorgang, cStatus, cMessage, dErstellt FROM dbo.SYLADOR_tLogging WHERE cVorgang = @cVorgang AND cVorgangID = @cVorgangID ORDER BY dErstellt, kID", cn)
+                cmd.Parameters.AddWithValue("@cVorgang", cVorgang)
+                cmd.Parameters.AddWithValue("@cVorgangID", cVorgangID)
+                Using dr As SqlClient.SqlDataReader = cmd.ExecuteReader()
+                    While dr.Read()
+                        ListView1.Items.Add(New ListViewItem({dr(0).ToString(), dr(1).ToString(), dr(2).ToString(), dr(3).ToString()}))
+                    End While
+                End Using
+            End Using
+        End Using
     End Sub
 
     Class StatusFenster
