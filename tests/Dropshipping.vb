@@ -58,4 +58,51 @@ Public Class Dropshipping
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Artikel_ausJtlUndVonFloraAtHomeMitBestand()
+        Using db As New Datenbank()
+            db.SyladorTabellenAnlegen()
+            db.WelvoLiaVerbinden()
+            pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.SYLADOR_schnittstellen (name, var1, var2, var3, var4, var5, var6, var7, var8, var9, var10, var11) VALUES ('Flora Kanal', 'Flora@Home', 'DROP', '5', 'flora-token', 'test-token', 'False', '0', '1', '1', 'True', 'FAH-')")
+            pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.tArtikel (kArtikel, cArtNr) VALUES (1, 'A-1'), (2, 'A-2')")
+            pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.tliefartikel (tArtikel_kArtikel, tLieferant_kLieferant, cLiefArtNr, cName) VALUES (1, 5, 'FAH-1001', 'Ficus'), (2, 6, 'X-9', 'Fremd')")
+            Using f As New welvoLia.frmDropshippingArtikel()
+                f.Show()
+                CType(Element(f, "cmbDropshippingInterface"), ComboBox).SelectedIndex = 1
+                CType(Element(f, "cmbDropshippingKanalName"), ComboBox).SelectedIndex = 0
+                Application.DoEvents()
+                Dim grid = CType(Element(f, "adgvDropshippingArticles"), DataGridView)
+                Assert.Equal(1, grid.Rows.Count)
+                Assert.Equal("FAH-1001", grid.Rows(0).Cells(2).Value)
+                grid.CurrentCell = grid.Rows(0).Cells(0)
+                grid.Rows(0).Selected = True
+                Assert.Equal({"Angefragte Menge ist verfügbar."}, MitAntwort(Sub() Klicken(f, "btnGetArticleStock_Click"), "OK"))
+
+                CType(Element(f, "cmbDropshippingArticleSelector"), ComboBox).SelectedIndex = 1
+                Assert.Equal({"FAH-1001", "FAH-1002"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("Artikelnummer").Value)).ToArray())
+                CType(Element(f, "dtpChangesSince"), DateTimePicker).Value = New Date(2026, 11, 30)
+                CType(Element(f, "cmbDropshippingArticleSelector"), ComboBox).SelectedIndex = 2
+                Assert.Equal({"FAH-1001"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("Artikelnummer").Value)).ToArray())
+                CType(Element(f, "dtpChangesSince"), DateTimePicker).Value = New Date(2026, 12, 11)
+                CType(Element(f, "cmbDropshippingArticleSelector"), ComboBox).SelectedIndex = 3
+                Assert.Equal(0, grid.Rows.Count)
+                CType(Element(f, "cmbDropshippingArticleSelector"), ComboBox).SelectedIndex = 4
+                Assert.Equal({"FAH-1003"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("Artikelnummer").Value)).ToArray())
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Bestellung_ohnePflichtfelderMeldetDieFehlendenFelder()
+        Using db As New Datenbank()
+            db.SyladorTabellenAnlegen()
+            db.WelvoLiaVerbinden()
+            Lieferantenbestellung(db.Verbindung)
+            pelmeRa.Basis.dbUpdate(db.Verbindung, "UPDATE Verkauf.tAuftragAdresse SET cMail = NULL, cVorname = ''")
+            Dim meldungen = MitAntwort(Sub() welvoLia.clOrderMiddleware.SendDropshippingOrder(db.Verbindung, "JTL", "Flora@Home", "Flora Kanal", "21", "Manuell"), "OK")
+            Assert.Equal({"Folgende Fehler sind aufgetreten:" & vbNewLine & vbNewLine & "- Emailadresse in Lieferadresse des Auftrags fehlt." & vbNewLine & "- Vorname in Lieferadresse des Auftrags fehlt."}, meldungen)
+            Assert.Equal("600", pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, "SELECT nStatus FROM dbo.tLieferantenBestellung WHERE kLieferantenBestellung = 21"))
+        End Using
+    End Sub
+
 End Class

@@ -1095,11 +1095,12 @@ Public Class clFloraAtHome
 
     Public Shared Function AddArticleList(ByVal Feedback As RootobjectProduct)
 
-        ' The list is created on first use. Nothing in this class clears ArticleList, so it grows
-        ' by one parsed response per call.
+        ' The list is created on first use and holds only the latest parsed response, which the
+        ' readers take as Item(0).
         If ArticleList Is Nothing Then
             ArticleList = New List(Of RootobjectProduct)
         End If
+        ArticleList.Clear()
 
         ArticleList.Add(Feedback)
 
@@ -1107,11 +1108,12 @@ Public Class clFloraAtHome
 
     Public Shared Function AddArticleListRecent(ByVal Feedback As ChangedProducts)
 
-        ' The list is created on first use. Nothing in this class clears it, so it grows by one
-        ' parsed response per recent-change call.
+        ' The list is created on first use and holds only the latest parsed response, which the
+        ' readers take as Item(0).
         If ArticleListRecent Is Nothing Then
             ArticleListRecent = New List(Of ChangedProducts)
         End If
+        ArticleListRecent.Clear()
 
         ArticleListRecent.Add(Feedback)
 

@@ -42,15 +42,15 @@ Public Class clOrderMiddleware
             ' Columns 8, 2 and 3 of the first delivery address row are checked as e-mail, first
             ' name and last name, as the messages state. A DBNull counts the same as an empty
             ' string.
-            If IsDBNull(OrderDeliveryAdressList.Item(0)(8)) = True Or OrderDeliveryAdressList.Item(0)(8) = "" Then
+            If IsDBNull(OrderDeliveryAdressList.Item(0)(8)) = True OrElse OrderDeliveryAdressList.Item(0)(8) = "" Then
                 ErrorTextFloraatHome = ErrorTextFloraatHome & vbNewLine & "- Emailadresse in Lieferadresse des Auftrags fehlt."
 
             End If
-            If IsDBNull(OrderDeliveryAdressList.Item(0)(2)) = True Or OrderDeliveryAdressList.Item(0)(2) = "" Then
+            If IsDBNull(OrderDeliveryAdressList.Item(0)(2)) = True OrElse OrderDeliveryAdressList.Item(0)(2) = "" Then
                 ErrorTextFloraatHome = ErrorTextFloraatHome & vbNewLine & "- Vorname in Lieferadresse des Auftrags fehlt."
 
             End If
-            If IsDBNull(OrderDeliveryAdressList.Item(0)(3)) = True Or OrderDeliveryAdressList.Item(0)(3) = "" Then
+            If IsDBNull(OrderDeliveryAdressList.Item(0)(3)) = True OrElse OrderDeliveryAdressList.Item(0)(3) = "" Then
                 ErrorTextFloraatHome = ErrorTextFloraatHome & vbNewLine & "- Nachname in Lieferadresse des Auftrags fehlt."
 
             End If

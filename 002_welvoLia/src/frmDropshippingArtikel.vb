@@ -146,7 +146,7 @@ Public Class frmDropshippingArtikel
             kanal = pelmeRa.Basis.dbArrayList(dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & cmbDropshippingKanalName.SelectedItem.ToString.Replace("'", "''") & "' AND var1 = '" & cmbDropshippingInterface.SelectedItem & "' AND var2 = 'DROP'")
             GetData("SELECT tART.cArtNr AS Artikelnummer,tLA.cName AS Bezeichnung, tLA.cLiefArtNr AS 'Lieferanten Artikelnummer' FROM dbo.tliefartikel AS tLA
                     JOIN dbo.tArtikel AS tART ON tART.kArtikel = tLA.tArtikel_kArtikel
-                    WHERE tLA.tLieferant_kLieferant = '" & kanal(0)(7).ToString.Replace("'", "''") & "'")
+                    WHERE tLA.tLieferant_kLieferant = '" & kanal(0)(3).ToString.Replace("'", "''") & "'")
         End If
 
     End Sub
