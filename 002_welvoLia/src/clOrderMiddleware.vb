@@ -783,7 +783,7 @@ Public Class clOrderMiddleware
 
         If OrderListe IsNot Nothing Then OrderListe.Clear()
 
-        Dim sqlstring = "UPDATE SET dLastImport = '" & DateTime.Now & "' WHERE cSchnittstelle = '" & SqlText(MarktplatzInterface) & "' AND cSchnittstelleName = '" & SqlText(KanalName) & "'"
+        Dim sqlstring = "UPDATE dbo.SYLADOR_tAbgleichConfig SET dLastImport = '" & DateTime.Now & "' WHERE cSchnittstelle = '" & SqlText(MarktplatzInterface) & "' AND cSchnittstelleName = '" & SqlText(KanalName) & "'"
 
         dbUpdate(Basis.dbString, sqlstring)
     End Function
