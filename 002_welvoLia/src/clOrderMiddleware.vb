@@ -19,6 +19,7 @@ Public Class clOrderMiddleware
     ''' returns no value.
     ''' </summary>
     Public Shared Function SendDropshippingOrder(ByVal dbString As String, ByVal ERPSystem As String, ByVal Dropshipper As String, ByVal KanalName As String, ByVal OrderInternalID As String, ByVal AbgleichType As String)
+        If OrderFeedbackList IsNot Nothing Then OrderFeedbackList.Clear()
         Dim OrderList As ArrayList = New ArrayList
         Dim OrderPositionList As ArrayList = New ArrayList
         Dim OrderDeliveryAdressList As ArrayList = New ArrayList
