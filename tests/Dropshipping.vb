@@ -5,7 +5,7 @@ Public Class Dropshipping
     Public Sub New(ByVal web As WebDienste)
     End Sub
 
-    Private Shared Sub Lieferantenbestellung(ByVal cs As String)
+    Friend Shared Sub Lieferantenbestellung(ByVal cs As String)
         pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.SYLADOR_schnittstellen (name, var1, var2, var3, var4, var5, var6, var7, var8, var9, var10, var11) VALUES ('Flora Kanal', 'Flora@Home', 'DROP', '5', 'flora-token', 'test-token', 'False', '5', '1', '1', 'True', 'FAH-')")
         pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tkunde (kKunde, cKundenNr) VALUES (7, 'K-7')")
         pelmeRa.Basis.dbUpdate(cs, "INSERT INTO Verkauf.tAuftrag (kAuftrag, kKunde, cAuftragsNr, cExterneAuftragsnummer, cWaehrung) VALUES (1, 7, 'AU-1', 'EXT-1', 'EUR')")
