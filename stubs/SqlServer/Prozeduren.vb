@@ -23,6 +23,7 @@ Public Class Prozeduren
             Case "spbestellposanlegen"
                 werte.Remove("kBestellpos")
                 werte("fAnzahl") = werte("nAnzahl")
+                werte("tBestellung_kBestellung") = werte("kBestellung")
                 Ausgabe(p, "@kBestellpos", Einfuegen(s, "tbestellpos", werte))
             Case "spbestellposaendern"
                 Aendern(s, "tbestellpos", "kBestellPos", werte)

@@ -1,0 +1,75 @@
+' W9 TDEU exports, W10 FTP, W12 SQL export, W14 Mirakl fields: welvoLia's public calls.
+Public Class WelvoLiaAufrufe
+
+    Private Shared Function Programmordner(ByVal ParamArray teile As String()) As String
+        Dim pfad As String = IO.Path.Combine({IO.Path.GetDirectoryName(Application.ExecutablePath)}.Concat(teile).ToArray())
+        IO.Directory.CreateDirectory(pfad)
+        Return pfad
+    End Function
+
+    <Fact>
+    Public Sub TDEU_schreibtUmlagerungUndLieferantenbestellungNurEinmal()
+        Using db As New Datenbank()
+            db.SyladorTabellenAnlegen()
+            db.WelvoLiaVerbinden()
+            Dim cs As String = db.Verbindung
+            Dim export As String = Programmordner("Downloads", "TDEU", "Export")
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tlieferadresse (kLieferAdresse, cFirma) VALUES (1, 'Meine Firma')")
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tBestellung (kBestellung, cType, kLieferAdresse) VALUES (70, 'U', 1)")
+            Dim kPos As Integer = CInt(JTL("spBestellposAnlegen", cs, "kBestellung", 70, "cArtNr", "A-1", "nAnzahl", 4D))
+            Assert.Equal("Umlagerung-70.csv", CStr(welvoLia.TDEU.UmlagerungenSenden("3", "1")))
+            Assert.Equal({"ArtikelNr;ZulaufMenge", "A-1;4"}, IO.File.ReadAllLines(IO.Path.Combine(export, "Umlagerung-70.csv")))
+            Assert.Equal("False", CStr(welvoLia.TDEU.UmlagerungenSenden("3", "1")))
+
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tLieferantenBestellungLA (kLieferantenBestellungLA, cFirma) VALUES (1, 'Meine Firma')")
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tLieferantenBestellung (kLieferantenBestellung, kLieferantenBestellungLA, nStatus) VALUES (80, 1, 600)")
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tLieferantenBestellungPos (kLieferantenBestellung, cArtNr, fMenge) VALUES (80, 'B-2', 3)")
+            Dim datei As String = CStr(welvoLia.TDEU.LieferantenBestellungSenden("3", "1"))
+            Assert.Equal("Lieferantenbestellung-80.csv", datei)
+            Assert.Equal({"ArtikelNr;ZulaufMenge", "B-2;3"}, IO.File.ReadAllLines(IO.Path.Combine(export, datei)))
+            Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM dbo.SYLADOR_tBestellung WHERE cArt = 'LieferBest' AND cWawiBestellung = '80'"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FTP_PruefenHochladenUndHerunterladen()
+        Using ftp As New FtpServer(21)
+            IO.Directory.CreateDirectory(IO.Path.Combine(ftp.Ordner, "ein"))
+            Assert.True(welvoLia.Tools.FTPtest("127.0.0.1", "user", "passwort", "/ein"))
+            Assert.False(welvoLia.Tools.FTPtest("127.0.0.1", "user", "falsch", "/ein"))
+            Assert.False(welvoLia.Tools.FTPtest("127.0.0.1", "user", "passwort", "/gibt-es-nicht"))
+            Dim lokal As String = IO.Path.GetTempFileName()
+            IO.File.WriteAllText(lokal, "Inhalt")
+            Assert.True(welvoLia.Tools.FTPUpload("127.0.0.1", "user", "passwort", "/ein/datei.txt", lokal))
+            Assert.Equal("Inhalt", IO.File.ReadAllText(IO.Path.Combine(ftp.Ordner, "ein", "datei.txt")))
+            Dim zurueck As String = lokal & ".zurueck"
+            Assert.True(welvoLia.Tools.FTPDownload("127.0.0.1", "user", "passwort", "/ein/datei.txt", zurueck))
+            Assert.Equal("Inhalt", IO.File.ReadAllText(zurueck))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SQLExport_schreibtDieZeilenAlsCsv()
+        Using db As New Datenbank()
+            db.WelvoLiaVerbinden()
+            Programmordner("Downloads")
+            welvoLia.clAllgemein.SQLExport("firmen", "SELECT kFirma, cName FROM dbo.tFirma")
+            Dim zeilen = IO.File.ReadAllLines(IO.Path.Combine(Application.StartupPath, "Downloads", "firmen.csv"))
+            Assert.Equal("kFirma;cName;", zeilen(0))
+            Assert.Equal("1;Meine Firma;", zeilen(1))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Mirakl_LegtDieTruffautFelderAnUndAktualisiertSie()
+        Using db As New Datenbank()
+            db.WelvoLiaVerbinden()
+            welvoLia.clMirakl.CreateOwnFields(db.Verbindung, "https://tru-prod.mirakl.net", "1")
+            welvoLia.clMirakl.CreateOwnFields(db.Verbindung, "https://tru-prod.mirakl.net/", "1")
+            Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, "SELECT COUNT(*) FROM dbo.tAttributSprache WHERE cName = 'TruffautCategories|sylador'"))
+            Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, "SELECT nIstFreifeld FROM dbo.tAttribut WHERE kAttribut = (SELECT kAttribut FROM dbo.tAttributSprache WHERE cName = 'TruffautProductType|sylador')"))
+            Assert.Contains("Jardin", pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, "SELECT cWertListe FROM dbo.tAttributSprache WHERE cName = 'TruffautCategories|sylador'"))
+        End Using
+    End Sub
+
+End Class
