@@ -413,6 +413,19 @@ Public Class SqlAusfuehrung
             s.Typ = "binary"
         Else
             Dim vorhanden = e.Zeilen.Select(Function(z) z(i)).Where(Function(v) v IsNot Nothing AndAlso Not IsDBNull(v)).ToList()
+            Dim d As Date
+            ' An expression such as CASE WHEN dX IS NULL THEN '' ELSE dX END has no declared type
+            ' here; SQL Server gives it the type of dX. The JTL names tell it: d for dates, n and
+            ' k for numbers.
+            If Regex.IsMatch(s.Name, "^d[A-Z]") AndAlso vorhanden.Count > 0 AndAlso vorhanden.All(Function(v) TypeOf v Is Date OrElse (TypeOf v Is String AndAlso (CStr(v) = "" OrElse DatumErkennen(CStr(v), d) OrElse Date.TryParse(CStr(v), Inv, DateTimeStyles.None, d)))) Then
+                dekl = "datetime"
+            ElseIf Regex.IsMatch(s.Name, "^[nk][A-Z]") AndAlso vorhanden.Count > 0 AndAlso vorhanden.All(Function(v) TypeOf v Is Long OrElse TypeOf v Is Integer OrElse (TypeOf v Is String AndAlso Regex.IsMatch(CStr(v), "^-?\d*$"))) Then
+                dekl = "int"
+            End If
+            If dekl <> "" Then
+                Typisieren(e, i, dekl)
+                Return
+            End If
             If vorhanden.Count = 0 Then
                 s.Typ = "string"
             ElseIf vorhanden.All(Function(v) TypeOf v Is Long OrElse TypeOf v Is Integer) Then

@@ -280,7 +280,7 @@ Public Class Dienste
         If pfad.StartsWith("api/v1/apiconfig") Then Return ApiConfig(a, "hub-" & plattform, pfad, status)
         Dim produkte = If(teile.Length > 2 AndAlso teile(2) = "productdetails", _hubDetails, _hubProdukte)
         Dim art As String = If(produkte Is _hubDetails, "Productdetails", "Product")
-        Dim hash As String = If(teile.Length > 3, teile(3), a.Werte("producthash"))
+        Dim hash As String = If(teile.Length > 3, teile(3), If(a.Werte.ContainsKey("producthash"), a.Werte("producthash"), ""))
         Dim schluessel As String = plattform & "/" & hash
         Select Case a.Verb
             Case "POST"
