@@ -314,6 +314,9 @@ Public Class SqlAusfuehrung
                                                                                                  name = Umschreiben("SELECT * FROM " & name)(0).Substring(14).Trim()
                                                                                                  Return "(SELECT name FROM sqlite_master WHERE type IN ('table','view') AND name = '" & name.Replace("'", "''") & "' COLLATE NOCASE)"
                                                                                              End Function, RegexOptions.IgnoreCase)
+        ' CASE WHEN dX IS NULL THEN '' ELSE dX END is a datetime on SQL Server, where '' becomes
+        ' 1900-01-01.
+        s = Regex.Replace(s, "CASE\s+WHEN\s+((?:\w+\.)?d[A-Z]\w*)\s+IS\s+NULL\s+THEN\s+\x01(\d+)\x01\s+ELSE\s+((?:\w+\.)?d[A-Z]\w*)\s+END", Function(m) If(texte(CInt(m.Groups(2).Value)) = "" AndAlso m.Groups(1).Value = m.Groups(3).Value, "IFNULL(" & m.Groups(1).Value & ", '1900-01-01 00:00:00')", m.Value), RegexOptions.IgnoreCase)
         Return Regex.Replace(s, "\x01(\d+)\x01", Function(m)
                                                       Dim t As String = texte(CInt(m.Groups(1).Value))
                                                       Dim d As Date
