@@ -72,4 +72,21 @@ Public Class WelvoLiaAufrufe
         End Using
     End Sub
 
+    <Fact>
+    Public Sub JTLAmeise_startetDieAmeiseMitVorlageUndDatei()
+        Using db As New Datenbank()
+            db.WelvoLiaVerbinden()
+            pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.ameise_importvorlage (kImportVorlage, kImportTyp, cName) VALUES (4, 13, 'Artikelexport')")
+            Dim datei As String = IO.Path.Combine(Programmordner("Downloads"), "ameise-export.csv")
+            IO.File.Delete(datei)
+            welvoLia.clAllgemein.JTLAmeise("talravan", "E", "4", "ameise-export", "True")
+            For i As Integer = 1 To 100
+                If IO.File.Exists(datei) Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            Threading.Thread.Sleep(200)
+            Assert.Equal({"kImportVorlage;cName", "4;Artikelexport"}, IO.File.ReadAllLines(datei))
+        End Using
+    End Sub
+
 End Class

@@ -1,4 +1,4 @@
-' Stand-in for hnEinbindenJTL: the JTL-Wawi program folder, from the appSetting "JTLPfad"
+' Stand-in for hnEinbindenJTL: the JTL-Wawi program folder with a closing separator, from the appSetting "JTLPfad"
 ' (default: the program's own folder).
 Imports System.Configuration
 
@@ -9,7 +9,7 @@ Namespace hnEinbindenJTL
             Get
                 Dim pfad As String = ConfigurationManager.AppSettings("JTLPfad")
                 If String.IsNullOrEmpty(pfad) Then pfad = AppDomain.CurrentDomain.BaseDirectory
-                Return IO.Path.Combine(pfad, "")
+                Return pfad.TrimEnd("/"c, "\"c) & IO.Path.DirectorySeparatorChar
             End Get
         End Property
     End Class

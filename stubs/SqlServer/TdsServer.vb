@@ -32,6 +32,7 @@ Public Class TdsServer
             Loop
         Catch ex As SocketException
         Catch ex As ObjectDisposedException
+        Catch ex As InvalidOperationException
         End Try
     End Sub
 

@@ -41,6 +41,8 @@ Public Class TdsVerbindung
             Loop
         Catch ex As IOException
         Catch ex As ObjectDisposedException
+        Catch ex As Exception
+            Console.WriteLine("TDS-Verbindung beendet: " & ex.Message)
         Finally
             _sitzung.Dispose()
             _client.Close()

@@ -73,6 +73,7 @@ Public Class Dienste
             Loop
         Catch ex As HttpListenerException
         Catch ex As ObjectDisposedException
+        Catch ex As InvalidOperationException
         End Try
     End Sub
 
