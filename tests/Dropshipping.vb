@@ -105,4 +105,32 @@ Public Class Dropshipping
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Suchleiste_findetDieNaechstePassendeZelle()
+        Using db As New Datenbank()
+            db.SyladorTabellenAnlegen()
+            db.WelvoLiaVerbinden()
+            Lieferantenbestellung(db.Verbindung)
+            pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.tLieferantenBestellung (kLieferantenBestellung, kLieferant, kFirma, kKunde, cEigeneBestellnummer, nStatus) VALUES (22, 5, 1, 7, 'LB-2', 600), (23, 5, 1, 7, 'LB-12', 600)")
+            Using f As New welvoLia.frmDropshippingOrders()
+                f.Show()
+                CType(Element(f, "cmbDropshippingInterface"), ComboBox).SelectedIndex = 1
+                CType(Element(f, "cmbDropshippingKanalName"), ComboBox).SelectedIndex = 0
+                Dim grid = CType(Element(f, "adgvDropshippingOrders"), DataGridView)
+                Assert.Equal(3, grid.Rows.Count)
+                Dim suche = f.GetType().GetMethod("adgvDropshippingOrdersSearch_Search", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                Dim args As New Zuby.ADGV.AdvancedDataGridViewSearchToolBarSearchEventArgs With {.ValueToSearch = "LB-", .FromBegin = True}
+                suche.Invoke(f, {Nothing, args})
+                Assert.Equal("LB-1", grid.CurrentCell.Value)
+                args.FromBegin = False
+                suche.Invoke(f, {Nothing, args})
+                Assert.Equal("LB-2", grid.CurrentCell.Value)
+                args.WholeWord = True
+                args.ValueToSearch = "LB-12"
+                suche.Invoke(f, {Nothing, args})
+                Assert.Equal("LB-12", grid.CurrentCell.Value)
+            End Using
+        End Using
+    End Sub
+
 End Class
