@@ -89,4 +89,32 @@ Public Class WelvoLiaAufrufe
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TDEU_BestellungUndTrackingDownload()
+        Using db As New Datenbank(), ftp As New FtpServer(21)
+            db.SyladorTabellenAnlegen()
+            db.WelvoLiaVerbinden()
+            Dim cs As String = db.Verbindung
+            Dim export As String = Programmordner("Downloads", "TDEU", "Export")
+            Dim import As String = Programmordner("Downloads", "TDEU", "Import", "tracking")
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tlieferadresse (kLieferAdresse, cVorname, cName, cStrasse, cPLZ, cOrt, cISO) VALUES (1, 'Anna', 'Muster', 'Weg 1', '10115', 'Berlin', 'DE')")
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tBestellung (kBestellung, kLieferAdresse) VALUES (70, 1)")
+            Dim kPos As Integer = CInt(JTL("spBestellposAnlegen", cs, "kBestellung", 70, "cArtNr", "A-1", "cString", "Artikel A-1", "nAnzahl", 2D, "fVKNetto", 9.5D))
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tLieferschein (kLieferschein, kBestellung, cLieferscheinNr, dErstellt) VALUES (11, 70, 'LS-11', GETDATE())")
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tLieferscheinPos (kLieferschein, kBestellPos, fAnzahl) VALUES (11, " & kPos & ", 2)")
+            Assert.Equal("Order-LS-11.csv", CStr(welvoLia.TDEU.BestellungSenden("3", "11")))
+            Dim zeilen = IO.File.ReadAllLines(IO.Path.Combine(export, "Order-LS-11.csv"))
+            Assert.Equal(2, zeilen.Length)
+            Assert.StartsWith("LS-11;", zeilen(1))
+            Assert.EndsWith(";Anna;Muster;Weg 1;10115;Berlin;DE;2.0000;A-1;Artikel A-1;EUR;9.5000", zeilen(1))
+
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.SYLADOR_schnittstellen (name, var1, var10, var11, var12) VALUES ('TDEU-Halle', '3', 'user', '" & solroTec.Basis.Entschluessel("passwort", "<ENCRYPTION_KEY>") & "', '127.0.0.1')")
+            IO.Directory.CreateDirectory(IO.Path.Combine(ftp.Ordner, "FTP_out", "tracking"))
+            IO.File.WriteAllText(IO.Path.Combine(ftp.Ordner, "FTP_out", "tracking", "tracking-1.csv"), "LS-11;3S123")
+            Assert.Equal(1, CInt(welvoLia.Tools.ftpTrackingDownload("TDEU-Halle")))
+            Assert.Equal("LS-11;3S123", IO.File.ReadAllText(IO.Path.Combine(import, "tracking-1.csv")))
+            Assert.False(IO.File.Exists(IO.Path.Combine(ftp.Ordner, "FTP_out", "tracking", "tracking-1.csv")))
+        End Using
+    End Sub
+
 End Class

@@ -277,9 +277,9 @@ Public Class Tools
     ''' </summary>
     Private Shared Function ZielImOrdner(Ordner As String, Name As String) As String
         Try
-            ' The trailing backslash stops a sibling folder like "Downloads2" from passing the
+            ' The trailing separator stops a sibling folder like "Downloads2" from passing the
             ' prefix check for "Downloads".
-            Dim cBasis As String = System.IO.Path.GetFullPath(Ordner).TrimEnd("\"c) & "\"
+            Dim cBasis As String = System.IO.Path.GetFullPath(Ordner).TrimEnd(System.IO.Path.DirectorySeparatorChar) & System.IO.Path.DirectorySeparatorChar
             Dim cZiel As String = System.IO.Path.GetFullPath(System.IO.Path.Combine(cBasis, Name))
             If Not cZiel.StartsWith(cBasis, StringComparison.OrdinalIgnoreCase) Then
                 Return Nothing
