@@ -10,10 +10,13 @@ Public Class FtpServer
     ''' <summary>Port 0 takes a free port; the code's FluentFTP calls name no port and need 21.</summary>
     Public Sub New(Optional ByVal anschluss As Integer = 0)
         IO.Directory.CreateDirectory(Ordner)
-        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, anschluss)
-        l.Start()
-        Port = CType(l.LocalEndpoint, Net.IPEndPoint).Port
-        l.Stop()
+        Port = anschluss
+        If Port = 0 Then
+            Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+            l.Start()
+            Port = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+            l.Stop()
+        End If
         _prozess = Process.Start(New ProcessStartInfo("/usr/bin/python3", "-m pyftpdlib -i 127.0.0.1 -p " & Port & " -w -d " & Ordner & " -u user -P passwort") With {.UseShellExecute = False, .RedirectStandardError = True})
         For i As Integer = 1 To 50
             Try
@@ -40,5 +43,6 @@ Public Class FtpServer
 
     Public Sub Dispose() Implements IDisposable.Dispose
         _prozess.Kill()
+        _prozess.WaitForExit()
     End Sub
 End Class

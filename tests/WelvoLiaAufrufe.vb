@@ -117,4 +117,29 @@ Public Class WelvoLiaAufrufe
         End Using
     End Sub
 
+    <Fact>
+    Public Sub FTP_BestellungenUndTagesdateienHerunterladen()
+        Using db As New Datenbank(), ftp As New FtpServer(21)
+            db.SyladorTabellenAnlegen()
+            db.WelvoLiaVerbinden()
+            Dim downloads As String = Programmordner("Downloads")
+            pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.SYLADOR_schnittstellen (name, var1, var10, var11, var12, var14) VALUES ('talravan', '3', 'user', '" & solroTec.Basis.Entschluessel("passwort", "<ENCRYPTION_KEY>") & "', '127.0.0.1', '/out')")
+            IO.Directory.CreateDirectory(IO.Path.Combine(ftp.Ordner, "out"))
+            IO.File.WriteAllText(IO.Path.Combine(ftp.Ordner, "out", "Orders-7.csv"), "7;A-1")
+            IO.File.WriteAllText(IO.Path.Combine(ftp.Ordner, "out", "stand-" & Date.Now.ToString("yyyy-MM-dd") & ".csv"), "heute")
+            IO.File.WriteAllText(IO.Path.Combine(ftp.Ordner, "out", "stand-2001-01-01.csv"), "alt")
+            Dim ziel As String = IO.Path.Combine(downloads, "tagesstand.csv")
+            Assert.True(welvoLia.Tools.FTPMultiDownloader("127.0.0.1", "user", "passwort", "/out", ziel))
+            Assert.Equal("heute", IO.File.ReadAllText(ziel))
+            Assert.Equal(1, CInt(welvoLia.Tools.ftpBestellungDownload("talravan")))
+            Assert.Equal("7;A-1", IO.File.ReadAllText(IO.Path.Combine(downloads, "Orders-7.csv")))
+            Assert.Equal(2, IO.Directory.GetFiles(IO.Path.Combine(ftp.Ordner, "out")).Length)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub stringConvertierer_ersetztUmlauteAusUtf8()
+        Assert.Equal("Müller Straße Ärger", welvoLia.Tools.stringConvertierer("MÃ¼ller StraÃŸe Ã„rger"))
+    End Sub
+
 End Class
