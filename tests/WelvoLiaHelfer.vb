@@ -27,6 +27,8 @@ Public Class WelvoLiaHelfer
         Assert.Equal("AU-100", empfaenger.Element("own_ordernumber").Value)
         Assert.Null(empfaenger.Element("dhl_postid"))
         Assert.Equal({"A1", "A1", "B2"}, xml.Root.Element("products").Elements("products").Select(Function(p) p.Element("artnr").Value).ToArray())
+        Dim ohneZeilen As XDocument = XDocument.Parse(welvoLia.clOne_DC.CreateXMLOrder(auftrag, New ArrayList, adresse))
+        Assert.Empty(ohneZeilen.Root.Element("products").Elements())
     End Sub
 
 End Class
