@@ -34,4 +34,26 @@ Public Class Marktplatz
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TalraVan_BestellungWirdMitKundeUndVersandAngelegt()
+        Using db As New Datenbank()
+            db.SyladorTabellenAnlegen()
+            db.WelvoLiaVerbinden()
+            Dim cs As String = db.Verbindung
+            pelmeRa.Basis.dbUpdate(cs, "UPDATE dbo.tVersion SET cVersion = '1.6.0.0'")
+            db.WelvoLiaVerbinden()
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.SYLADOR_schnittstellen (name, var1, var2, var3, var4, var5, var6, var7, var8, var9, var10, var11, var12, var13, var14, var15, var16) VALUES ('TalraVan Kanal', 'TalraVan', 'MARKT', '3', 'haendler', '" & solroTec.Basis.Entschluessel("geheim", "TalraVan") & "', '', '1', '1', '1', 'True', 'TV-', '1', '1', '1', '0', '1')")
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.SYLADOR_tAbgleichConfig (cSchnittstelle, cSchnittstelleName) VALUES ('TalraVan', 'TalraVan Kanal')")
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikel (kArtikel, cArtNr, kSteuerklasse, fEKNetto) VALUES (1, 'A-1', 1, 5)")
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikelBeschreibung (kArtikel, kSprache, kPlattform, cName) VALUES (1, 1, 1, 'Artikel A-1')")
+            Assert.Equal({"Bestellungen erfolgreich angelegt."}, MitAntwort(Sub() welvoLia.clOrderMiddleware.GetOpenOrderList(cs, "JTL", "TalraVan", "TalraVan Kanal", "2026-12-01", "Manuell"), "OK"))
+            Dim kAuftrag As String = pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT kAuftrag FROM Verkauf.tAuftrag WHERE cExterneAuftragsnummer = 'TV-TV-1001'")
+            Assert.NotEqual("", kAuftrag)
+            Assert.Equal("Mustermann", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT cName FROM dbo.tkunde WHERE kKunde = (SELECT kKunde FROM Verkauf.tAuftrag WHERE kAuftrag = " & kAuftrag & ")"))
+            Assert.Equal("2", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM Verkauf.tAuftragPosition WHERE kAuftrag = " & kAuftrag))
+            MitAntwort(Sub() welvoLia.clOrderMiddleware.GetOpenOrderList(cs, "JTL", "TalraVan", "TalraVan Kanal", "2026-12-01", "Manuell"), "OK")
+            Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM Verkauf.tAuftrag"))
+        End Using
+    End Sub
+
 End Class
