@@ -46,7 +46,17 @@ Public Class Marktplatz
             pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.SYLADOR_tAbgleichConfig (cSchnittstelle, cSchnittstelleName) VALUES ('TalraVan', 'TalraVan Kanal')")
             pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikel (kArtikel, cArtNr, kSteuerklasse, fEKNetto) VALUES (1, 'A-1', 1, 5)")
             pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikelBeschreibung (kArtikel, kSprache, kPlattform, cName) VALUES (1, 1, 1, 'Artikel A-1')")
-            Assert.Equal({"Bestellungen erfolgreich angelegt."}, MitAntwort(Sub() welvoLia.clOrderMiddleware.GetOpenOrderList(cs, "JTL", "TalraVan", "TalraVan Kanal", "2026-12-01", "Manuell"), "OK"))
+            Using f As New welvoLia.frmMarkplatzOrders()
+                f.Show()
+                CType(Element(f, "cmbMarktInterface"), ComboBox).SelectedIndex = 1
+                CType(Element(f, "cmbMarktKanalName"), ComboBox).SelectedIndex = 0
+                CType(Element(f, "cmbStatus"), ComboBox).SelectedIndex = 0
+                CType(Element(f, "dtpSinceDate"), DateTimePicker).Value = New Date(2026, 12, 1)
+                Dim boxen = MitAntwort(Sub() Klicken(f, "btnDropshippingOrderSend_Click"), "Yes", "Ja", "OK")
+                Assert.Equal("Bestellungen erfolgreich angelegt.", boxen.Last())
+                Dim grid = CType(Element(f, "adgvMarketplaceOrders"), DataGridView)
+                Assert.Equal(1, grid.Rows.Count)
+            End Using
             Dim kAuftrag As String = pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT kAuftrag FROM Verkauf.tAuftrag WHERE cExterneAuftragsnummer = 'TV-TV-1001'")
             Assert.NotEqual("", kAuftrag)
             Assert.Equal("Mustermann", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT cName FROM dbo.tkunde WHERE kKunde = (SELECT kKunde FROM Verkauf.tAuftrag WHERE kAuftrag = " & kAuftrag & ")"))
