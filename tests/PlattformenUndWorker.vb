@@ -53,4 +53,35 @@ Public Class PlattformenUndWorker
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Worker_laedtArtikelHochUndHoltBestellungenAmMarktplatz()
+        Using db As New Datenbank()
+            db.SyladorTabellenAnlegen()
+            Dim cs As String = db.Verbindung
+            pelmeRa.Basis.dbUpdate(cs, "UPDATE dbo.tVersion SET cVersion = '1.6.0.0'")
+            db.WelvoLiaVerbinden()
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.SYLADOR_schnittstellen (name, var1, var2, var3, var4, var5, var7, var8, var9, var10, var11, var12, var13, var14, var15, var16) VALUES ('TalraVan Kanal', 'TalraVan', 'MARKT', '3', 'haendler', '" & solroTec.Basis.Entschluessel("geheim", "TalraVan") & "', '1', '1', '1', 'True', 'TV-', '1', '1', '1', '0', '1')")
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.SYLADOR_tAbgleichConfig (cSchnittstelle, cArtikelKomplettTime, cArtikelKomplettMenge, cArtikelUpdateTime, cArtikelUpdateMenge, cSchnittstelleName, dLastImport) VALUES ('TalraVan', '30', '25', '1', '25', 'TalraVan Kanal', '2026-12-10 00:00:00')")
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikel (kArtikel, cArtNr, cBarcode, fVKNetto, kSteuerklasse, fEKNetto, nPuffer, cAktiv) VALUES (1, 'A-1', '4001', 10, 1, 5, 0, 'Y')")
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikelBeschreibung (kArtikel, kSprache, kPlattform, kShop, cName) VALUES (1, 1, 1, 0, 'Artikel A-1')")
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tlagerbestand (kArtikel, fVerfuegbar) VALUES (1, 4)")
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikelShop (kArtikel, kShop, cInet, nAktion) VALUES (1, 3, 'Y', 1)")
+            Using f As New welvoLia.frmAutomatikWorker()
+                f.Show()
+                Klicken(f, "cmdStart_Click")
+                Dim log = Element(f, "txtWorker")
+                Dim ende = Date.Now.AddSeconds(90)
+                While Date.Now < ende AndAlso Not CType(Element(f, "WorkerTimer"), Timer).Enabled
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                End While
+                Assert.Contains("Artikel mit IntId: A-1 wird hochgeladen", log.Text)
+                Klicken(f, "cmdStop_Click")
+                Assert.Contains("Worker beendet.", log.Text)
+            End Using
+            Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM Verkauf.tAuftrag WHERE cExterneAuftragsnummer = 'TV-TV-1001'"))
+            Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM dbo.SYLADOR_tArtikel WHERE kWawiArtikel = 1"))
+        End Using
+    End Sub
+
 End Class
