@@ -32,8 +32,17 @@ Public Class Artikelabgleich
                 f.GetType().GetMethod("adgvArtikel_CellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {Nothing, New DataGridViewCellEventArgs(0, 0)})
                 Assert.Equal({"Artikel wurde geupdatet."}, MitAntwort(Sub() Klicken(f, "cmdEinstellen_Click"), "OK"))
                 Assert.Equal("Uploaded", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT cStatus || cError FROM dbo.SYLADOR_tArtikel WHERE kWawiArtikel = 1"))
-                f.GetType().GetMethod("adgvArtikel_CellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {Nothing, New DataGridViewCellEventArgs(0, 0)})
+                grid.Rows(0).Selected = True
+                Dim menue = MitAntwort(Sub() Klicken(f, "ArtikelUpdatenToolStripMenuItem_Click"), "Yes", "Ja", "OK")
+                Assert.Equal("Die folgenden Artikel wurden aktualisiert:" & vbNewLine & "A-1", menue.Last())
+                Dim klick = f.GetType().GetMethod("adgvArtikel_CellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                klick.Invoke(f, {Nothing, New DataGridViewCellEventArgs(0, 0)})
                 Assert.Equal({"Artikel wurde aus dem Abgleich gelöscht."}, MitAntwort(Sub() Klicken(f, "cmdLöschen_Click"), "OK"))
+                pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.SYLADOR_tArtikel (kWawiArtikel, cArtNr, cMarktplatzArtNr, kShop, cType, cAction, cStatus, cCondition) VALUES (1, 'A-1', 'A-1', 3, 'Artikel', 'Upload', 'Neu', 'NEW')")
+                CType(Element(f, "cmbStatus"), ComboBox).SelectedIndex = 0
+                klick.Invoke(f, {Nothing, New DataGridViewCellEventArgs(0, 0)})
+                Assert.Equal("Artikel erfolgreich zurückgesetzt", MitAntwort(Sub() Klicken(f, "cmdLokalLöschen_Click"), "Yes", "Ja", "OK").Last())
+                Assert.Equal("0", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM dbo.SYLADOR_tArtikel"))
             End Using
         End Using
     End Sub
