@@ -80,6 +80,18 @@ Public Class Dropshipping
 
                 CType(Element(f, "cmbDropshippingArticleSelector"), ComboBox).SelectedIndex = 1
                 Assert.Equal({"FAH-1001", "FAH-1002"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("Artikelnummer").Value)).ToArray())
+                Dim csv As String = IO.Path.Combine(IO.Path.GetTempPath(), "sylador-" & Guid.NewGuid().ToString("N") & ".csv")
+                ' After writing, the code opens the file with the desktop's program; this machine has
+                ' none for .csv, so that last step reports Win32Exception here.
+                MitDateiname(CType(Element(f, "sfdCSVImportFile"), FileDialog), csv, Sub()
+                                                                                         Try
+                                                                                             Klicken(f, "btnCreateCSVFile_Click")
+                                                                                         Catch ex As Reflection.TargetInvocationException When TypeOf ex.InnerException Is ComponentModel.Win32Exception
+                                                                                         End Try
+                                                                                     End Sub)
+                Dim zeilen = IO.File.ReadAllLines(csv)
+                Assert.Equal(3, zeilen.Length)
+                Assert.StartsWith("FAH-1001;", zeilen(1))
                 CType(Element(f, "dtpChangesSince"), DateTimePicker).Value = New Date(2026, 11, 30)
                 CType(Element(f, "cmbDropshippingArticleSelector"), ComboBox).SelectedIndex = 2
                 Assert.Equal({"FAH-1001"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("Artikelnummer").Value)).ToArray())

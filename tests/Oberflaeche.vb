@@ -61,6 +61,25 @@ Public Module Oberflaeche
         Return fenster
     End Function
 
+    ''' <summary>Runs the action; the file dialog it opens saves to the given path.</summary>
+    Public Sub MitDateiname(ByVal dialog As FileDialog, ByVal pfad As String, ByVal aktion As Action)
+        Dim uhr As New Timer With {.Interval = 200}
+        AddHandler uhr.Tick, Sub()
+                                 Dim felder = BindingFlags.NonPublic Or BindingFlags.Instance
+                                 Dim form = CType(GetType(FileDialog).GetField("form", felder).GetValue(dialog), Form)
+                                 If form Is Nothing OrElse Not form.Visible Then Return
+                                 uhr.Stop()
+                                 CType(GetType(FileDialog).GetField("fileNameComboBox", felder).GetValue(dialog), ComboBox).Text = pfad
+                                 CType(GetType(FileDialog).GetField("openSaveButton", felder).GetValue(dialog), Button).PerformClick()
+                             End Sub
+        uhr.Start()
+        Try
+            aktion()
+        Finally
+            uhr.Stop()
+        End Try
+    End Sub
+
     Private Function Alle(ByVal c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control)().SelectMany(Function(k) {k}.Concat(Alle(k)))
     End Function
