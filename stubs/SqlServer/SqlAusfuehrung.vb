@@ -308,7 +308,7 @@ Public Class SqlAusfuehrung
         Loop
     End Function
 
-    Private Shared Function TexteEinsetzen(ByVal s As String, ByVal texte As List(Of String), ByVal param As Dictionary(Of String, Object)) As String
+    Private Shared Function TexteEinsetzen(ByVal s As String, ByVal texte As List(Of String)) As String
         s = Regex.Replace(s, "\bOBJECT_ID\s*\(\s*\x01(\d+)\x01\s*(,\s*\x01\d+\x01\s*)?\)", Function(m)
                                                                                                  Dim name As String = texte(CInt(m.Groups(1).Value)).Replace("[", "").Replace("]", "")
                                                                                                  name = Umschreiben("SELECT * FROM " & name)(0).Substring(14).Trim()
@@ -344,7 +344,7 @@ Public Class SqlAusfuehrung
     ' --- Ausführen und Typen ----------------------------------------------------------------
 
     Private Function Einzel(ByVal anweisung As String, ByVal texte As List(Of String), ByVal werte As Dictionary(Of String, Object)) As Ergebnis
-        Dim sql As String = TexteEinsetzen(anweisung, texte, werte)
+        Dim sql As String = TexteEinsetzen(anweisung, texte)
         If sql.Trim() = "" Then Return Nothing
         Using cmd As New SqliteCommand(sql, _cn)
             For Each name In Regex.Matches(sql, "@\w+").Cast(Of Match)().Select(Function(m) m.Value).Distinct(StringComparer.OrdinalIgnoreCase)

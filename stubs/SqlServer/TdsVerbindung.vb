@@ -10,7 +10,6 @@ Public Class TdsVerbindung
     Private ReadOnly _sitzung As SqlAusfuehrung
     Private _paketGroesse As Integer = 4096
     Private Shared ReadOnly Kollation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
-    Private Shared ReadOnly Ansi As Encoding = Encoding.GetEncoding(1252)
 
     Public Sub New(ByVal client As TcpClient, ByVal datei As String)
         _client = client
