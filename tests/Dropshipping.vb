@@ -80,6 +80,7 @@ Public Class Dropshipping
 
                 CType(Element(f, "cmbDropshippingArticleSelector"), ComboBox).SelectedIndex = 1
                 Assert.Equal({"FAH-1001", "FAH-1002"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("Artikelnummer").Value)).ToArray())
+                Assert.Equal("Een makkelijke kamerplant.", grid.Rows(0).Cells("Beschreibung_NL").Value)
                 Dim csv As String = IO.Path.Combine(IO.Path.GetTempPath(), "sylador-" & Guid.NewGuid().ToString("N") & ".csv")
                 ' After writing, the code opens the file with the desktop's program; this machine has
                 ' none for .csv, so that last step reports Win32Exception here.

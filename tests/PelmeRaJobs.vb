@@ -16,9 +16,10 @@ Public Class PelmeRaJobs
 
     <Fact>
     Public Sub P1_spBestellungAnlegen_legtBestellungAnUndGibtDenSchluessel()
-        Dim k As Integer = CInt(JTL("spBestellungAnlegen", cs, "kKunde", 7, "cBestellNr", "B-1", "cInetBestellnr", "EXT-1", "kShop", 3))
+        Dim k As Integer = CInt(JTL("spBestellungAnlegen", cs, "kKunde", 7, "cBestellNr", "B-1", "cInetBestellnr", "EXT-1", "kShop", 3, "fVersandBruttoPreis", 4.95D))
         Assert.True(k > 0)
         Assert.Equal("EXT-1", Wert("SELECT cInetBestellNr FROM dbo.tBestellung WHERE kBestellung = " & k))
+        Assert.Equal(4.95D, CDec(Wert("SELECT fVersandBruttoPreis FROM dbo.tBestellung WHERE kBestellung = " & k)))
         Dim k15 As Integer = CInt(JTL("spBestellungAnlegenAb15", cs, "kKunde", 8, "cBestellNr", "B-2"))
         Assert.Equal("8", Wert("SELECT kKunde FROM dbo.tBestellung WHERE kBestellung = " & k15))
         pelmeRa.JTL.spBestellungLöschen(cs, k)

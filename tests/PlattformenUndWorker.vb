@@ -78,6 +78,7 @@ Public Class PlattformenUndWorker
                 Assert.Contains("Artikel mit IntId: A-1 wird hochgeladen", log.Text)
                 Klicken(f, "cmdStop_Click")
                 Assert.Contains("Worker beendet.", log.Text)
+                Assert.False(CType(Element(f, "WorkerTimer"), Timer).Enabled)
             End Using
             Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM Verkauf.tAuftrag WHERE cExterneAuftragsnummer = 'TV-TV-1001'"))
             Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM dbo.SYLADOR_tArtikel WHERE kWawiArtikel = 1"))

@@ -139,7 +139,7 @@ Public Class WelvoLiaAufrufe
 
     <Fact>
     Public Sub stringConvertierer_ersetztUmlauteAusUtf8()
-        Assert.Equal("Müller Straße Ärger", welvoLia.Tools.stringConvertierer("MÃ¼ller StraÃŸe Ã„rger"))
+        Assert.Equal("Müller Straße Ärger Übel", welvoLia.Tools.stringConvertierer("MÃ¼ller StraÃŸe Ã„rger Ãœbel"))
     End Sub
 
 End Class

@@ -19,11 +19,13 @@ Public Class WelvoLiaHelfer
     Public Sub CreateXMLOrder_schreibtEinenArtikelJeStueckUndDieAdresse()
         Dim auftrag As New ArrayList From {New ArrayList From {"AU-100"}}
         Dim positionen As New ArrayList From {New ArrayList From {"A1", 2}, New ArrayList From {"B2", 1}}
-        Dim adresse As New ArrayList From {New ArrayList From {"Anna", DBNull.Value, "Muster", "GmbH", "x", "12345", "Berlin", "AT", "anna@example.org"}}
+        Dim adresse As New ArrayList From {New ArrayList From {"Anna", DBNull.Value, "Muster", "GmbH", "Hauptstraße 12a", "12345", "Berlin", "AT", "anna@example.org"}}
         Dim xml As XDocument = XDocument.Parse(welvoLia.clOne_DC.CreateXMLOrder(auftrag, positionen, adresse))
         Dim empfaenger As XElement = xml.Root.Element("receiver")
         Assert.Equal("Anna Muster GmbH", empfaenger.Element("name").Value)
         Assert.Equal("7", empfaenger.Element("country").Value)
+        Assert.Equal("Hauptstraße", empfaenger.Element("street").Value)
+        Assert.Equal("12a", empfaenger.Element("house_nr").Value)
         Assert.Equal("AU-100", empfaenger.Element("own_ordernumber").Value)
         Assert.Null(empfaenger.Element("dhl_postid"))
         Assert.Equal({"A1", "A1", "B2"}, xml.Root.Element("products").Elements("products").Select(Function(p) p.Element("artnr").Value).ToArray())

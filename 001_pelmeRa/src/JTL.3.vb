@@ -49,7 +49,7 @@ Partial Public Class JTL
         ' the call fails at execution.
         cmd.Parameters.Add(New SqlParameter("@nZahlungsziel", SqlDbType.TinyInt))
         cmd.Parameters.Add(New SqlParameter("@kVersandArt", SqlDbType.Int))
-        cmd.Parameters.Add(New SqlParameter("@fVersandBruttoPreis", SqlDbType.Int))
+        cmd.Parameters.Add(New SqlParameter("@fVersandBruttoPreis", SqlDbType.Decimal))
         cmd.Parameters.Add(New SqlParameter("@fRabatt", SqlDbType.Decimal, 28, CStr(15)))
         cmd.Parameters.Add(New SqlParameter("@kInetBestellung", SqlDbType.Int))
         cmd.Parameters.Add(New SqlParameter("@cVersandInfo", SqlDbType.VarChar, 255))

@@ -109,7 +109,7 @@ Partial Public Class JTL
         ' makes the call fail instead of storing a wrapped value.
         objCommand.Parameters.Add(New SqlParameter("@nZahlungsziel", SqlDbType.TinyInt))
         objCommand.Parameters.Add(New SqlParameter("@kVersandArt", SqlDbType.Int))
-        objCommand.Parameters.Add(New SqlParameter("@fVersandBruttoPreis", SqlDbType.Int))
+        objCommand.Parameters.Add(New SqlParameter("@fVersandBruttoPreis", SqlDbType.Decimal))
         ' Decimal(28, 15) leaves 13 digits before the point and 15 after it. fRabatt, fFaktor,
         ' fGutschein, fSkonto and fZusatzGewicht must stay below 10^13 in magnitude, and only 15
         ' decimal places are kept.

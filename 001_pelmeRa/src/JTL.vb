@@ -102,7 +102,7 @@ Partial Public Class JTL
         ' it runs, and the same holds for every TinyInt parameter below.
         command.Parameters.Add(New SqlClient.SqlParameter("@nZahlungsziel", Data.SqlDbType.TinyInt))
         command.Parameters.Add(New SqlClient.SqlParameter("@kVersandArt", Data.SqlDbType.Int))
-        command.Parameters.Add(New SqlClient.SqlParameter("@fVersandBruttoPreis", Data.SqlDbType.Int))
+        command.Parameters.Add(New SqlClient.SqlParameter("@fVersandBruttoPreis", Data.SqlDbType.Decimal))
         ' Decimal(28,15) leaves 13 digits before the point. A value of 10000000000000 (14 digits)
         ' does not fit.
         command.Parameters.Add(New SqlClient.SqlParameter("@fRabatt", Data.SqlDbType.Decimal, 28, 15))

@@ -40,8 +40,8 @@ End Class
 Public Class clOne_DC
     ''' <summary>
     ''' Each OrderPositionData row needs the article number at (0) and the quantity at (1).
-    ''' OrderData(0)(0) is the order number. OrderDeliveryAdress(0) needs at least nine columns, and
-    ''' (4) is not read. Empty lists throw.
+    ''' OrderData(0)(0) is the order number. OrderDeliveryAdress(0) needs at least nine columns;
+    ''' (4) is the street with its house number. Empty lists throw.
     ''' </summary>
     Public Shared Function CreateXMLOrder(ByVal OrderData As ArrayList, ByVal OrderPositionData As ArrayList, ByVal OrderDeliveryAdress As ArrayList)
         Dim writer As XmlSerializer = New XmlSerializer(GetType(PurchaseOrder))
@@ -96,8 +96,14 @@ Public Class clOne_DC
         End If
         ReceiverDetails.own_ordernumber = OrderData(0)(0)
         ReceiverDetails.name = Lieferanschrift
-        ReceiverDetails.street = "Straße des Pupses "
-        ReceiverDetails.house_nr = "1a"
+        ' Column 4 holds street and house number: "Hauptstraße 12a" gives "Hauptstraße" and "12a".
+        If Not IsDBNull(OrderDeliveryAdress(0)(4)) Then
+            ReceiverDetails.house_nr = Tools.SplitHousenumberAndStreet(OrderDeliveryAdress(0)(4))
+            ReceiverDetails.street = Left(OrderDeliveryAdress(0)(4), Len(OrderDeliveryAdress(0)(4)) - Len(ReceiverDetails.house_nr)).Trim()
+        Else
+            ReceiverDetails.street = ""
+            ReceiverDetails.house_nr = ""
+        End If
         Bestellung.receiver = ReceiverDetails
         Dim products As New products
         Dim ListArray() As products

@@ -40,7 +40,7 @@ Public Class Tools
 
 #Region "String ae"
         'Ü 
-        Dim t4 As String = "Ãoe"
+        Dim t4 As String = "Ãœ"
         Dim s4 As String = "Ü"
         Dim h4 As New System.Text.RegularExpressions.Regex(t4) 'Suchmuster setzen"
         text = h4.Replace(text, s4)

@@ -96,7 +96,7 @@ Public Class clFloraAtHome
                         .Beschreibung_EN = Produkt.languages.english.description,
                         .Bezeichnung_EN = Produkt.languages.english.productname,
                         .Bezeichnung_NL = Produkt.languages.dutch.productname,
-                        .Beschreibung_NL = Produkt.languages.dutch.productname
+                        .Beschreibung_NL = Produkt.languages.dutch.description
                     }
                         clArticleMiddleware.AddArticleList(artGet)
 
@@ -110,7 +110,7 @@ Public Class clFloraAtHome
                         .Beschreibung_EN = Produkt.languages.english.description,
                         .Bezeichnung_EN = Produkt.languages.english.productname,
                         .Bezeichnung_NL = Produkt.languages.dutch.productname,
-                        .Beschreibung_NL = Produkt.languages.dutch.productname,
+                        .Beschreibung_NL = Produkt.languages.dutch.description,
                         .Bildlink = Produkt.images(0)
                     }
                         clArticleMiddleware.AddArticleList(artGet)
@@ -189,7 +189,7 @@ Public Class clFloraAtHome
                             .Beschreibung_EN = Produkt.languages.english.description,
                             .Bezeichnung_EN = Produkt.languages.english.productname,
                             .Bezeichnung_NL = Produkt.languages.dutch.productname,
-                            .Beschreibung_NL = Produkt.languages.dutch.productname
+                            .Beschreibung_NL = Produkt.languages.dutch.description
                         }
                             clArticleMiddleware.AddArticleList(artGet)
 
@@ -203,7 +203,7 @@ Public Class clFloraAtHome
                             .Beschreibung_EN = Produkt.languages.english.description,
                             .Bezeichnung_EN = Produkt.languages.english.productname,
                             .Bezeichnung_NL = Produkt.languages.dutch.productname,
-                            .Beschreibung_NL = Produkt.languages.dutch.productname,
+                            .Beschreibung_NL = Produkt.languages.dutch.description,
                             .Bildlink = Produkt.images(0)
                         }
                             clArticleMiddleware.AddArticleList(artGet)
@@ -281,7 +281,7 @@ Public Class clFloraAtHome
                             .Beschreibung_EN = Produkt.languages.english.description,
                             .Bezeichnung_EN = Produkt.languages.english.productname,
                             .Bezeichnung_NL = Produkt.languages.dutch.productname,
-                            .Beschreibung_NL = Produkt.languages.dutch.productname
+                            .Beschreibung_NL = Produkt.languages.dutch.description
                         }
                             clArticleMiddleware.AddArticleList(artGet)
 
@@ -295,7 +295,7 @@ Public Class clFloraAtHome
                             .Beschreibung_EN = Produkt.languages.english.description,
                             .Bezeichnung_EN = Produkt.languages.english.productname,
                             .Bezeichnung_NL = Produkt.languages.dutch.productname,
-                            .Beschreibung_NL = Produkt.languages.dutch.productname,
+                            .Beschreibung_NL = Produkt.languages.dutch.description,
                             .Bildlink = Produkt.images(0)
                         }
                             clArticleMiddleware.AddArticleList(artGet)
@@ -370,7 +370,7 @@ Public Class clFloraAtHome
                             .Beschreibung_EN = Produkt.languages.english.description,
                             .Bezeichnung_EN = Produkt.languages.english.productname,
                             .Bezeichnung_NL = Produkt.languages.dutch.productname,
-                            .Beschreibung_NL = Produkt.languages.dutch.productname
+                            .Beschreibung_NL = Produkt.languages.dutch.description
                         }
                             clArticleMiddleware.AddArticleList(artGet)
 
@@ -384,7 +384,7 @@ Public Class clFloraAtHome
                             .Beschreibung_EN = Produkt.languages.english.description,
                             .Bezeichnung_EN = Produkt.languages.english.productname,
                             .Bezeichnung_NL = Produkt.languages.dutch.productname,
-                            .Beschreibung_NL = Produkt.languages.dutch.productname,
+                            .Beschreibung_NL = Produkt.languages.dutch.description,
                             .Bildlink = Produkt.images(0)
                         }
                             clArticleMiddleware.AddArticleList(artGet)

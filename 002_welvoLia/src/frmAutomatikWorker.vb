@@ -257,6 +257,7 @@ Public Class frmAutomatikWorker
         If AutoWorker.IsBusy = True Then
             AutoWorker.CancelAsync()
         Else
+            WorkerTimer.Stop()
             AbgleichSchreiben("Worker beendet." + Chr(13) + Chr(10) + Chr(13) + Chr(10))
             cmdStop.Enabled = False
             cmdStart.Enabled = True

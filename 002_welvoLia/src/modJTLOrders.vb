@@ -123,8 +123,8 @@ Class modJTLOrders
                 Dim Land As String = pelmeRa.Basis.dbAbfrageEinfach(Basis.dbString, "SELECT cLandISO FROM dbo.tFirma WHERE kFirma = '" & Order.kFirma & "'")
                 Dim cWaehrung As String = pelmeRa.Basis.dbAbfrageEinfach(Basis.dbString, "SELECT cWaehrung FROM dbo.tland WHERE cISO = '" & Land & "'")
                 Dim cUSTID As String = pelmeRa.Basis.dbAbfrageEinfach(Basis.dbString, "SELECT cUStId FROM dbo.tFirmaUStIdNr WHERE kFirma = '" & Order.kFirma & "' AND cLandISO = '" & Land & "'")
-                ' The next number from the "Auftrag" series is passed in two positions of each
-                ' creation call below.
+                ' The next number from the "Auftrag" series is the order number of each creation
+                ' call below; the external order number goes in cInetBestellnr.
                 Dim cVATNumber As String = pelmeRa.JTL.spNaechsteNummer(Basis.dbString, "Auftrag", Order.kFirma)
 
                 ' An exception here is only written to the console, and the loop goes on with the

@@ -5,7 +5,7 @@ Partial Public Class DBUpdate
 
     ''' <summary>
     ''' Created together with the form, so the DBUpdaten field cn keeps the value
-    ''' Variablen.DatenbankString had at that moment. V8 to V10 read Variablen.DatenbankString again
+    ''' Variablen.DatenbankString had at that moment. V8 to V11 read Variablen.DatenbankString again
     ''' when they run.
     ''' </summary>
     Public _DB As New DBUpdaten

@@ -79,7 +79,7 @@ Namespace Zuby.ADGV
         Public Event Search(ByVal sender As Object, ByVal e As AdvancedDataGridViewSearchToolBarSearchEventArgs)
 
         Private ReadOnly _spalte As New ToolStripComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList}
-        Private ReadOnly _text As New ToolStripTextBox
+        Private ReadOnly _text As New ToolStripTextBox With {.Width = 160}
         Private ReadOnly _anfang As New ToolStripButton("Vom Anfang") With {.CheckOnClick = True}
         Private ReadOnly _wort As New ToolStripButton("Ganzes Wort") With {.CheckOnClick = True}
         Private ReadOnly _gross As New ToolStripButton("Groß/klein") With {.CheckOnClick = True}
