@@ -5,7 +5,7 @@ Public Class PlattformEinstellungen
         Return pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, sql)
     End Function
 
-    Private Shared Function Oeffnen(ByVal plattform As Integer) As garleDor.frmPlattformen
+    Friend Shared Function Oeffnen(ByVal plattform As Integer) As garleDor.frmPlattformen
         Dim f As New garleDor.frmPlattformen()
         f.Show()
         CType(Element(f, "lvPlattformen"), ListView).Items(plattform).Selected = True

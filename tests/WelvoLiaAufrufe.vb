@@ -123,8 +123,16 @@ Public Class WelvoLiaAufrufe
             db.SyladorTabellenAnlegen()
             db.WelvoLiaVerbinden()
             Dim downloads As String = Programmordner("Downloads")
-            pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.SYLADOR_schnittstellen (name, var1, var10, var11, var12, var14) VALUES ('talravan', '3', 'user', '" & solroTec.Basis.Entschluessel("passwort", "<ENCRYPTION_KEY>") & "', '127.0.0.1', '/out')")
             IO.Directory.CreateDirectory(IO.Path.Combine(ftp.Ordner, "out"))
+            ' The FTP login as the platform settings dialog saves it.
+            Dim f = PlattformEinstellungen.Oeffnen(0)
+            Element(f, "txtAdresseFTP").Text = "127.0.0.1"
+            Element(f, "txtUserFTP").Text = "user"
+            Element(f, "txtKennwortFTP").Text = "passwort"
+            Element(f, "txtVerzeichnisImport").Text = "/out"
+            Element(f, "txtVerzeichnissExport").Text = "/out"
+            MitAntwort(Sub() Klicken(f, "btnDUOPrüfen_Click"), "OK")
+            Klicken(f, "cmdSpeichern_Click")
             IO.File.WriteAllText(IO.Path.Combine(ftp.Ordner, "out", "Orders-7.csv"), "7;A-1")
             IO.File.WriteAllText(IO.Path.Combine(ftp.Ordner, "out", "stand-" & Date.Now.ToString("yyyy-MM-dd") & ".csv"), "heute")
             IO.File.WriteAllText(IO.Path.Combine(ftp.Ordner, "out", "stand-2001-01-01.csv"), "alt")

@@ -145,8 +145,8 @@ Public Class frmPlattformen
         ' Check boxes are stored as "True"/"False" text and assigned back to Checked on load. var6
         ' holds the colour name and var7 holds its kColor value. var11 goes through Entschluessel
         ' with the same key that FelderFüllen passes to Verschluessel, so both calls and the key
-        ' must change together.
-        dbUpdate(dbString, "UPDATE dbo.SYLADOR_schnittstellen SET var2 = '" & CStr(chkPlattformAktiv.Checked) & "', var3 = '" & kFirmadbString & "', var4 = '" & kBenutzerdbString & "', var5 = '" & kKundengruppedbString & "', var6 = '" & cmbFarbwahl.SelectedItem & "', var7 = '" & kColor & "', var8 = '" & kVersanddbString & "', var9 = '" & kSprachedbString & "', var10 = '" & SqlWert(txtUserFTP.Text) & "', var11= '" & SqlWert(Entschluessel(txtKennwortFTP.Text, "sylador")) & "', var12 = '" & SqlWert(txtAdresseFTP.Text) & "', var13 = '" & SqlWert(txtVerzeichnisImport.Text) & "', var14 = '" & SqlWert(txtVerzeichnissExport.Text) & "', var15 = '" & SqlWert(txtTextVorNummer.Text) & "', var16 = '" & chkArtikelExport.Checked.ToString & "', var17 = '" & chkBestellungImport.Checked.ToString & "', var18 = '" & kZahlungsartdbString & "', var19 = '" & kFFALager & "', var20 = '" & chkLagerbestandImport.Checked.ToString & "', var21 = '" & chkBestelldatenExport.Checked.ToString & "', var22 = '" & kAdempiereImportvorlage & "', var23 = '" & chkEinlagerungExport.Checked.ToString & "' WHERE name = '" & PlattformGewählt & "'")
+        ' must change together; welvoLia's FTP downloads read var11 with that key too.
+        dbUpdate(dbString, "UPDATE dbo.SYLADOR_schnittstellen SET var2 = '" & CStr(chkPlattformAktiv.Checked) & "', var3 = '" & kFirmadbString & "', var4 = '" & kBenutzerdbString & "', var5 = '" & kKundengruppedbString & "', var6 = '" & cmbFarbwahl.SelectedItem & "', var7 = '" & kColor & "', var8 = '" & kVersanddbString & "', var9 = '" & kSprachedbString & "', var10 = '" & SqlWert(txtUserFTP.Text) & "', var11= '" & SqlWert(Entschluessel(txtKennwortFTP.Text, "<ENCRYPTION_KEY>")) & "', var12 = '" & SqlWert(txtAdresseFTP.Text) & "', var13 = '" & SqlWert(txtVerzeichnisImport.Text) & "', var14 = '" & SqlWert(txtVerzeichnissExport.Text) & "', var15 = '" & SqlWert(txtTextVorNummer.Text) & "', var16 = '" & chkArtikelExport.Checked.ToString & "', var17 = '" & chkBestellungImport.Checked.ToString & "', var18 = '" & kZahlungsartdbString & "', var19 = '" & kFFALager & "', var20 = '" & chkLagerbestandImport.Checked.ToString & "', var21 = '" & chkBestelldatenExport.Checked.ToString & "', var22 = '" & kAdempiereImportvorlage & "', var23 = '" & chkEinlagerungExport.Checked.ToString & "' WHERE name = '" & PlattformGewählt & "'")
 
     End Sub
 
@@ -320,7 +320,7 @@ Public Class frmPlattformen
         If IsDBNull(SchnittstellenArray(11)) = True Then
         Else
             ' Reverses the transformation PlattformSpeichern applies to var11, using the same key.
-            txtKennwortFTP.Text = Verschluessel(SchnittstellenArray(11), "sylador")
+            txtKennwortFTP.Text = Verschluessel(SchnittstellenArray(11), "<ENCRYPTION_KEY>")
         End If
 
         If IsDBNull(SchnittstellenArray(12)) = True Then
@@ -608,9 +608,13 @@ Public Class frmPlattformen
     ''' </summary>
     Public Sub AttributeAnlegen()
         For Each cName As String In {"hn_color", "hn_size"}
-            If CInt(dbAbfrageEinfach(dbString, "SELECT COUNT(*) FROM dbo.tAttributSprache WHERE cName = '" & cName & "'")) = 0 Then
-                pelmeRa.JTL.spAddAttribut(dbString, "", cName, "sylador", "Wird vom Artikelabgleich gelesen", 0, 1, 0, 0, "", 0)
-            End If
+            Using cn As New SqlClient.SqlConnection(dbString), cmd As New SqlClient.SqlCommand("SELECT COUNT(*) FROM dbo.tAttributSprache WHERE cName = @cName", cn)
+                cmd.Parameters.AddWithValue("@cName", cName)
+                cn.Open()
+                If CInt(cmd.ExecuteScalar()) = 0 Then
+                    pelmeRa.JTL.spAddAttribut(dbString, "", cName, "sylador", "Wird vom Artikelabgleich gelesen", 0, 1, 0, 0, "", 0)
+                End If
+            End Using
         Next
         MessageBox.Show("Attribute hn_color und hn_size sind angelegt.")
     End Sub
