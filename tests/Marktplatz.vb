@@ -27,10 +27,21 @@ Public Class Marktplatz
             Dim meldungen = MitAntwort(Sub() welvoLia.clOrderMiddleware.GetOpenOrderList(cs, "JTL", "Mirakl", "Truffaut", "2026-12-01", "Manuell"), "OK")
             Assert.Equal({"Bestellungen erfolgreich angelegt."}, meldungen)
             Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, zaehlen))
-            MitAntwort(Sub() welvoLia.clOrderMiddleware.GetOpenOrderList(cs, "JTL", "Mirakl", "Truffaut", "2026-12-01", "Manuell"), "OK")
+            ' The second import, from the window: nothing new, and the grid lists the order.
+            Using f As New welvoLia.frmMarkplatzOrders()
+                f.Show()
+                CType(Element(f, "cmbMarktInterface"), ComboBox).SelectedIndex = 1
+                CType(Element(f, "cmbMarktKanalName"), ComboBox).SelectedIndex = 0
+                CType(Element(f, "cmbStatus"), ComboBox).SelectedIndex = 0
+                CType(Element(f, "dtpSinceDate"), DateTimePicker).Value = New Date(2026, 12, 1)
+                MitAntwort(Sub() Klicken(f, "btnDropshippingOrderSend_Click"), "Yes", "Ja", "OK")
+                Assert.Equal(1, CType(Element(f, "adgvMarketplaceOrders"), DataGridView).Rows.Count)
+            End Using
             Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, zaehlen))
             Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM dbo.SYLADOR_tBestellung WHERE cMarktplatzBestellung LIKE '%TRU-1001-A'"))
             Assert.NotEqual("", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT dLastImport FROM dbo.SYLADOR_tAbgleichConfig WHERE cSchnittstelleName = 'Truffaut'"))
+            ' Two lines with 2.45 shipping each: the order's 4.90 shipping is booked once.
+            Assert.Equal(44.8D, Math.Round(CDec(pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT fAuftragswertBrutto FROM Verkauf.lvAuftragsverwaltung")), 1))
         End Using
     End Sub
 
@@ -44,7 +55,7 @@ Public Class Marktplatz
             db.WelvoLiaVerbinden()
             pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.SYLADOR_schnittstellen (name, var1, var2, var3, var4, var5, var6, var7, var8, var9, var10, var11, var12, var13, var14, var15, var16) VALUES ('TalraVan Kanal', 'TalraVan', 'MARKT', '3', 'haendler', '" & solroTec.Basis.Entschluessel("geheim", "TalraVan") & "', '', '1', '1', '1', 'True', 'TV-', '1', '1', '1', '0', '1')")
             pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.SYLADOR_tAbgleichConfig (cSchnittstelle, cSchnittstelleName) VALUES ('TalraVan', 'TalraVan Kanal')")
-            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikel (kArtikel, cArtNr, kSteuerklasse, fEKNetto) VALUES (1, 'A-1', 1, 5)")
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikel (kArtikel, cArtNr, kSteuerklasse, fEKNetto) VALUES (1, 'A-1', 1, 5), (2, 'B-7', 2, 2)")
             pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikelBeschreibung (kArtikel, kSprache, kPlattform, cName) VALUES (1, 1, 1, 'Artikel A-1')")
             Using f As New welvoLia.frmMarkplatzOrders()
                 f.Show()
@@ -60,7 +71,10 @@ Public Class Marktplatz
             Dim kAuftrag As String = pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT kAuftrag FROM Verkauf.tAuftrag WHERE cExterneAuftragsnummer = 'TV-TV-1001'")
             Assert.NotEqual("", kAuftrag)
             Assert.Equal("Mustermann", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT cName FROM dbo.tkunde WHERE kKunde = (SELECT kKunde FROM Verkauf.tAuftrag WHERE kAuftrag = " & kAuftrag & ")"))
-            Assert.Equal("2", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM Verkauf.tAuftragPosition WHERE kAuftrag = " & kAuftrag))
+            Assert.Equal("3", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM Verkauf.tAuftragPosition WHERE kAuftrag = " & kAuftrag))
+            ' The 7 % article (tax class 2) gets the tax key of its class in the zone Deutschland.
+            Assert.Equal("2", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT kSteuerschluessel FROM Verkauf.tAuftragPosition WHERE kAuftrag = " & kAuftrag & " AND cArtNr = 'B-7'"))
+            Assert.Equal("2", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM Verkauf.tAuftragAdresse WHERE kAuftrag = " & kAuftrag & " AND cISO = 'DE'"))
             MitAntwort(Sub() welvoLia.clOrderMiddleware.GetOpenOrderList(cs, "JTL", "TalraVan", "TalraVan Kanal", "2026-12-01", "Manuell"), "OK")
             Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM Verkauf.tAuftrag"))
         End Using

@@ -274,7 +274,7 @@ Public Class clOrderMiddleware
                         Auftrag.cLABundesland = ""
                         Auftrag.cLAFax = ""
                         Auftrag.cLAFirma = DUOOrder.DeliveryAddress.Company
-                        Auftrag.cLAISO = DUOOrder.DeliveryAddress.Country.Code
+                        Auftrag.cLAISO = Countries.ConvertIsoCode3to2(DUOOrder.DeliveryAddress.Country.Code)
                         Auftrag.cLALand = DUOOrder.DeliveryAddress.Country.IntName
                         Auftrag.cLAMail = DUOOrder.Customer.EMail
                         Auftrag.cLAMobil = ""
@@ -295,7 +295,7 @@ Public Class clOrderMiddleware
                         Auftrag.cRABundesland = ""
                         Auftrag.cRAFax = ""
                         Auftrag.cRAFirma = DUOOrder.InvoiceAddress.Company
-                        Auftrag.cRAISO = DUOOrder.InvoiceAddress.Country.Code
+                        Auftrag.cRAISO = Countries.ConvertIsoCode3to2(DUOOrder.InvoiceAddress.Country.Code)
                         Auftrag.cRAMail = DUOOrder.Customer.EMail
                         Auftrag.cRAMobil = ""
                         Auftrag.cRAName = DUOOrder.InvoiceAddress.LastName
@@ -429,7 +429,7 @@ Public Class clOrderMiddleware
 
                                 ' The seventh argument is 1 for article positions and 2 for
                                 ' shipping positions.
-                                JTLCreateOrderPos(kAuftrag, DUOPos.Offer.Sku, ArtikelName, DUOPos.NetPrice, DUOPos.VatRate, DUOPos.Amount, 1, defaultSteuerklasseID)
+                                JTLCreateOrderPos(kAuftrag, DUOPos.Offer.Sku, ArtikelName, DUOPos.NetPrice, DUOPos.VatRate, DUOPos.Amount, 1, defaultSteuerzoneID)
                             Next
 
 
@@ -724,7 +724,7 @@ Public Class clOrderMiddleware
                         ' above zero. Its name comes from the interface's shipping method in
                         ' column 7.
                         If Convert.ToDouble(ExternOrderPos.shipping_price) > 0 Then
-                            JTLCreateOrderPos(kAuftrag, "", dbAbfrageEinfach(Basis.dbString, "SELECT cName FROM dbo.tVersandart WHERE kVersandart = '" & SqlText(SchnittstellenListe(0)(7)) & "'"), Convert.ToDecimal(Brutto2NettoCalc(ExternOrder.shipping_price, defaultSteuersatzID)), defaultSteuersatzID, 1, 2, defaultSteuerzoneID)
+                            JTLCreateOrderPos(kAuftrag, "", dbAbfrageEinfach(Basis.dbString, "SELECT cName FROM dbo.tVersandart WHERE kVersandart = '" & SqlText(SchnittstellenListe(0)(7)) & "'"), Convert.ToDecimal(Brutto2NettoCalc(ExternOrderPos.shipping_price, defaultSteuersatzID)), defaultSteuersatzID, 1, 2, defaultSteuerzoneID)
 
                         End If
 
