@@ -79,12 +79,21 @@ Namespace Zuby.ADGV
         Public Event Search(ByVal sender As Object, ByVal e As AdvancedDataGridViewSearchToolBarSearchEventArgs)
 
         Private ReadOnly _spalte As New ToolStripComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList}
-        Private ReadOnly _text As New ToolStripTextBox With {.Width = 160}
+        Private ReadOnly _text As New Suchfeld
         Private ReadOnly _anfang As New ToolStripButton("Vom Anfang") With {.CheckOnClick = True}
         Private ReadOnly _wort As New ToolStripButton("Ganzes Wort") With {.CheckOnClick = True}
         Private ReadOnly _gross As New ToolStripButton("Groß/klein") With {.CheckOnClick = True}
         Private ReadOnly _suchen As New ToolStripButton("Suchen")
         Private _spalten As New List(Of DataGridViewColumn)
+
+        ''' <summary>The search text box, 160 wide in the bar's layout (Mono sizes an empty one to nothing).</summary>
+        Private Class Suchfeld
+            Inherits ToolStripTextBox
+
+            Public Overrides Function GetPreferredSize(ByVal constrainingSize As Drawing.Size) As Drawing.Size
+                Return New Drawing.Size(160, MyBase.GetPreferredSize(constrainingSize).Height)
+            End Function
+        End Class
 
         Public Sub New()
             MyBase.New()
