@@ -47,10 +47,10 @@ Public Class SyladorStart
             pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.SYLADOR_tAbgleichConfig (cSchnittstelle) VALUES ('talravan')")
             pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.tShopSprache (kWebShop, kSprache, nStandard) VALUES ('" & kShop & "', '1', '1')")
             ' Rows of other interfaces: duo-spiel and intrastat (var1 a flag or choice) and a DROP row
-            ' whose var3, the supplier, equals the shop key.
+            ' whose var3, the supplier, equals the shop key; the sync settings of a TalraVan channel.
             pelmeRa.Basis.dbUpdate(db.Verbindung, "UPDATE dbo.SYLADOR_schnittstellen SET var1 = '" & kShop & "' WHERE name IN ('duo-spiel', 'intrastat')")
             pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.SYLADOR_schnittstellen (name, var1, var2, var3) VALUES ('Flora Kanal', 'Flora@Home', 'DROP', '" & kShop & "')")
-            pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.SYLADOR_tAbgleichConfig (cSchnittstelle, cSchnittstelleName) VALUES ('Flora@Home', 'Flora Kanal')")
+            pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.SYLADOR_tAbgleichConfig (cSchnittstelle, cSchnittstelleName) VALUES ('Flora@Home', 'Flora Kanal'), ('TalraVan', 'TalraVan Kanal')")
             Using f As New sylador.vbShopDelete()
                 Element(f, "txtkShop").Text = kShop
                 Assert.Equal({"Shop " & kShop & " wirklich löschen?"}, MitAntwort(Sub() Klicken(f, "cmdDelete_Click"), "No", "Nein"))
@@ -58,11 +58,11 @@ Public Class SyladorStart
                 Dim boxen = MitAntwort(Sub() Klicken(f, "cmdDelete_Click"), "Yes", "Ja", "OK")
                 Assert.Contains(boxen, Function(b) b.Contains("Gelöscht"))
             End Using
-            For Each abfrage In {"SELECT COUNT(*) FROM dbo.tShop WHERE kShop = " & kShop, "SELECT COUNT(*) FROM dbo.tShopSprache", "SELECT COUNT(*) FROM dbo.SYLADOR_schnittstellen WHERE name = 'talravan'", "SELECT COUNT(*) FROM dbo.SYLADOR_tAbgleichConfig WHERE cSchnittstelle = 'talravan'"}
+            For Each abfrage In {"SELECT COUNT(*) FROM dbo.tShop WHERE kShop = " & kShop, "SELECT COUNT(*) FROM dbo.tShopSprache", "SELECT COUNT(*) FROM dbo.SYLADOR_schnittstellen WHERE name = 'talravan'", "SELECT COUNT(*) FROM dbo.SYLADOR_tAbgleichConfig WHERE cSchnittstelle = 'talravan' AND cSchnittstelleName IS NULL"}
                 Assert.Equal("0", pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, abfrage))
             Next
             Assert.Equal("3", pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, "SELECT COUNT(*) FROM dbo.SYLADOR_schnittstellen WHERE name IN ('duo-spiel', 'intrastat', 'Flora Kanal')"))
-            Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, "SELECT COUNT(*) FROM dbo.SYLADOR_tAbgleichConfig WHERE cSchnittstelleName = 'Flora Kanal'"))
+            Assert.Equal("2", pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, "SELECT COUNT(*) FROM dbo.SYLADOR_tAbgleichConfig WHERE cSchnittstelleName IN ('Flora Kanal', 'TalraVan Kanal')"))
         End Using
     End Sub
 

@@ -6,12 +6,13 @@ Public Class DeletePlattform
     ''' Deletes a JTL shop with its languages, customer groups and articles, and the sylador rows
     ''' that belong to it: the platform rows of the settings dialog (talravan, Cdiscount,
     ''' TDEU-Halle: var1 = kShop), the marketplace channel rows (MARKT: var3 = kShop), their sync
-    ''' settings, articles and orders. Other rows (duo-spiel, intrastat, DROP, whose var3 is a
-    ''' supplier) stay.
+    ''' settings (a platform's have no cSchnittstelleName; a channel of the TalraVan interface is
+    ''' not the talravan platform), articles and orders. Other rows (duo-spiel, intrastat, DROP,
+    ''' whose var3 is a supplier) stay.
     ''' </summary>
     Public Shared Sub ShopDelete(ByVal dbString As String, ByVal kShop As String)
         Dim sql As String() = {
-            "DELETE FROM dbo.SYLADOR_tAbgleichConfig WHERE cSchnittstelle IN (SELECT name FROM dbo.SYLADOR_schnittstellen WHERE var1 = @kShop AND name IN ('talravan', 'Cdiscount', 'TDEU-Halle')) OR cSchnittstelleName IN (SELECT name FROM dbo.SYLADOR_schnittstellen WHERE var3 = @kShop AND var2 = 'MARKT')",
+            "DELETE FROM dbo.SYLADOR_tAbgleichConfig WHERE (cSchnittstelleName IS NULL AND cSchnittstelle IN (SELECT name FROM dbo.SYLADOR_schnittstellen WHERE var1 = @kShop AND name IN ('talravan', 'Cdiscount', 'TDEU-Halle'))) OR cSchnittstelleName IN (SELECT name FROM dbo.SYLADOR_schnittstellen WHERE var3 = @kShop AND var2 = 'MARKT')",
             "DELETE FROM dbo.SYLADOR_schnittstellen WHERE (var1 = @kShop AND name IN ('talravan', 'Cdiscount', 'TDEU-Halle')) OR (var3 = @kShop AND var2 = 'MARKT')",
             "DELETE FROM dbo.SYLADOR_tArtikel WHERE kShop = @kShop",
             "DELETE FROM dbo.SYLADOR_tBestellung WHERE kShop = @kShop",
