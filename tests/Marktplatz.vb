@@ -8,6 +8,21 @@ Public Class Marktplatz
         Me.web = web
     End Sub
 
+    ''' <summary>"Bestellungen abholen" since 2026-12-01 in the order window, with the first active
+    ''' interface, its first channel and the status Offen: the boxes shown and the grid's rows.</summary>
+    Private Shared Function Abholen(ByRef zeilen As Integer) As List(Of String)
+        Using f As New welvoLia.frmMarkplatzOrders()
+            f.Show()
+            CType(Element(f, "cmbMarktInterface"), ComboBox).SelectedIndex = 1
+            CType(Element(f, "cmbMarktKanalName"), ComboBox).SelectedIndex = 0
+            CType(Element(f, "cmbStatus"), ComboBox).SelectedIndex = 0
+            CType(Element(f, "dtpSinceDate"), DateTimePicker).Value = New Date(2026, 12, 1)
+            Dim boxen = MitAntwort(Sub() Klicken(f, "btnDropshippingOrderSend_Click"), "Yes", "Ja", "OK")
+            zeilen = CType(Element(f, "adgvMarketplaceOrders"), DataGridView).Rows.Count
+            Return boxen
+        End Using
+    End Function
+
     <Theory>
     <InlineData("1.5.48.0", "SELECT COUNT(*) FROM dbo.tBestellung WHERE cInetBestellNr = 'TRU-TRU-1001-A'")>
     <InlineData("1.6.0.0", "SELECT COUNT(*) FROM Verkauf.tAuftrag WHERE cExterneAuftragsnummer = 'TRU-TRU-1001-A'")>
@@ -28,15 +43,9 @@ Public Class Marktplatz
             Assert.Equal({"Bestellungen erfolgreich angelegt."}, meldungen)
             Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, zaehlen))
             ' The second import, from the window: nothing new, and the grid lists the order.
-            Using f As New welvoLia.frmMarkplatzOrders()
-                f.Show()
-                CType(Element(f, "cmbMarktInterface"), ComboBox).SelectedIndex = 1
-                CType(Element(f, "cmbMarktKanalName"), ComboBox).SelectedIndex = 0
-                CType(Element(f, "cmbStatus"), ComboBox).SelectedIndex = 0
-                CType(Element(f, "dtpSinceDate"), DateTimePicker).Value = New Date(2026, 12, 1)
-                MitAntwort(Sub() Klicken(f, "btnDropshippingOrderSend_Click"), "Yes", "Ja", "OK")
-                Assert.Equal(1, CType(Element(f, "adgvMarketplaceOrders"), DataGridView).Rows.Count)
-            End Using
+            Dim zeilen As Integer
+            Abholen(zeilen)
+            Assert.Equal(1, zeilen)
             Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, zaehlen))
             Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM dbo.SYLADOR_tBestellung WHERE cMarktplatzBestellung LIKE '%TRU-1001-A'"))
             Assert.NotEqual("", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT dLastImport FROM dbo.SYLADOR_tAbgleichConfig WHERE cSchnittstelleName = 'Truffaut'"))
@@ -57,17 +66,9 @@ Public Class Marktplatz
             pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.SYLADOR_tAbgleichConfig (cSchnittstelle, cSchnittstelleName) VALUES ('TalraVan', 'TalraVan Kanal')")
             pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikel (kArtikel, cArtNr, kSteuerklasse, fEKNetto) VALUES (1, 'A-1', 1, 5), (2, 'B-7', 2, 2)")
             pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikelBeschreibung (kArtikel, kSprache, kPlattform, cName) VALUES (1, 1, 1, 'Artikel A-1')")
-            Using f As New welvoLia.frmMarkplatzOrders()
-                f.Show()
-                CType(Element(f, "cmbMarktInterface"), ComboBox).SelectedIndex = 1
-                CType(Element(f, "cmbMarktKanalName"), ComboBox).SelectedIndex = 0
-                CType(Element(f, "cmbStatus"), ComboBox).SelectedIndex = 0
-                CType(Element(f, "dtpSinceDate"), DateTimePicker).Value = New Date(2026, 12, 1)
-                Dim boxen = MitAntwort(Sub() Klicken(f, "btnDropshippingOrderSend_Click"), "Yes", "Ja", "OK")
-                Assert.Equal("Bestellungen erfolgreich angelegt.", boxen.Last())
-                Dim grid = CType(Element(f, "adgvMarketplaceOrders"), DataGridView)
-                Assert.Equal(1, grid.Rows.Count)
-            End Using
+            Dim zeilen As Integer
+            Assert.Equal("Bestellungen erfolgreich angelegt.", Abholen(zeilen).Last())
+            Assert.Equal(1, zeilen)
             Dim kAuftrag As String = pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT kAuftrag FROM Verkauf.tAuftrag WHERE cExterneAuftragsnummer = 'TV-TV-1001'")
             Assert.NotEqual("", kAuftrag)
             Assert.Equal("Mustermann", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT cName FROM dbo.tkunde WHERE kKunde = (SELECT kKunde FROM Verkauf.tAuftrag WHERE kAuftrag = " & kAuftrag & ")"))
