@@ -5,10 +5,9 @@ Public Class DeletePlattform
     ''' <summary>
     ''' Deletes a JTL shop with its languages, customer groups and articles, and the sylador rows
     ''' that belong to it: the platform rows of the settings dialog (talravan, Cdiscount,
-    ''' TDEU-Halle: var1 = kShop), the marketplace channel rows (MARKT: var3 = kShop), their sync
-    ''' settings (a platform's have no cSchnittstelleName; a channel of the TalraVan interface is
-    ''' not the talravan platform), articles and orders. Other rows (duo-spiel, intrastat, DROP,
-    ''' whose var3 is a supplier) stay.
+    ''' TDEU-Halle: var1 = kShop) and their sync settings (those without cSchnittstelleName), the
+    ''' marketplace channel rows (MARKT: var3 = kShop) and theirs, its articles and orders. Other
+    ''' rows (duo-spiel, intrastat, DROP, whose var3 is a supplier) stay.
     ''' </summary>
     Public Shared Sub ShopDelete(ByVal dbString As String, ByVal kShop As String)
         Dim sql As String() = {
