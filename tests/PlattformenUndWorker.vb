@@ -12,6 +12,18 @@ Public Class PlattformenUndWorker
         Application.DoEvents()
     End Sub
 
+    ''' <summary>Clicks Start and waits up to the given seconds until the pass has ended (the timer
+    ''' runs again); returns the log box.</summary>
+    Private Shared Function EinDurchlauf(ByVal f As welvoLia.frmAutomatikWorker, ByVal sekunden As Integer) As Object
+        Klicken(f, "cmdStart_Click")
+        Dim ende = Date.Now.AddSeconds(sekunden)
+        While Date.Now < ende AndAlso Not CType(Element(f, "WorkerTimer"), Timer).Enabled
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return Element(f, "txtWorker")
+    End Function
+
     <Fact>
     Public Sub Plattformen_oeffnenIhreAnsichtenUndDenWorker()
         Using db As New Datenbank()
@@ -38,13 +50,7 @@ Public Class PlattformenUndWorker
             Dropshipping.Lieferantenbestellung(db.Verbindung)
             Using f As New welvoLia.frmAutomatikWorker()
                 f.Show()
-                Klicken(f, "cmdStart_Click")
-                Dim log = Element(f, "txtWorker")
-                Dim ende = Date.Now.AddSeconds(60)
-                While Date.Now < ende AndAlso Not CType(Element(f, "WorkerTimer"), Timer).Enabled
-                    Application.DoEvents()
-                    Threading.Thread.Sleep(20)
-                End While
+                Dim log = EinDurchlauf(f, 60)
                 Assert.Contains("SUCCESS: Order 21 was send", log.Text)
                 Assert.Contains("SUCCESS: Tracking 21 received", log.Text)
                 Klicken(f, "cmdStop_Click")
@@ -68,13 +74,7 @@ Public Class PlattformenUndWorker
             pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikelShop (kArtikel, kShop, cInet, nAktion) VALUES (1, 3, 'Y', 1)")
             Using f As New welvoLia.frmAutomatikWorker()
                 f.Show()
-                Klicken(f, "cmdStart_Click")
-                Dim log = Element(f, "txtWorker")
-                Dim ende = Date.Now.AddSeconds(90)
-                While Date.Now < ende AndAlso Not CType(Element(f, "WorkerTimer"), Timer).Enabled
-                    Application.DoEvents()
-                    Threading.Thread.Sleep(20)
-                End While
+                Dim log = EinDurchlauf(f, 90)
                 Assert.Contains("Artikel mit IntId: A-1 wird hochgeladen", log.Text)
                 Klicken(f, "cmdStop_Click")
                 Assert.Contains("Worker beendet.", log.Text)
