@@ -60,6 +60,9 @@ Public Class DuoSpiel
                 Assert.StartsWith("duo-spiel: Inaktiv", Element(f, "lblStatus").Text)
             End Using
             Assert.False(IO.File.Exists(ExportDatei()))
+
+            pelmeRa.Basis.dbUpdate(db.Verbindung, "DELETE FROM dbo.SYLADOR_schnittstellen WHERE name = 'duo-spiel'")
+            Assert.Contains("Upload kann nicht gestartet werden, bitte FTP-Daten kontrollieren", MitAntwort(Sub() Call New sylador.duoexport().export(), "OK"))
         End Using
     End Sub
 
@@ -71,6 +74,9 @@ Public Class DuoSpiel
             Dim intern As New sylador.Internal()
             Assert.Equal(CStr(intern.kBESTELLUNGread("AU-7")), pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, "SELECT kBestellung FROM dbo.tBestellung WHERE cBestellNr = 'AU-7'"))
             Assert.Equal("Meine Firma", CStr(intern.SQLAbfrage1("cName", "dbo.tFirma", "kFirma", "1")))
+            Dim schluessel As Object = Nothing
+            Assert.Empty(MitAntwort(Sub() schluessel = intern.SQLAbfrage1("kFirma", "dbo.tFirma", "cName", "Meine Firma"), "OK"))
+            Assert.Equal("1", CStr(schluessel))
         End Using
     End Sub
 

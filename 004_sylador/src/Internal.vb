@@ -45,10 +45,11 @@ Public Class Internal
         Dim result As String
         Dim k As String
         'Auslesen, Event Datensatz 
-        k = "SELECT " & was & " FROM " & tabelle & " WHERE " & where1 & " = " & where2 & ""
+        k = "SELECT " & was & " FROM " & tabelle & " WHERE " & where1 & " = @where2"
 
         Using cn1 As New SqlConnection(cn)
             Dim cmd1 As New SqlCommand(k, cn1)
+            cmd1.Parameters.AddWithValue("@where2", If(where2, ""))
             Try
                 cn1.Open()
                 Dim af As SqlDataReader

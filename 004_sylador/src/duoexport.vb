@@ -410,8 +410,13 @@ Public Class duoexport
         Dim client As New System.Net.WebClient()
         client.Credentials = New System.Net.NetworkCredential(duospieluser, duospielpass)
         ' The upload is asynchronous. export returns before it finishes, and no completion or
-        ' error is handled here.
-        client.UploadFileAsync(New Uri(duospielftp), dir & "\duospielexport.txt")
+        ' error of the transfer is handled here; an unset or bad address is shown.
+        Try
+            client.UploadFileAsync(New Uri(duospielftp), dir & "\duospielexport.txt")
+        Catch ex As Exception
+            MsgBox("Upload kann nicht gestartet werden, bitte FTP-Daten kontrollieren")
+            Console.WriteLine(ex.Message)
+        End Try
     End Sub
 
 End Class
