@@ -528,6 +528,7 @@ Public Class frmPlattformen
             lvPlattformen.Enabled = False
             cmdSpeichern.Enabled = False
             lblSpeicherHilfe.Visible = True
+            chkLagerbestandImport.Visible = True
 
             Dim TDEU As String = ""
 
