@@ -14,6 +14,11 @@ Public Class PelmeRaJobs
         Return pelmeRa.Basis.dbAbfrageEinfach(cs, sql)
     End Function
 
+    ''' <summary>The same login on a port where no server listens.</summary>
+    Private Function OhneServer() As String
+        Return cs.Replace("127.0.0.1," & db.Server.Port & ";", "127.0.0.1,1;")
+    End Function
+
     <Fact>
     Public Sub P1_spBestellungAnlegen_legtBestellungAnUndGibtDenSchluessel()
         Dim k As Integer = CInt(JTL("spBestellungAnlegen", cs, "kKunde", 7, "cBestellNr", "B-1", "cInetBestellnr", "EXT-1", "kShop", 3, "fVersandBruttoPreis", 4.95D))
@@ -27,6 +32,28 @@ Public Class PelmeRaJobs
     End Sub
 
     <Fact>
+    Public Sub P1_BestellungAnlegen_uebernimmtRueckhaltegrundUndDaten()
+        For Each name In {"spBestellungAnlegenAb11", "spBestellungAnlegenAb12", "spBestellungAnlegenAb13", "spBestellungAnlegenAb15"}
+            Dim k As Integer = CInt(JTL(name, cs, "kRueckhalteGrund", 4, "dBezahlt", "2026-12-01"))
+            Assert.Equal("4", Wert("SELECT kRueckhalteGrund FROM dbo.tBestellung WHERE kBestellung = " & k))
+            Assert.Equal(#12/1/2026#, CDate(Wert("SELECT dBezahlt FROM dbo.tBestellung WHERE kBestellung = " & k)))
+        Next
+        Dim kAlt As Integer = CInt(JTL("spBestellungAnlegen", cs, "dVersandt", "2026-12-02"))
+        Assert.Equal(#12/2/2026#, CDate(Wert("SELECT dVersandt FROM dbo.tBestellung WHERE kBestellung = " & kAlt)))
+    End Sub
+
+    <Fact>
+    Public Sub P1_P2_gebenDieVerbindungAuchNachEinemFehlerZurueck()
+        Dim eine As String = cs.Replace("Pooling=false", "Max Pool Size=1").Replace("Connect Timeout=10", "Connect Timeout=3")
+        For Each name In {"spBestellungAnlegen", "spBestellungAnlegenAb12", "spBestellungAnlegenAb13", "spBestellungAnlegenAb15"}
+            Assert.ThrowsAny(Of Exception)(Function() JTL(name, eine, "nZahlungsziel", 300))
+            Assert.True(CInt(JTL(name, eine, "kKunde", 3)) > 0)
+        Next
+        Assert.ThrowsAny(Of Exception)(Function() JTL("spBestellposAnlegen", eine, "nType", 300))
+        Assert.True(CInt(JTL("spBestellposAnlegen", eine, "kBestellung", 3)) > 0)
+    End Sub
+
+    <Fact>
     Public Sub P1_AuftragAb18_mitAdresseUndPositionenErgibtEckdaten()
         Dim kAuftrag As Integer = CInt(JTL("BestellungAnlegenAb18", cs, "kKunde", 5, "cAuftragsNr", "AU-1", "cExterneAuftragsnummer", "TV-9", "cWaehrung", "EUR", "fFaktor", 1D))
         Assert.Equal("TV-9", Wert("SELECT cExterneAuftragsnummer FROM Verkauf.tAuftrag WHERE kAuftrag = " & kAuftrag))
@@ -37,6 +64,23 @@ Public Class PelmeRaJobs
         pelmeRa.JTL.spAuftragEckdatenBerechnen(cs, kAuftrag)
         Assert.Equal(25D, CDec(Wert("SELECT fWertNetto FROM Verkauf.tAuftragEckdaten WHERE kAuftrag = " & kAuftrag)))
         Assert.Equal(29.75D, CDec(Wert("SELECT fWertBrutto FROM Verkauf.tAuftragEckdaten WHERE kAuftrag = " & kAuftrag)))
+    End Sub
+
+    <Fact>
+    Public Sub P1_P2_AuftragAb18UndPositionMitKommaAlsDezimaltrenner()
+        Dim kultur = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim kAuftrag As Integer = CInt(JTL("BestellungAnlegenAb18", cs, "kKunde", 9, "fFaktor", 1.5D))
+            Assert.Equal(1.5D, CDec(Wert("SELECT fFaktor FROM Verkauf.tAuftrag WHERE kAuftrag = " & kAuftrag)))
+            JTL("BestellpositionAnlegen", cs, "kAuftrag", kAuftrag, "fAnzahl", 1D)
+            Dim kAP As String = Wert("SELECT kAuftragPosition FROM Verkauf.tAuftragPosition WHERE kAuftrag = " & kAuftrag)
+            JTL("BestellpositionAendern", cs, "kAuftragPosition", CInt(kAP), "fAnzahl", 2.5D, "fVkNetto", 9.99D)
+            Assert.Equal(2.5D, CDec(Wert("SELECT fAnzahl FROM Verkauf.tAuftragPosition WHERE kAuftragPosition = " & kAP)))
+            Assert.Equal(9.99D, CDec(Wert("SELECT fVkNetto FROM Verkauf.tAuftragPosition WHERE kAuftragPosition = " & kAP)))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = kultur
+        End Try
     End Sub
 
     <Fact>
@@ -66,7 +110,8 @@ Public Class PelmeRaJobs
         Dim kalt As Integer = CInt(JTL("spkundeInsert", cs, "cKundenNr", "K-ALT", "cFirma", "Dritte GmbH"))
         Assert.Equal({"K-15", "K-C", "K-ALT"}, {k15, kc, kalt}.Select(Function(k) Wert("SELECT cKundenNr FROM dbo.tkunde WHERE kKunde = " & k)).ToArray())
         Assert.Equal("1", Wert("SELECT nDrittland FROM dbo.tkunde WHERE kKunde = " & kc))
-        JTL("spKundeUpdate", cs, "kKunde", k16, "kFirma", 1, "cKundenNr", "K-16B", "cSperre", "Y")
+        Assert.Equal(k16, CInt(JTL("spKundeUpdate", cs, "kKunde", k16, "kFirma", 1, "cKundenNr", "K-16B", "cSperre", "Y")))
+        Assert.Equal(0, CInt(JTL("spKundeUpdate", OhneServer(), "kKunde", k16)))
         Assert.Equal("1", Wert("SELECT kFirma FROM dbo.tkunde WHERE kKunde = " & k16))
         Assert.Equal("K-16B", Wert("SELECT cKundenNr FROM dbo.tkunde WHERE kKunde = " & k16))
         Assert.NotEqual("Y", Wert("SELECT cSperre FROM dbo.tkunde WHERE kKunde = " & k16))
@@ -78,6 +123,7 @@ Public Class PelmeRaJobs
     Public Sub P4_spZahlungErstellen_buchtDenBetragMitCent()
         JTL("spZahlungErstellen", cs, "cName", "Vorkasse", "fBetrag", 12.34D, "kBestellung", 77, "kZahlungsart", 1, "nZahlungstyp", 1)
         Assert.Equal(12.34D, CDec(Wert("SELECT fBetrag FROM dbo.tZahlung WHERE kBestellung = 77")))
+        Assert.ThrowsAny(Of Exception)(Function() JTL("spZahlungErstellen", OhneServer(), "cName", "Vorkasse", "kBestellung", 78))
     End Sub
 
     <Fact>

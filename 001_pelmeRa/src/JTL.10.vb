@@ -398,10 +398,13 @@ Partial Public Class JTL
 
         'Query ausführen
         MyCon.Open()
-        ' The procedure's result is not read, so the caller cannot tell whether a row with that
-        ' kLieferantenBestellung existed.
-        MyCmd.ExecuteNonQuery()
-        MyCon.Close()
+        Try
+            ' The procedure's result is not read, so the caller cannot tell whether a row with that
+            ' kLieferantenBestellung existed.
+            MyCmd.ExecuteNonQuery()
+        Finally
+            MyCon.Close()
+        End Try
 
     End Function
 

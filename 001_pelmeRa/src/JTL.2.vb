@@ -191,11 +191,11 @@ Partial Public Class JTL
         Kommando.Parameters("@fRabatt").Value = fRabatt
         Kommando.Parameters("@kInetBestellung").Value = kInetBestellung
         Kommando.Parameters("@cVersandInfo").Value = cVersandInfo
-        Kommando.Parameters("@dVersandt").Value = DBNull.Value
+        Kommando.Parameters("@dVersandt").Value = If(dVersandt = "", DBNull.Value, CObj(dVersandt))
         Kommando.Parameters("@cIdentCode").Value = cIdentCode
         Kommando.Parameters("@cBeschreibung").Value = cBeschreibung
         Kommando.Parameters("@cInet").Value = cInet
-        Kommando.Parameters("@dLieferdatum").Value = DBNull.Value
+        Kommando.Parameters("@dLieferdatum").Value = If(dLieferdatum = "", DBNull.Value, CObj(dLieferdatum))
         Kommando.Parameters("@kBestellHinweis").Value = kBestellHinweis
         Kommando.Parameters("@cErloeskonto").Value = cErloeskonto
         Kommando.Parameters("@cWaehrung").Value = cWaehrung
@@ -206,8 +206,8 @@ Partial Public Class JTL
         Kommando.Parameters("@nPlatform").Value = nPlatform
         Kommando.Parameters("@kSprache").Value = kSprache
         Kommando.Parameters("@fGutschein").Value = fGutschein
-        Kommando.Parameters("@dGedruckt").Value = DBNull.Value
-        Kommando.Parameters("@dMailVersandt").Value = DBNull.Value
+        Kommando.Parameters("@dGedruckt").Value = If(dGedruckt = "", DBNull.Value, CObj(dGedruckt))
+        Kommando.Parameters("@dMailVersandt").Value = If(dMailVersandt = "", DBNull.Value, CObj(dMailVersandt))
         Kommando.Parameters("@cInetBestellnr").Value = cInetBestellnr
         Kommando.Parameters("@kZahlungsArt").Value = kZahlungsArt
         Kommando.Parameters("@kLieferAdresse").Value = kLieferAdresse
@@ -215,8 +215,8 @@ Partial Public Class JTL
         Kommando.Parameters("@nIGL").Value = nIGL
         Kommando.Parameters("@nUStFrei").Value = nUSTFrei
         Kommando.Parameters("@cStatus").Value = cStatus
-        Kommando.Parameters("@dVersandMail").Value = DBNull.Value
-        Kommando.Parameters("@dZahlungsMail").Value = DBNull.Value
+        Kommando.Parameters("@dVersandMail").Value = If(dVersandMail = "", DBNull.Value, CObj(dVersandMail))
+        Kommando.Parameters("@dZahlungsMail").Value = If(dZahlungsMail = "", DBNull.Value, CObj(dZahlungsMail))
         Kommando.Parameters("@cUserName").Value = cUserName
         Kommando.Parameters("@cVerwendungszweck").Value = cVerwendungszweck
         Kommando.Parameters("@fSkonto").Value = fSkonto
@@ -227,7 +227,7 @@ Partial Public Class JTL
         Kommando.Parameters("@nHatUpload").Value = nHatUpload
         Kommando.Parameters("@fZusatzGewicht").Value = fZusatzGewicht
         Kommando.Parameters("@nKomplettAusgeliefert").Value = nKomplettAusgeliefert
-        Kommando.Parameters("@dBezahlt").Value = DBNull.Value
+        Kommando.Parameters("@dBezahlt").Value = If(dBezahlt = "", DBNull.Value, CObj(dBezahlt))
         Kommando.Parameters("@kSplitBestellung").Value = kSplitBestellung
         Kommando.Parameters("@cPUIZahlungsdaten").Value = cPUIZahlungsdaten
         Kommando.Parameters("@nPrio").Value = nPrio
@@ -236,7 +236,7 @@ Partial Public Class JTL
         Kommando.Parameters("@cVersandlandISO").Value = DBNull.Value
         Kommando.Parameters("@cUstId").Value = DBNull.Value
         Kommando.Parameters("@nPremium").Value = 0
-        Kommando.Parameters("@kRueckhalteGrund").Value = 0
+        Kommando.Parameters("@kRueckhalteGrund").Value = kRueckhalteGrund
 
         ' Without the Output direction, the key written by the procedure would not be copied
         ' back, and the value read after execution would not hold the new order's key. This

@@ -125,14 +125,12 @@ Partial Public Class JTL
         cmd.Parameters("@fRabatt").Value = fRabatt
         cmd.Parameters("@kInetBestellung").Value = kInetBestellung
         cmd.Parameters("@cVersandInfo").Value = cVersandInfo
-        ' The shipping date is always sent as SQL NULL, whatever the caller passes in dVersandt.
-        cmd.Parameters("@dVersandt").Value = DBNull.Value
+        ' An empty or Nothing date string is sent as SQL NULL, here and for the dates below.
+        cmd.Parameters("@dVersandt").Value = If(dVersandt = "", DBNull.Value, CObj(dVersandt))
         cmd.Parameters("@cIdentCode").Value = cIdentCode
         cmd.Parameters("@cBeschreibung").Value = cBeschreibung
         cmd.Parameters("@cInet").Value = cInet
-        ' The delivery date is always sent as SQL NULL, whatever the caller passes in
-        ' dLieferdatum.
-        cmd.Parameters("@dLieferdatum").Value = DBNull.Value
+        cmd.Parameters("@dLieferdatum").Value = If(dLieferdatum = "", DBNull.Value, CObj(dLieferdatum))
         cmd.Parameters("@kBestellHinweis").Value = kBestellHinweis
         cmd.Parameters("@cErloeskonto").Value = cErloeskonto
         cmd.Parameters("@cWaehrung").Value = cWaehrung
@@ -143,9 +141,8 @@ Partial Public Class JTL
         cmd.Parameters("@nPlatform").Value = nPlatform
         cmd.Parameters("@kSprache").Value = kSprache
         cmd.Parameters("@fGutschein").Value = fGutschein
-        ' The printed and mail-sent dates are always sent as SQL NULL.
-        cmd.Parameters("@dGedruckt").Value = DBNull.Value
-        cmd.Parameters("@dMailVersandt").Value = DBNull.Value
+        cmd.Parameters("@dGedruckt").Value = If(dGedruckt = "", DBNull.Value, CObj(dGedruckt))
+        cmd.Parameters("@dMailVersandt").Value = If(dMailVersandt = "", DBNull.Value, CObj(dMailVersandt))
         cmd.Parameters("@cInetBestellnr").Value = cInetBestellnr
         cmd.Parameters("@kZahlungsArt").Value = kZahlungsArt
         cmd.Parameters("@kLieferAdresse").Value = kLieferAdresse
@@ -153,9 +150,8 @@ Partial Public Class JTL
         cmd.Parameters("@nIGL").Value = nIGL
         cmd.Parameters("@nUStFrei").Value = nUSTFrei
         cmd.Parameters("@cStatus").Value = cStatus
-        ' The shipping-mail and payment-mail dates are always sent as SQL NULL.
-        cmd.Parameters("@dVersandMail").Value = DBNull.Value
-        cmd.Parameters("@dZahlungsMail").Value = DBNull.Value
+        cmd.Parameters("@dVersandMail").Value = If(dVersandMail = "", DBNull.Value, CObj(dVersandMail))
+        cmd.Parameters("@dZahlungsMail").Value = If(dZahlungsMail = "", DBNull.Value, CObj(dZahlungsMail))
         cmd.Parameters("@cUserName").Value = cUserName
         cmd.Parameters("@cVerwendungszweck").Value = cVerwendungszweck
         cmd.Parameters("@fSkonto").Value = fSkonto
@@ -166,15 +162,14 @@ Partial Public Class JTL
         cmd.Parameters("@nHatUpload").Value = nHatUpload
         cmd.Parameters("@fZusatzGewicht").Value = fZusatzGewicht
         cmd.Parameters("@nKomplettAusgeliefert").Value = nKomplettAusgeliefert
-        ' The paid date is always sent as SQL NULL, whatever the caller passes in dBezahlt.
-        cmd.Parameters("@dBezahlt").Value = DBNull.Value
+        cmd.Parameters("@dBezahlt").Value = If(dBezahlt = "", DBNull.Value, CObj(dBezahlt))
         cmd.Parameters("@kSplitBestellung").Value = kSplitBestellung
         cmd.Parameters("@cPUIZahlungsdaten").Value = cPUIZahlungsdaten
         cmd.Parameters("@nPrio").Value = nPrio
         cmd.Parameters("@cVersandlandISO").Value = DBNull.Value
         cmd.Parameters("@cUstId").Value = DBNull.Value
         cmd.Parameters("@nPremium").Value = 0
-        cmd.Parameters("@kRueckhalteGrund").Value = 0
+        cmd.Parameters("@kRueckhalteGrund").Value = kRueckhalteGrund
         cmd.Parameters("@cJfoid").Value = DBNull.Value
         cmd.Parameters("@kFulfillmentLieferant").Value = kFulfillmentLieferant
         cmd.Parameters("@cKundenauftragsnummer").Value = cKundenauftragsnummer
@@ -252,14 +247,18 @@ Partial Public Class JTL
         ' Opening here throws if the server cannot be reached or the login is refused. No command
         ' has run at that point, so no order exists yet.
         cn.Open()
-        ' The affected-row count is discarded. The new key comes only through the output
-        ' parameter, and any error raised by the procedure surfaces as a SqlException, so no key
-        ' is returned.
-        cmd.ExecuteNonQuery()
+        Try
+            ' The affected-row count is discarded. The new key comes only through the output
+            ' parameter, and any error raised by the procedure surfaces as a SqlException, so no key
+            ' is returned.
+            cmd.ExecuteNonQuery()
 
-        ' Output values are only filled in once ExecuteNonQuery has finished, so this read must
-        ' stay after the call.
-        Return cmd.Parameters("@kBestellung").Value
+            ' Output values are only filled in once ExecuteNonQuery has finished, so this read must
+            ' stay after the call.
+            Return cmd.Parameters("@kBestellung").Value
+        Finally
+            cn.Close()
+        End Try
     End Function
 
 

@@ -193,11 +193,11 @@ Partial Public Class JTL
         objCommand.Parameters("@fRabatt").Value = fRabatt
         objCommand.Parameters("@kInetBestellung").Value = kInetBestellung
         objCommand.Parameters("@cVersandInfo").Value = cVersandInfo
-        objCommand.Parameters("@dVersandt").Value = DBNull.Value
+        objCommand.Parameters("@dVersandt").Value = If(dVersandt = "", DBNull.Value, CObj(dVersandt))
         objCommand.Parameters("@cIdentCode").Value = cIdentCode
         objCommand.Parameters("@cBeschreibung").Value = cBeschreibung
         objCommand.Parameters("@cInet").Value = cInet
-        objCommand.Parameters("@dLieferdatum").Value = DBNull.Value
+        objCommand.Parameters("@dLieferdatum").Value = If(dLieferdatum = "", DBNull.Value, CObj(dLieferdatum))
         objCommand.Parameters("@kBestellHinweis").Value = kBestellHinweis
         objCommand.Parameters("@cErloeskonto").Value = cErloeskonto
         objCommand.Parameters("@cWaehrung").Value = cWaehrung
@@ -208,8 +208,8 @@ Partial Public Class JTL
         objCommand.Parameters("@nPlatform").Value = nPlatform
         objCommand.Parameters("@kSprache").Value = kSprache
         objCommand.Parameters("@fGutschein").Value = fGutschein
-        objCommand.Parameters("@dGedruckt").Value = DBNull.Value
-        objCommand.Parameters("@dMailVersandt").Value = DBNull.Value
+        objCommand.Parameters("@dGedruckt").Value = If(dGedruckt = "", DBNull.Value, CObj(dGedruckt))
+        objCommand.Parameters("@dMailVersandt").Value = If(dMailVersandt = "", DBNull.Value, CObj(dMailVersandt))
         objCommand.Parameters("@cInetBestellnr").Value = cInetBestellnr
         objCommand.Parameters("@kZahlungsArt").Value = kZahlungsArt
         objCommand.Parameters("@kLieferAdresse").Value = kLieferAdresse
@@ -217,8 +217,8 @@ Partial Public Class JTL
         objCommand.Parameters("@nIGL").Value = nIGL
         objCommand.Parameters("@nUStFrei").Value = nUSTFrei
         objCommand.Parameters("@cStatus").Value = cStatus
-        objCommand.Parameters("@dVersandMail").Value = DBNull.Value
-        objCommand.Parameters("@dZahlungsMail").Value = DBNull.Value
+        objCommand.Parameters("@dVersandMail").Value = If(dVersandMail = "", DBNull.Value, CObj(dVersandMail))
+        objCommand.Parameters("@dZahlungsMail").Value = If(dZahlungsMail = "", DBNull.Value, CObj(dZahlungsMail))
         objCommand.Parameters("@cUserName").Value = cUserName
         objCommand.Parameters("@cVerwendungszweck").Value = cVerwendungszweck
         objCommand.Parameters("@fSkonto").Value = fSkonto
@@ -229,7 +229,7 @@ Partial Public Class JTL
         objCommand.Parameters("@nHatUpload").Value = nHatUpload
         objCommand.Parameters("@fZusatzGewicht").Value = fZusatzGewicht
         objCommand.Parameters("@nKomplettAusgeliefert").Value = nKomplettAusgeliefert
-        objCommand.Parameters("@dBezahlt").Value = DBNull.Value
+        objCommand.Parameters("@dBezahlt").Value = If(dBezahlt = "", DBNull.Value, CObj(dBezahlt))
         objCommand.Parameters("@kSplitBestellung").Value = kSplitBestellung
         objCommand.Parameters("@cPUIZahlungsdaten").Value = cPUIZahlungsdaten
         objCommand.Parameters("@nPrio").Value = nPrio
@@ -238,7 +238,7 @@ Partial Public Class JTL
         ' @nPremium has no matching argument, so every order created through this method gets 0
         ' here.
         objCommand.Parameters("@nPremium").Value = 0
-        objCommand.Parameters("@kRueckhalteGrund").Value = 0
+        objCommand.Parameters("@kRueckhalteGrund").Value = kRueckhalteGrund
         objCommand.Parameters("@cJfoid").Value = DBNull.Value
         objCommand.Parameters("@kFulfillmentLieferant").Value = kFulfillmentLieferant
         objCommand.Parameters("@cKundenauftragsnummer").Value = cKundenauftragsnummer
@@ -329,10 +329,13 @@ Partial Public Class JTL
         ' The connection is opened only right before execution, keeping it open for the single
         ' round trip.
         objConnection.Open()
-        objCommand.ExecuteNonQuery()
-        ' Closing the connection does not clear the output parameter, so @kBestellung can still be
-        ' read afterwards.
-        objConnection.Close()
+        Try
+            objCommand.ExecuteNonQuery()
+        Finally
+            ' Closing the connection does not clear the output parameter, so @kBestellung can still be
+            ' read afterwards.
+            objConnection.Close()
+        End Try
 
         ' The key is read only after ExecuteNonQuery has returned, because output parameters are
         ' filled in when the call completes. If the procedure never assigns @kBestellung, this

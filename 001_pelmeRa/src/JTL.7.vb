@@ -39,18 +39,18 @@ Partial Public Class JTL
                     "cAmazonServiceLevel, dExternesErstelldatum, kFarbe, fFinanzierungskosten, kAuftragQuelle, nAuftragQuelleAktion, " +
                     "kArtikelKarton, cKundenNr, kKundengruppe, dErstelltWawi, dAuslieferungAb, cKundeUstId, nPending, kBenutzerErstellt) " +
                     "VALUES (" & kBenutzer & ", " & kKunde & ", @cAuftragsNr, " & nType & ", GETDATE(), " &
-                    kShopauftrag & ", " & nBeschreibung & ", @cInet, @cWaehrung, " & fFaktor & ", " & kShop & ", " & kFirmaHistory &
+                    kShopauftrag & ", " & nBeschreibung & ", @cInet, @cWaehrung, " & Replace(fFaktor, ",", ".") & ", " & kShop & ", " & kFirmaHistory &
                     ", " & kPlattform & ", " & kSprache & ", @cExterneAuftragsnummer, " & nSteuereinstellung & ", @cEbayUsername" &
-                    ", @cShopZahlungsmodul, " & nHatUpload & ", " & fZusatzGewicht & ", @cVersandlandISO, @cVersandlandBundeslandKuerzel" &
-                    ", @cVersandlandWaehrung, " & fVersandlandWaehrungFaktor & ", " & kVersandArt & ", " & nZahlungszielTage & ", " &
+                    ", @cShopZahlungsmodul, " & nHatUpload & ", " & Replace(fZusatzGewicht, ",", ".") & ", @cVersandlandISO, @cVersandlandBundeslandKuerzel" &
+                    ", @cVersandlandWaehrung, " & Replace(fVersandlandWaehrungFaktor, ",", ".") & ", " & kVersandArt & ", " & nZahlungszielTage & ", " &
                     If(dVoraussichtlichesLieferdatum <> String.Empty, "'" & Convert.ToDateTime(dVoraussichtlichesLieferdatum) & "'", "NULL") & ", " &
-                    If(dAuslieferdatum <> String.Empty, "'" & Convert.ToDateTime(dAuslieferdatum) & "'", "NULL") & ", " & fSkonto & ", " & nSkontoTage & ", " &
+                    If(dAuslieferdatum <> String.Empty, "'" & Convert.ToDateTime(dAuslieferdatum) & "'", "NULL") & ", " & Replace(fSkonto, ",", ".") & ", " & nSkontoTage & ", " &
                     kVorgangsstatus & ", " & nStorno & ", " & nKomplettAusgeliefert & ", " & nLieferPrioritaet & ", " & nPremiumVersand & ", " &
                     kRueckhaltegrund & ", " & kZahlungsart & ", " & kWarenlager & ", " & nIstExterneRechnung & ", " & nIstReadOnly & ", " &
                     nMaxLiefertage & ", @cOutboundId, " & kFulfillmentLieferant & ", @cUstId, " & nArchiv & ", " & nReserviert &
                     ", " & nDebitorennr & ", " & nAuftragStatus & ", @cKundenAuftragsnummer, @cAmazonServiceLevel, " &
                     If(dExternesErstelldatum <> String.Empty, "'" & Convert.ToDateTime(dExternesErstelldatum) & "'", "NULL") & ", " & kFarbe & ", " &
-                    fFinanzierungskosten & ", " & kAuftragQuelle & ", " & nAuftragQuelleAktion & ", " & kArtikelKarton &
+                    Replace(fFinanzierungskosten, ",", ".") & ", " & kAuftragQuelle & ", " & nAuftragQuelleAktion & ", " & kArtikelKarton &
                     ", @cKundenNr, " & kKundengruppe & ", " & If(dErstelltWawi <> String.Empty, "'" & Convert.ToDateTime(dErstelltWawi) & "'", "NULL") & ", " &
                     If(dAuslieferungAb <> String.Empty, "'" & Convert.ToDateTime(dAuslieferungAb) & "'", "NULL") & ", @cKundeUstId, " & nPending & ", " & kBenutzer & ");" &
                     "SELECT SCOPE_IDENTITY();"
@@ -191,11 +191,11 @@ Partial Public Class JTL
             ' As on insert, a zero in kKonfigVater, kKonfigItem or kAuftragStueckliste is stored
             ' as NULL. An update therefore clears an existing reference when 0 is passed.
             Dim sQuery As String = "UPDATE Verkauf.tAuftragPosition SET " &
-                "kArtikel = '" & kArtikel & "', cArtNr = @cArtNr, cName = @cName, cHinweis = @cHinweis, fAnzahl = '" & CStr(fAnzahl) & "', " &
-                "fEkNetto = '" & CStr(fEkNetto) & "', fVkNetto = '" & CStr(fVkNetto) & "', fRabatt = '" & CStr(fRabatt) & "', fMwSt = '" & CStr(fMwSt) & "', nSort = '" & CStr(nSort) & "', " &
+                "kArtikel = '" & kArtikel & "', cArtNr = @cArtNr, cName = @cName, cHinweis = @cHinweis, fAnzahl = '" & Replace(fAnzahl, ",", ".") & "', " &
+                "fEkNetto = '" & Replace(fEkNetto, ",", ".") & "', fVkNetto = '" & Replace(fVkNetto, ",", ".") & "', fRabatt = '" & Replace(fRabatt, ",", ".") & "', fMwSt = '" & Replace(fMwSt, ",", ".") & "', nSort = '" & CStr(nSort) & "', " &
                 "cNameStandard = @cNameStandard, kSteuerklasse = '" & kSteuerklasse & "', nType = '" & nType & "', cEinheit = @cEinheit, nHatUpload = '" & CStr(nHatUpload) & "', " &
-                "kKonfigVater = " & If(kKonfigVater <> 0, kKonfigVater, "NULL") & ", kKonfigItem = " & If(kKonfigItem <> 0, kKonfigItem, "NULL") & ", kAuftragStueckliste = " & If(kAuftragStueckliste <> 0, kAuftragStueckliste, "NULL") & ", fFaktor = '" & CStr(fFaktor) &
-                "', kSteuerschluessel = '" & kSteuerschluessel & "', fWertNettoGesamtFixiert = '" & fWertNettoGesamtFixiert & "', fWertBruttoGesamtFixiert = '" & fWertBruttoGesamtFixiert & "' WHERE kAuftragPosition = '" & kAuftragPosition & "'"
+                "kKonfigVater = " & If(kKonfigVater <> 0, kKonfigVater, "NULL") & ", kKonfigItem = " & If(kKonfigItem <> 0, kKonfigItem, "NULL") & ", kAuftragStueckliste = " & If(kAuftragStueckliste <> 0, kAuftragStueckliste, "NULL") & ", fFaktor = '" & Replace(fFaktor, ",", ".") &
+                "', kSteuerschluessel = '" & kSteuerschluessel & "', fWertNettoGesamtFixiert = '" & Replace(fWertNettoGesamtFixiert, ",", ".") & "', fWertBruttoGesamtFixiert = '" & Replace(fWertBruttoGesamtFixiert, ",", ".") & "' WHERE kAuftragPosition = '" & kAuftragPosition & "'"
 
             Dim command As New SqlClient.SqlCommand(sQuery, connection)
 

@@ -142,8 +142,11 @@ Partial Public Class JTL
         ' The only output parameter. It carries the key of the inserted line back to the caller.
         SQLCommand.Parameters("@kBestellpos").Direction = ParameterDirection.Output
         mySQLConnection.Open()
-        SQLCommand.ExecuteNonQuery()
-        mySQLConnection.Close()
+        Try
+            SQLCommand.ExecuteNonQuery()
+        Finally
+            mySQLConnection.Close()
+        End Try
         ' Output values are filled in once ExecuteNonQuery returns, so reading @kBestellpos after
         ' Close still works. With no declared return type the caller gets an Object. It is
         ' DBNull.Value if the procedure never assigns the key.
@@ -165,8 +168,11 @@ Partial Public Class JTL
         SQLCommand.Parameters("@xBestellpos").Direction = ParameterDirection.Input
         SQLCommand.Parameters("@kBestellpos").Direction = ParameterDirection.Input
         mySQLConnection.Open()
-        SQLCommand.ExecuteNonQuery()
-        mySQLConnection.Close()
+        Try
+            SQLCommand.ExecuteNonQuery()
+        Finally
+            mySQLConnection.Close()
+        End Try
     End Function
 
 
@@ -278,8 +284,11 @@ Partial Public Class JTL
         ' change.
         SQLCommand.Parameters("@kBestellpos").Direction = ParameterDirection.Input
         mySQLConnection.Open()
-        SQLCommand.ExecuteNonQuery()
-        mySQLConnection.Close()
+        Try
+            SQLCommand.ExecuteNonQuery()
+        Finally
+            mySQLConnection.Close()
+        End Try
         ' The string "OK" is the only result. Errors come back as exceptions from ExecuteNonQuery.
         Return "OK"
     End Function
@@ -299,8 +308,11 @@ Partial Public Class JTL
         SQLCommand.Parameters("@xBestellung").Direction = ParameterDirection.Input
         SQLCommand.Parameters("@kBestellung").Direction = ParameterDirection.Input
         mySQLConnection.Open()
-        SQLCommand.ExecuteNonQuery()
-        mySQLConnection.Close()
+        Try
+            SQLCommand.ExecuteNonQuery()
+        Finally
+            mySQLConnection.Close()
+        End Try
     End Function
 
     Public Shared Function spNaechsteNummer(ByVal dbString As String, ByVal cName As String, ByVal kFirma As Integer)
@@ -325,8 +337,11 @@ Partial Public Class JTL
         SQLCommand.Parameters("@nNoUpdate").Direction = ParameterDirection.Input
         SQLCommand.Parameters("@cNeueNummer").Direction = ParameterDirection.Output
         mySQLConnection.Open()
-        SQLCommand.ExecuteNonQuery()
-        mySQLConnection.Close()
+        Try
+            SQLCommand.ExecuteNonQuery()
+        Finally
+            mySQLConnection.Close()
+        End Try
         ' Returned as Object, so a caller that needs a String must convert it. The value is
         ' DBNull.Value if the procedure sets no number.
         Return SQLCommand.Parameters("@cNeueNummer").Value
@@ -345,8 +360,11 @@ Partial Public Class JTL
         SQLCommand.Parameters("@cName").Direction = ParameterDirection.Input
         SQLCommand.Parameters("@kId").Direction = ParameterDirection.Output
         mySQLConnection.Open()
-        SQLCommand.ExecuteNonQuery()
-        mySQLConnection.Close()
+        Try
+            SQLCommand.ExecuteNonQuery()
+        Finally
+            mySQLConnection.Close()
+        End Try
         Return SQLCommand.Parameters("@kId").Value
     End Function
 
@@ -398,13 +416,16 @@ Partial Public Class JTL
         SQLCommand.Parameters("@cWertListe").Direction = ParameterDirection.Input
         SQLCommand.Parameters("@nBezugstyp").Direction = ParameterDirection.Input
         mySQLConnection.Open()
-        SQLCommand.ExecuteNonQuery()
-        mySQLConnection.Close()
+        Try
+            SQLCommand.ExecuteNonQuery()
+        Finally
+            mySQLConnection.Close()
+        End Try
     End Function
 
     ''' <summary>
     ''' Records one payment through Zahlungsabgleich.spZahlungErstellen and returns the procedure's
-    ''' RETURN value. It returns 0 when anything fails.
+    ''' RETURN value. A failure is written to the console and thrown on to the caller.
     ''' </summary>
     Public Shared Function spZahlungErstellen(ByVal dbString As String, ByVal cName As String, ByVal dDatum As Date,
                                                ByVal fBetrag As Decimal, ByVal kBestellung As Integer, ByVal kBenutzer As Integer,
@@ -461,13 +482,13 @@ Partial Public Class JTL
                 End Using
             End Using
         Catch ex As Exception
-            ' Any failure, from filling the record to executing the call, is reported only on the
-            ' console and is not rethrown.
+            ' Any failure, from filling the record to executing the call, is reported on the
+            ' console and rethrown, since a 0 could not be told apart from a procedure that
+            ' returned 0 itself.
             Console.WriteLine(ex.Message.ToString)
+            Throw
         End Try
 
-        ' Reached only after an exception. A 0 here cannot be told apart from a procedure that
-        ' returned 0 itself.
         Return zahlungIstKeineBestellungszahlung
     End Function
 

@@ -5,8 +5,8 @@ Partial Public Class JTL
 
     ''' <summary>
     ''' Updates one customer through Kunde.spKundeUpdate. The call passes one row as a table-valued
-    ''' parameter, together with the acting user. It returns the procedure's return value, or the
-    ''' kKunde passed in if the database call fails.
+    ''' parameter, together with the acting user. It returns the procedure's return value, or 0
+    ''' if the database call fails.
     ''' </summary>
     Public Shared Function spKundeUpdate(ByVal dbString As String, ByVal kBenutzer As Integer, ByVal kKunde As Integer, ByVal kInetKunde As Integer, ByVal kKundenKategorie As Integer, ByVal cKundenNr As String, ByVal fRabatt As Decimal, ByVal cNewsletter As String, ByVal cEbayName As String, ByVal kBuyer As Integer, ByVal cGeburtstag As String, ByVal cWWW As String, ByVal cSperre As String, ByVal kKundenGruppe As Integer, ByVal nDrittland As Integer, ByVal nZahlungsziel As Integer, ByVal kSprache As Integer, ByVal cHerkunft As String, ByVal cHRNr As String, ByVal kZahlungsart As Integer, ByVal nDebitorennr As Integer, ByVal cSteuerNr As String, ByVal nKreditlimit As Integer, ByVal kKundenDrucktext As Integer, ByVal nMahnstopp As Integer, ByVal nMahnrhythmus As Integer, ByVal kFirma As Integer, ByVal fProvision As Decimal, ByVal nVertreter As Integer, ByVal fSkonto As Decimal, ByVal nSkontoInTagen As Integer)
         'create table type
@@ -429,11 +429,10 @@ Partial Public Class JTL
 
         Catch e As Exception
             ' Errors from opening, executing or reading the result are only written to the
-            ' console. The caller then gets back the kKunde it passed in, so a failed update looks
-            ' the same as one that returned that key.
+            ' console. The caller then gets back 0, as from the customer inserts.
             Console.WriteLine(e.ToString())
         End Try
-        Return kKunde
+        Return 0
     End Function
 
     Public Shared Function spkundeInsert(ByVal dbString As String, ByVal kInternalId As Integer, ByVal kInetKunde As Integer, ByVal kKundenKategorie As Integer, ByVal cKundenNr As String, ByVal cFirma As String, ByVal cAnrede As String, ByVal cTitel As String, ByVal cVorname As String, ByVal cName As String, ByVal cStrasse As String, ByVal cPLZ As String, ByVal cOrt As String, ByVal cLand As String, ByVal cTel As String, ByVal cFax As String, ByVal cEMail As String, ByVal cMobil As String, ByVal fRabatt As Decimal, ByVal cUSTID As String, ByVal cNewsletter As String, ByVal cZusatz As String, ByVal cEbayName As String, ByVal kBuyer As Integer, ByVal cAdressZusatz As String, ByVal cGeburtstag As String, ByVal cWWW As String, ByVal cSperre As String, ByVal cPostID As String, ByVal kKundenGruppe As Integer, ByVal nDrittland As Integer, ByVal nZahlungsziel As Integer, ByVal kSprache As Integer, ByVal cISO As String, ByVal cBundesland As String, ByVal cHerkunft As String, ByVal cHRNr As String, ByVal kZahlungsart As Integer, ByVal nDebitorennr As Integer, ByVal cSteuerNr As String, ByVal nKreditlimit As Integer, ByVal kKundenDrucktext As Integer, ByVal nMahnstopp As Integer, ByVal nMahnrhythmus As Integer, ByVal kFirma As Integer, ByVal fProvision As Decimal, ByVal nVertreter As Integer, ByVal fSkonto As Decimal, ByVal nSkontoInTagen As Integer)

@@ -172,14 +172,13 @@ Partial Public Class JTL
         command.Parameters("@fRabatt").Value = fRabatt
         command.Parameters("@kInetBestellung").Value = kInetBestellung
         command.Parameters("@cVersandInfo").Value = cVersandInfo
-        ' @dVersandt always goes to the procedure as NULL, whatever the caller passes. The same
-        ' holds for @dLieferdatum, @dGedruckt, @dMailVersandt, @dVersandMail, @dZahlungsMail and
-        ' @dBezahlt.
-        command.Parameters("@dVersandt").Value = DBNull.Value
+        ' An empty or Nothing date string goes to the procedure as NULL. The same holds for
+        ' @dLieferdatum, @dGedruckt, @dMailVersandt, @dVersandMail, @dZahlungsMail and @dBezahlt.
+        command.Parameters("@dVersandt").Value = If(dVersandt = "", DBNull.Value, CObj(dVersandt))
         command.Parameters("@cIdentCode").Value = cIdentCode
         command.Parameters("@cBeschreibung").Value = cBeschreibung
         command.Parameters("@cInet").Value = cInet
-        command.Parameters("@dLieferdatum").Value = DBNull.Value
+        command.Parameters("@dLieferdatum").Value = If(dLieferdatum = "", DBNull.Value, CObj(dLieferdatum))
         command.Parameters("@kBestellHinweis").Value = kBestellHinweis
         command.Parameters("@cErloeskonto").Value = cErloeskonto
         command.Parameters("@cWaehrung").Value = cWaehrung
@@ -190,8 +189,8 @@ Partial Public Class JTL
         command.Parameters("@nPlatform").Value = nPlatform
         command.Parameters("@kSprache").Value = kSprache
         command.Parameters("@fGutschein").Value = fGutschein
-        command.Parameters("@dGedruckt").Value = DBNull.Value
-        command.Parameters("@dMailVersandt").Value = DBNull.Value
+        command.Parameters("@dGedruckt").Value = If(dGedruckt = "", DBNull.Value, CObj(dGedruckt))
+        command.Parameters("@dMailVersandt").Value = If(dMailVersandt = "", DBNull.Value, CObj(dMailVersandt))
         command.Parameters("@cInetBestellnr").Value = cInetBestellnr
         command.Parameters("@kZahlungsArt").Value = kZahlungsArt
         command.Parameters("@kLieferAdresse").Value = kLieferAdresse
@@ -199,8 +198,8 @@ Partial Public Class JTL
         command.Parameters("@nIGL").Value = nIGL
         command.Parameters("@nUStFrei").Value = nUSTFrei
         command.Parameters("@cStatus").Value = cStatus
-        command.Parameters("@dVersandMail").Value = DBNull.Value
-        command.Parameters("@dZahlungsMail").Value = DBNull.Value
+        command.Parameters("@dVersandMail").Value = If(dVersandMail = "", DBNull.Value, CObj(dVersandMail))
+        command.Parameters("@dZahlungsMail").Value = If(dZahlungsMail = "", DBNull.Value, CObj(dZahlungsMail))
         command.Parameters("@cUserName").Value = cUserName
         command.Parameters("@cVerwendungszweck").Value = cVerwendungszweck
         command.Parameters("@fSkonto").Value = fSkonto
@@ -211,7 +210,7 @@ Partial Public Class JTL
         command.Parameters("@nHatUpload").Value = nHatUpload
         command.Parameters("@fZusatzGewicht").Value = fZusatzGewicht
         command.Parameters("@nKomplettAusgeliefert").Value = nKomplettAusgeliefert
-        command.Parameters("@dBezahlt").Value = DBNull.Value
+        command.Parameters("@dBezahlt").Value = If(dBezahlt = "", DBNull.Value, CObj(dBezahlt))
         command.Parameters("@kSplitBestellung").Value = kSplitBestellung
         command.Parameters("@nGesperrt").Value = nGesperrt
         command.Parameters("@cPUIZahlungsdaten").Value = cPUIZahlungsdaten
@@ -288,11 +287,15 @@ Partial Public Class JTL
         ' The connection is opened only after every parameter is prepared, so it is not held open
         ' while they are built.
         connection.Open()
-        command.ExecuteNonQuery()
+        Try
+            command.ExecuteNonQuery()
 
-        ' The result is returned as Object. It is DBNull if the procedure does not assign
-        ' @kBestellung, so callers must check for that before converting.
-        Return command.Parameters("@kBestellung").Value
+            ' The result is returned as Object. It is DBNull if the procedure does not assign
+            ' @kBestellung, so callers must check for that before converting.
+            Return command.Parameters("@kBestellung").Value
+        Finally
+            connection.Close()
+        End Try
     End Function
 
 #End Region

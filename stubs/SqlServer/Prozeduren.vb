@@ -62,14 +62,17 @@ Public Class Prozeduren
                 Next
                 Return CInt(kKunde)
             Case "kunde.spkundeupdate"
+                Dim kGeaendert As Integer = 0
                 For Each zeile In CType(werte("Daten"), List(Of Object()))
                     Dim aenderung As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
                     aenderung("kKunde") = zeile(0)
+                    kGeaendert = CInt(zeile(0))
                     For i As Integer = 0 To KundeUpdateSpalten.Length - 1
                         If 2 * i + 2 < zeile.Length AndAlso Not IsDBNull(zeile(2 * i + 2)) AndAlso Convert.ToBoolean(zeile(2 * i + 2)) Then aenderung(KundeUpdateSpalten(i)) = zeile(2 * i + 1)
                     Next
                     Aendern(s, "tkunde", "kKunde", aenderung)
                 Next
+                Return kGeaendert
             Case "verkauf.spauftrageckdatenberechnen"
                 For Each zeile In CType(werte("Auftrag"), List(Of Object()))
                     s.Abfrage("DELETE FROM Verkauf.tAuftragEckdaten WHERE kAuftrag = @k", "@k", zeile(0))
