@@ -16,7 +16,7 @@ Public Class Artikelabgleich
             pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikel (kArtikel, cArtNr, cBarcode, fVKNetto, kSteuerklasse, cAktiv) VALUES (1, 'A-1', '4001', 10, 1, 'Y')")
             pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikelBeschreibung (kArtikel, kSprache, kPlattform, cName, cBeschreibung) VALUES (1, 1, 1, 'Artikel A-1', 'Gut')")
             pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tlagerbestand (kArtikel, fVerfuegbar) VALUES (1, 5)")
-            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikelShop (kArtikel, kShop, cInet, nAktion) VALUES (1, 3, 'Y', 1)")
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikelShop (kArtikel, kShop, cInet, nAktion) VALUES (1, 3, 'Y', 1), (1, 4, 'Y', 1)")
             pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.SYLADOR_tArtikel (kWawiArtikel, cArtNr, cEAN, cMarktplatzArtNr, kShop, cType, cAction, cStatus, cCondition) VALUES (1, 'A-1', '4001', 'A-1', 3, 'Artikel', 'Upload', 'Neu', 'NEW')")
             Using f As New welvoLia.frmArtikel()
                 f.Show()
@@ -33,6 +33,7 @@ Public Class Artikelabgleich
                 klick.Invoke(f, {Nothing, New DataGridViewCellEventArgs(0, 0)})
                 Assert.Equal({"Artikel wurde geupdatet."}, MitAntwort(Sub() Klicken(f, "cmdEinstellen_Click"), "OK"))
                 Assert.Equal("Uploaded", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT cStatus || cError FROM dbo.SYLADOR_tArtikel WHERE kWawiArtikel = 1"))
+                Assert.Equal("0|1", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT GROUP_CONCAT(nAktion, '|') FROM (SELECT nAktion FROM dbo.tArtikelShop ORDER BY kShop)"))
                 grid.Rows(0).Selected = True
                 Dim menue = MitAntwort(Sub() Klicken(f, "ArtikelUpdatenToolStripMenuItem_Click"), "Yes", "Ja", "OK")
                 Assert.Equal("Die folgenden Artikel wurden aktualisiert:" & vbNewLine & "A-1", menue.Last())
@@ -44,6 +45,10 @@ Public Class Artikelabgleich
                 Assert.Equal("Artikel erfolgreich zurückgesetzt", MitAntwort(Sub() Klicken(f, "cmdLokalLöschen_Click"), "Yes", "Ja", "OK").Last())
                 Assert.Equal("0", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM dbo.SYLADOR_tArtikel"))
             End Using
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikel (kArtikel, cArtNr, cBarcode, fVKNetto, kSteuerklasse, cAktiv) VALUES (2, 'B-2', '4002', 10, 1, 'Y')")
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikelBeschreibung (kArtikel, kSprache, kPlattform, cName) VALUES (2, 1, 1, 'Ohne Lager')")
+            welvoLia.clAllgemein.AddProduct("talravan", "schluessel", "2", "1", "3", "1", "1")
+            Assert.Equal("Uploaded", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT cStatus FROM dbo.SYLADOR_tArtikel WHERE kWawiArtikel = 2"))
         End Using
     End Sub
 

@@ -28,6 +28,10 @@ Public Class MarktplatzArtikel
                 Assert.Equal({"Artikel erfolgreich hochgeladen/akualisiert."}, MitAntwort(Sub() Klicken(f, "cmdArtikelSenden_Click"), "OK"))
                 Assert.NotEqual("", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT cToken FROM dbo.SYLADOR_tAbgleichConfig WHERE cSchnittstelleName = 'TalraVan Kanal'"))
                 Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM dbo.SYLADOR_tArtikel WHERE kWawiArtikel = 1 AND kShop = 3"))
+                pelmeRa.Basis.dbUpdate(cs, "UPDATE dbo.SYLADOR_tAbgleichConfig SET cToken = 'ungueltig'")
+                Assert.Equal({"Allgemeiner Fehler."}, MitAntwort(Sub() Klicken(f, "cmdDeleteArtikel_Click"), "OK"))
+                Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM dbo.SYLADOR_tArtikel WHERE kWawiArtikel = 1 AND kShop = 3"))
+                pelmeRa.Basis.dbUpdate(cs, "UPDATE dbo.SYLADOR_tAbgleichConfig SET dTokenAblauf = DATEADD(hour, -2, GETDATE())")
                 Assert.Equal({"Artikel erfolgreich deaktiviert."}, MitAntwort(Sub() Klicken(f, "cmdDeleteArtikel_Click"), "OK"))
                 Assert.Equal({"Artikel entfernt."}, MitAntwort(Sub() Klicken(f, "cmdDeleteArtikel_Click"), "OK"))
             End Using

@@ -32,6 +32,20 @@ Public Class Webdienstaufrufe
     Public Sub TalraVan_TokenNurMitRichtigemPasswort()
         Assert.Equal("86399", CStr(welvoLia.clTalraVan.GetToken("haendler", "geheim")))
         Assert.Equal("The user name or password is incorrect.", CStr(welvoLia.clTalraVan.GetToken("haendler", "falsch")))
+        web.Dienste.TalraVanPasswort = "ge&heim+1%"
+        Try
+            Assert.Equal("86399", CStr(welvoLia.clTalraVan.GetToken("haendler", "ge&heim+1%")))
+        Finally
+            web.Dienste.TalraVanPasswort = "geheim"
+        End Try
+        Using db As New Datenbank()
+            db.SyladorTabellenAnlegen()
+            welvoLia.Basis.dbString = db.Verbindung
+            pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.SYLADOR_schnittstellen (name, var1, var2, var4, var5) VALUES ('TalraVan Kanal', 'TalraVan', 'MARKT', 'haendler', '" & solroTec.Basis.Entschluessel("falsch", "TalraVan") & "')")
+            pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.SYLADOR_tAbgleichConfig (cSchnittstelle, cSchnittstelleName) VALUES ('TalraVan', 'TalraVan Kanal')")
+            welvoLia.clTalraVan.TokenList = Nothing
+            Assert.Equal("", CStr(welvoLia.clTalraVan.GetApiToken("TalraVan Kanal")))
+        End Using
     End Sub
 
     <Fact>

@@ -6,6 +6,15 @@ Public Class WelvoLiaHelfer
         Assert.Equal(10.08D, welvoLia.Tools.Brutto2NettoCalc("12", "19"))
         Assert.Equal(11.84D, welvoLia.Tools.Netto2BruttoCalc("9.95", "19"))
         Assert.Equal(10.7D, CDec(welvoLia.Tools.Netto2BruttoCalc("10", "7")))
+        Dim kultur = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Assert.Equal(11.84D, welvoLia.Tools.Netto2BruttoCalc("9.95", "19"))
+            Assert.Equal(10.08D, welvoLia.Tools.Brutto2NettoCalc("11.99", "19"))
+            Assert.Equal(11.84D, welvoLia.Tools.Netto2BruttoCalc(9.95D, "19"))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = kultur
+        End Try
     End Sub
 
     <Fact>
@@ -20,7 +29,10 @@ Public Class WelvoLiaHelfer
         Dim auftrag As New ArrayList From {New ArrayList From {"AU-100"}}
         Dim positionen As New ArrayList From {New ArrayList From {"A1", 2}, New ArrayList From {"B2", 1}}
         Dim adresse As New ArrayList From {New ArrayList From {"Anna", DBNull.Value, "Muster", "GmbH", "Hauptstraße 12a", "12345", "Berlin", "AT", "anna@example.org"}}
+        Dim einstellungen = Type.GetType("welvoLia.My.MySettings, welvoLia").GetProperty("Default").GetValue(Nothing)
+        CallByName(einstellungen, "Item", CallType.Let, "OneDCApiKey", "schluessel-1")
         Dim xml As XDocument = XDocument.Parse(welvoLia.clOne_DC.CreateXMLOrder(auftrag, positionen, adresse))
+        Assert.Equal("schluessel-1", xml.Root.Element("customerdetails").Element("apikey").Value)
         Dim empfaenger As XElement = xml.Root.Element("receiver")
         Assert.Equal("Anna Muster GmbH", empfaenger.Element("name").Value)
         Assert.Equal("7", empfaenger.Element("country").Value)

@@ -49,8 +49,8 @@ Public Class clOne_DC
 
         Dim Bestellung As New PurchaseOrder
         Dim customerdetails As New customerdetails
-        customerdetails.email = "test@testshop.example"
-        customerdetails.apikey = "123456789"
+        customerdetails.email = My.Settings.OneDCEmail
+        customerdetails.apikey = My.Settings.OneDCApiKey
         customerdetails.output = "advanced"
         Bestellung.customerdetails = customerdetails
         Dim ReceiverDetails As New receiver

@@ -316,9 +316,9 @@ Public Class Tools
     ''' <returns>Bruttozahl als Dezimalzahl</returns>
     Public Shared Function Netto2BruttoCalc(Netto As String, MwSt As String)
         ' Strings in float umwandeln
-        Dim NettoFloat As Decimal = Convert.ToDecimal(Netto)
+        Dim NettoFloat As Decimal = Convert.ToDecimal(Replace(Netto, ",", "."), Globalization.CultureInfo.InvariantCulture)
         ' The VAT rate must be a whole-number text. "7.5" throws a FormatException. Netto is
-        ' parsed with the current culture's decimal separator.
+        ' parsed with a point as the decimal separator, so a number passed in any culture fits.
         Dim MwstInt As Integer = Convert.ToInt32(MwSt)
         ' For 19 the divisor is 19 / 100 + 1 = 1.19.
         Dim div As Decimal
@@ -329,7 +329,7 @@ Public Class Tools
         ' Auf den zweiten Platz genau runden
         Brutto = Math.Round(Brutto, 2)
         ' Komma durch Punkt ersetzen
-        Brutto = Replace(CStr(Brutto), ",", ".")
+        Brutto = Convert.ToDecimal(Replace(CStr(Brutto), ",", "."), Globalization.CultureInfo.InvariantCulture)
         ' Als Zahl zurückgeben
         Return Brutto
     End Function
@@ -342,9 +342,9 @@ Public Class Tools
     ''' <returns>Nettozahl mit 2 Nachkommastellen</returns>
     Public Shared Function Brutto2NettoCalc(Brutto As String, MwSt As String)
         ' Strings in float umwandeln
-        Dim BruttoFloat As Decimal = Convert.ToDecimal(Brutto)
-        ' As in Netto2BruttoCalc, the rate must be a whole number and Brutto is parsed with the
-        ' current culture.
+        Dim BruttoFloat As Decimal = Convert.ToDecimal(Replace(Brutto, ",", "."), Globalization.CultureInfo.InvariantCulture)
+        ' As in Netto2BruttoCalc, the rate must be a whole number and Brutto is parsed with a
+        ' point as the decimal separator.
         Dim MwstInt As Integer = Convert.ToInt32(MwSt)
         Dim div As Decimal
         ' Netto Float durch die Formel /100*Mwst+1=Divisor

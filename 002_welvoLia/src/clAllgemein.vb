@@ -12,7 +12,7 @@ Public Class clAllgemein
         InsertCMD = "INSERT INTO dbo.SYLADOR_tBestellung
         (kShop, cSchnittstelle, cWawiBestellung, cMarktplatzBestellung, dOrderDate, fSummeBrutto, cArt, bBezahlt, cStatus, bStorno, bErledigt, bStatistik, cKdNrMarktplatz, bTracking)
         VALUES
-        ('" & SqlText(kShop) & "', '" & SqlText(cSchnittstelle) & "', '" & SqlText(cWawiBestellung) & "', '" & SqlText(cMarktplatzBestellung) & "', '" & dOrderDate & "', '" & fSummeBrutto & "', '" & SqlText(cArt) & "', '" & SqlText(bBezahlt) & "', '" & SqlText(cStatus) & "', '" & SqlText(bStorno) & "', '" & SqlText(bErledigt) & "', '" & SqlText(bStatistik) & "', '" & SqlText(cKdNrMarktplatz) & "', '" & SqlText(bTracking) & "')
+        ('" & SqlText(kShop) & "', '" & SqlText(cSchnittstelle) & "', '" & SqlText(cWawiBestellung) & "', '" & SqlText(cMarktplatzBestellung) & "', '" & dOrderDate.ToString("s") & "', '" & Replace(fSummeBrutto, ",", ".") & "', '" & SqlText(cArt) & "', '" & SqlText(bBezahlt) & "', '" & SqlText(cStatus) & "', '" & SqlText(bStorno) & "', '" & SqlText(bErledigt) & "', '" & SqlText(bStatistik) & "', '" & SqlText(cKdNrMarktplatz) & "', '" & SqlText(bTracking) & "')
         "
 
         pelmeRa.Basis.dbAbfrageEinfach(dbString, InsertCMD)
@@ -69,7 +69,7 @@ Public Class clAllgemein
         Dim newProductPrice As String
         newProductPrice = VkBrutto
 
-        Dim ConvertFVerfügbarerBestand As Integer = CInt(Convert.ToDouble(fVerfügbarerLagerbestand))
+        Dim ConvertFVerfügbarerBestand As Integer = CInt(If(fVerfügbarerLagerbestand = "", 0, Convert.ToDouble(fVerfügbarerLagerbestand)))
         Dim NewProductVerfügbarerBestand As Integer
 
         If fVerfügbarerLagerbestand < "0,00000" Then
@@ -114,7 +114,7 @@ Public Class clAllgemein
 
             If erg("message") = "Product was Created" Then
 
-                pelmeRa.Basis.dbUpdate(dbString, "UPDATE dbo.SYLADOR_tArtikel SET cAction = 'Nothing', cStatus = 'Uploaded', dLetzterUpload = '" & Date.Now & "', cProductHash = '" & SqlText(erg("producthash")) & "' WHERE kWawiArtikel = '" & SqlText(kArtikel) & "'")
+                pelmeRa.Basis.dbUpdate(dbString, "UPDATE dbo.SYLADOR_tArtikel SET cAction = 'Nothing', cStatus = 'Uploaded', dLetzterUpload = '" & Date.Now.ToString("s") & "', cProductHash = '" & SqlText(erg("producthash")) & "' WHERE kWawiArtikel = '" & SqlText(kArtikel) & "'")
                 pelmeRa.Basis.dbUpdate(dbString, "UPDATE dbo.tArtikelShop SET cInet = 'N', nAktion = '0' WHERE kArtikel = '" & SqlText(kArtikel) & "' AND kShop = '" & SqlText(kShop) & "'")
 
                 Return True
@@ -181,7 +181,7 @@ Public Class clAllgemein
 
             If erg("message") = "Productdetails insert" Then
 
-                pelmeRa.Basis.dbUpdate(dbString, "UPDATE dbo.SYLADOR_tArtikel SET cAction = 'Nothing', cStatus = 'Uploaded', cError = '', dLetzterUpload = '" & Date.Now & "' WHERE kWawiArtikel = '" & SqlText(kArtikel) & "'")
+                pelmeRa.Basis.dbUpdate(dbString, "UPDATE dbo.SYLADOR_tArtikel SET cAction = 'Nothing', cStatus = 'Uploaded', cError = '', dLetzterUpload = '" & Date.Now.ToString("s") & "' WHERE kWawiArtikel = '" & SqlText(kArtikel) & "'")
 
                 Return True
             Else
@@ -251,7 +251,7 @@ Public Class clAllgemein
         Dim newProductPrice As String
         newProductPrice = VkBrutto
 
-        Dim ConvertFVerfügbarerBestand As Integer = CInt(Convert.ToDouble(fVerfügbarerLagerbestand))
+        Dim ConvertFVerfügbarerBestand As Integer = CInt(If(fVerfügbarerLagerbestand = "", 0, Convert.ToDouble(fVerfügbarerLagerbestand)))
         Dim NewProductVerfügbarerBestand As Integer
 
         If fVerfügbarerLagerbestand < "0,00000" Then
@@ -297,8 +297,8 @@ Public Class clAllgemein
 
             If erg("message") = "Product updated successfully" Then
 
-                pelmeRa.Basis.dbUpdate(dbString, "UPDATE dbo.SYLADOR_tArtikel SET cAction = 'Nothing', cStatus = 'Uploaded', cError = '', dLetzterUpload = '" & Date.Now & "' WHERE kWawiArtikel = '" & SqlText(kArtikel) & "'")
-                pelmeRa.Basis.dbUpdate(dbString, "UPDATE dbo.tArtikelShop SET cInet = 'N', nAktion = '0' WHERE kArtikel = '" & SqlText(kArtikel) & "'")
+                pelmeRa.Basis.dbUpdate(dbString, "UPDATE dbo.SYLADOR_tArtikel SET cAction = 'Nothing', cStatus = 'Uploaded', cError = '', dLetzterUpload = '" & Date.Now.ToString("s") & "' WHERE kWawiArtikel = '" & SqlText(kArtikel) & "'")
+                pelmeRa.Basis.dbUpdate(dbString, "UPDATE dbo.tArtikelShop SET cInet = 'N', nAktion = '0' WHERE kArtikel = '" & SqlText(kArtikel) & "' AND kShop = '" & SqlText(kShop) & "'")
 
                 Return True
             Else
@@ -364,7 +364,7 @@ Public Class clAllgemein
 
             If erg("message") = "Productdetails updated successfully" Then
 
-                pelmeRa.Basis.dbUpdate(dbString, "UPDATE dbo.SYLADOR_tArtikel SET cAction = 'Nothing', cStatus = 'Uploaded', cError = '', dLetzterUpload = '" & Date.Now & "' WHERE kWawiArtikel = '" & SqlText(kArtikel) & "'")
+                pelmeRa.Basis.dbUpdate(dbString, "UPDATE dbo.SYLADOR_tArtikel SET cAction = 'Nothing', cStatus = 'Uploaded', cError = '', dLetzterUpload = '" & Date.Now.ToString("s") & "' WHERE kWawiArtikel = '" & SqlText(kArtikel) & "'")
 
                 Return True
             Else
@@ -432,7 +432,7 @@ Public Class clAllgemein
         Dim CheckDatum As DateTime = Now.AddHours(-1)
 
         Dim strselect As String
-        strselect = "SELECT TOP (@AbgleichMenge) * FROM dbo.SYLADOR_tArtikel WHERE kShop = @kShop AND dLetzterUpload <= '" & CheckDatum & "'"
+        strselect = "SELECT TOP (@AbgleichMenge) * FROM dbo.SYLADOR_tArtikel WHERE kShop = @kShop AND dLetzterUpload <= @CheckDatum"
         Try
             '------------------------------------------------------------------------------
             ' Connection Object erstellen, SELECT-Befehl angeben,
@@ -442,6 +442,7 @@ Public Class clAllgemein
                 Dim cmdSel As New SqlCommand(strselect, cn)
                 cmdSel.Parameters.AddWithValue("@AbgleichMenge", CInt(AbgleichMenge))
                 cmdSel.Parameters.AddWithValue("@kShop", kShop)
+                cmdSel.Parameters.AddWithValue("@CheckDatum", CheckDatum)
                 cn.Open()
                 '------------------------------------------------------------------------------
                 ' DataReader anlegen und füllen
@@ -846,6 +847,8 @@ Public Class clAllgemein
         }
 
         Process.Start()
+        Process.BeginOutputReadLine()
+        Process.BeginErrorReadLine()
 
         Return Nothing
 

@@ -331,9 +331,9 @@ Public Class clArticleMiddleware
             Dim SendStatus As String = clTalraVan.DeleteArtikel(KanalName, ArtikelData, ShopSystem.Item(0).Item(8))
 
 
-            ' The queue entry and the local sync row are removed before the shop status is
-            ' checked, so they are gone even when the shop call fails.
-            ArtikelDBDelete(ArticleInternalID, ShopSystem.Item(0).Item(3), ArtikelData)
+            ' The queue entry and the local sync row are removed only when the shop deleted the
+            ' offer or no longer lists it, so a failed call can be repeated.
+            If SendStatus = "200" OrElse SendStatus = "888" Then ArtikelDBDelete(ArticleInternalID, ShopSystem.Item(0).Item(3), ArtikelData)
             If SendStatus = "200" Then
                 dbUpdate(Basis.dbString, "DELETE FROM dbo.SYLADOR_tArtikel WHERE kWawiArtikel = '" & SqlWert(ArticleInternalID) & "' AND kShop = '" & SqlWert(ShopSystem.Item(0).Item(3)) & "' ")
                 If AbgleichType = "Manuell" Then
@@ -437,9 +437,9 @@ Public Class clArticleMiddleware
         ' this article and shop.
         If Status = "200" Then
             dbUpdate(dbString, "UPDATE dbo.tArtikelShop SET cInet = 'N', nAktion = '0' WHERE kArtikel = '" & SqlWert(kArtikel) & "' AND kShop = '" & SqlWert(kShop) & "'")
-            dbUpdate(dbString, "UPDATE dbo.SYLADOR_tArtikel SET cAction = 'Nothing', cStatus = 'Uploaded', dLetzterUpload = '" & Date.Now & "', cProductHash = '" & SqlWert(Artikeldaten(0).item(3)) & "' WHERE kWawiArtikel = '" & SqlWert(kArtikel) & "' AND kShop = '" & SqlWert(kShop) & "'")
+            dbUpdate(dbString, "UPDATE dbo.SYLADOR_tArtikel SET cAction = 'Nothing', cStatus = 'Uploaded', dLetzterUpload = '" & Date.Now.ToString("s") & "', cProductHash = '" & SqlWert(Artikeldaten(0).item(3)) & "' WHERE kWawiArtikel = '" & SqlWert(kArtikel) & "' AND kShop = '" & SqlWert(kShop) & "'")
         Else
-            dbUpdate(dbString, "UPDATE dbo.SYLADOR_tArtikel SET cAction = 'Error', cStatus = 'Fehlerhaft', dLetzterUpload = '" & Date.Now & "', cError = '" & ErrorDetailCode & "' WHERE kWawiArtikel = '" & SqlWert(kArtikel) & "' AND kShop = '" & SqlWert(kShop) & "'")
+            dbUpdate(dbString, "UPDATE dbo.SYLADOR_tArtikel SET cAction = 'Error', cStatus = 'Fehlerhaft', dLetzterUpload = '" & Date.Now.ToString("s") & "', cError = '" & ErrorDetailCode & "' WHERE kWawiArtikel = '" & SqlWert(kArtikel) & "' AND kShop = '" & SqlWert(kShop) & "'")
         End If
     End Function
 

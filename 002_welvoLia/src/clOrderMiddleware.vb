@@ -459,7 +459,7 @@ Public Class clOrderMiddleware
                             ' formatted with the current culture and then get "." as separator, so
                             ' 12,50 becomes 12.50 in the SQL.
                             Dim Updatestring = "INSERT INTO dbo.tZahlung (kZahlung, cName, dDatum, fBetrag, kBestellung, kBenutzer, nAnzahlung, cHinweis, kZahlungsart, nKeinExport, cSKRManuell, cExternalTransactionId, kZahlungsabgleichUmsatz, nZuweisungstyp, nZahlungstyp, cZuweisungsinfo, nZuweisungswertung)	
-                                                              VALUES (" & CInt(JTL.spGetAndUpdatePK(dbString, "tZahlung")) & ", '" & SqlText(DUOOrder.Payments.SelectedPaymentType.ToString) & "', '" & Convert.ToDateTime(DUOOrder.Payments.Transactions(0).PaymentDate) & "', '" & Replace(Convert.ToDecimal(DUOOrder.Payments.Transactions(0).Amount), ",", ".") & "', " & CInt(kAuftrag) & ", " & CInt(SchnittstellenListe(0)(9)) & ", 0, '" & SqlText(DUOOrder.Payments.Total) & "', " & CInt(SchnittstellenListe(0)(14)) & ", 0, '', '" & SqlText(DUOOrder.Payments.Transactions(0).TransactionReference) & "', 0, 0, 0, '', 0)"
+                                                              VALUES (" & CInt(JTL.spGetAndUpdatePK(dbString, "tZahlung")) & ", '" & SqlText(DUOOrder.Payments.SelectedPaymentType.ToString) & "', '" & Convert.ToDateTime(DUOOrder.Payments.Transactions(0).PaymentDate).ToString("s") & "', '" & Replace(Convert.ToDecimal(DUOOrder.Payments.Transactions(0).Amount), ",", ".") & "', " & CInt(kAuftrag) & ", " & CInt(SchnittstellenListe(0)(9)) & ", 0, '" & SqlText(DUOOrder.Payments.Total) & "', " & CInt(SchnittstellenListe(0)(14)) & ", 0, '', '" & SqlText(DUOOrder.Payments.Transactions(0).TransactionReference) & "', 0, 0, 0, '', 0)"
 
                             dbUpdate(dbString, Updatestring)
 
@@ -482,7 +482,7 @@ Public Class clOrderMiddleware
 
                 ' The last-import time is stored only after a 200 response and after all orders
                 ' were processed.
-                Dim strUpdateString As String = "UPDATE dbo.SYLADOR_tAbgleichConfig SET dLastImport = '" & DateTime.Now & "' WHERE cSchnittstelle = '" & SqlText(MarktplatzInterface) & "' AND cSchnittstelleName = '" & SqlText(KanalName) & "'"
+                Dim strUpdateString As String = "UPDATE dbo.SYLADOR_tAbgleichConfig SET dLastImport = '" & DateTime.Now.ToString("s") & "' WHERE cSchnittstelle = '" & SqlText(MarktplatzInterface) & "' AND cSchnittstelleName = '" & SqlText(KanalName) & "'"
                 dbUpdate(Basis.dbString, strUpdateString)
 
                 If AbgleichType = "Manuell" Then
@@ -737,7 +737,7 @@ Public Class clOrderMiddleware
                     ' Unlike DUO, a payment over the full order total is always recorded with the
                     ' current time, and event 10 follows unconditionally.
                     Dim Updatestring As String = "INSERT INTO dbo.tZahlung (kZahlung, cName, dDatum, fBetrag, kBestellung, kBenutzer, nAnzahlung, cHinweis, kZahlungsart, nKeinExport, cSKRManuell, cExternalTransactionId, kZahlungsabgleichUmsatz, nZuweisungstyp, nZahlungstyp, cZuweisungsinfo, nZuweisungswertung)	
-                                                              VALUES (" & CInt(JTL.spGetAndUpdatePK(dbString, "tZahlung")) & ", '" & SqlText(ExternOrder.payment_type) & "', '" & Date.Now & "', '" & Replace(Convert.ToDecimal(ExternOrder.total_price), ",", ".") & "', " & CInt(kAuftrag) & ", " & CInt(SchnittstellenListe(0)(9)) & ", 0, '" & SqlText(ExternOrder.payment_workflow) & "', " & CInt(SchnittstellenListe(0)(14)) & ", 0, '', '', 0, 0, 0, '', 0)"
+                                                              VALUES (" & CInt(JTL.spGetAndUpdatePK(dbString, "tZahlung")) & ", '" & SqlText(ExternOrder.payment_type) & "', '" & Date.Now.ToString("s") & "', '" & Replace(Convert.ToDecimal(ExternOrder.total_price), ",", ".") & "', " & CInt(kAuftrag) & ", " & CInt(SchnittstellenListe(0)(9)) & ", 0, '" & SqlText(ExternOrder.payment_workflow) & "', " & CInt(SchnittstellenListe(0)(14)) & ", 0, '', '', 0, 0, 0, '', 0)"
 
                     dbUpdate(dbString, Updatestring)
 
@@ -748,7 +748,7 @@ Public Class clOrderMiddleware
                     SetOrderTableERP(Basis.dbString, ERPSystem, SchnittstellenListe(0)(3), KanalName, kAuftrag, ExternOrder.order_id, Date.Now(), ExternOrder.total_price, "MarktAuftr", "0", "Abgeholt", "0", "0", "0", ExternOrder.customer.customer_id, "0")
                 Next
 
-                Dim strUpdateString As String = "UPDATE dbo.SYLADOR_tAbgleichConfig SET dLastImport = '" & DateTime.Now & "' WHERE cSchnittstelle = '" & SqlText(MarktplatzInterface) & "' AND cSchnittstelleName = '" & SqlText(KanalName) & "'"
+                Dim strUpdateString As String = "UPDATE dbo.SYLADOR_tAbgleichConfig SET dLastImport = '" & DateTime.Now.ToString("s") & "' WHERE cSchnittstelle = '" & SqlText(MarktplatzInterface) & "' AND cSchnittstelleName = '" & SqlText(KanalName) & "'"
                 dbUpdate(Basis.dbString, strUpdateString)
 
                 If AbgleichType = "Manuell" Then
@@ -784,7 +784,7 @@ Public Class clOrderMiddleware
 
         If OrderListe IsNot Nothing Then OrderListe.Clear()
 
-        Dim sqlstring = "UPDATE dbo.SYLADOR_tAbgleichConfig SET dLastImport = '" & DateTime.Now & "' WHERE cSchnittstelle = '" & SqlText(MarktplatzInterface) & "' AND cSchnittstelleName = '" & SqlText(KanalName) & "'"
+        Dim sqlstring = "UPDATE dbo.SYLADOR_tAbgleichConfig SET dLastImport = '" & DateTime.Now.ToString("s") & "' WHERE cSchnittstelle = '" & SqlText(MarktplatzInterface) & "' AND cSchnittstelleName = '" & SqlText(KanalName) & "'"
 
         dbUpdate(Basis.dbString, sqlstring)
     End Function

@@ -300,7 +300,7 @@ Public Class clTalraVan
         Dim _Client As New RestSharp.RestClient(My.Settings.TalraVanUrl)
         Dim request As New RestSharp.RestRequest("token", Method.POST)
         request.AddHeader("content-type", "application/x-www-form-urlencoded")
-        request.AddParameter("application/x-www-form-urlencoded", "grant_type=password&username=" & username & "&password=" & password & "", ParameterType.RequestBody)
+        request.AddParameter("application/x-www-form-urlencoded", "grant_type=password&username=" & Uri.EscapeDataString(username) & "&password=" & Uri.EscapeDataString(password) & "", ParameterType.RequestBody)
         Dim response As RestSharp.RestResponse = _Client.Execute(request)
         If Not response.Content = "" Then
             ' The body is parsed as JSON before the status is checked, so any non-empty body that
@@ -329,7 +329,7 @@ Public Class clTalraVan
     ''' token can be obtained.
     ''' </summary>
     Public Shared Function GetApiToken(KanalName As String)
-        Dim Zeit As DateTime = Now.AddHours(-24)
+        Dim Zeit As DateTime = Now
         Dim ZeitS As String
         Dim ListKanalDetails As ArrayList = New ArrayList
         ' The channel must have a row for this interface and type. Column 4 is passed as the user
@@ -343,7 +343,7 @@ Public Class clTalraVan
             ' convertible to a date.
             ZeitS = ListAktuellerToken(0)(0)
             Dim ZeitD As DateTime = Convert.ToDateTime(ListAktuellerToken(0)(1))
-            '1: Prüfung ob Zeit aktuell und größer als -24Std
+            '1: Prüfung ob der Token noch nicht abgelaufen ist
             If ZeitD > Zeit Then '= Aktueller Token ist funktionsfähig
                 ' A row with a current expiry but an empty token column still triggers a new
                 ' request. If that request yields no token, the empty value is returned at the end
@@ -351,12 +351,12 @@ Public Class clTalraVan
                 If ListAktuellerToken(0)(0) = "" Then
                     'Bisher kein Wert in der Spalte
                     GetToken(ListKanalDetails(0)(4), solroTec.Basis.Verschluessel(ListKanalDetails(0)(5), Schnittstelle))
-                    If TokenList.Count > 0 Then
+                    If TokenList IsNot Nothing AndAlso TokenList.Count > 0 Then
                         For Each Eintrag In TokenList
                             ZeitS = Eintrag.access_token
                             ' The new token is stored with an expiry of now plus 24 hours, matched
                             ' by interface and channel name.
-                            dbUpdate(dbString, "UPDATE dbo.SYLADOR_tAbgleichConfig SET cToken = '" & Replace(ZeitS, "'", "''") & "', dTokenAblauf = '" & Convert.ToDateTime(Now.AddHours(24)) & "' WHERE cSchnittstelle = '" & Schnittstelle & "' AND cSchnittstelleName = '" & Replace(KanalName, "'", "''") & "'")
+                            dbUpdate(dbString, "UPDATE dbo.SYLADOR_tAbgleichConfig SET cToken = '" & Replace(ZeitS, "'", "''") & "', dTokenAblauf = '" & Now.AddHours(24).ToString("s") & "' WHERE cSchnittstelle = '" & Schnittstelle & "' AND cSchnittstelleName = '" & Replace(KanalName, "'", "''") & "'")
                         Next
                         ' Clearing the shared list stops a later call for another channel from
                         ' picking up this token.
@@ -369,10 +369,10 @@ Public Class clTalraVan
                 ' An expired row always triggers a new token request. If that request adds
                 ' nothing, execution falls through to the final empty return.
                 GetToken(ListKanalDetails(0)(4), solroTec.Basis.Verschluessel(ListKanalDetails(0)(5), Schnittstelle))
-                If TokenList.Count > 0 Then
+                If TokenList IsNot Nothing AndAlso TokenList.Count > 0 Then
                     For Each Eintrag In TokenList
                         ZeitS = Eintrag.access_token
-                        dbUpdate(dbString, "UPDATE dbo.SYLADOR_tAbgleichConfig SET cToken = '" & Replace(ZeitS, "'", "''") & "', dTokenAblauf = '" & Convert.ToDateTime(Now.AddHours(24)) & "' WHERE cSchnittstelle = '" & Schnittstelle & "' AND cSchnittstelleName = '" & Replace(KanalName, "'", "''") & "'")
+                        dbUpdate(dbString, "UPDATE dbo.SYLADOR_tAbgleichConfig SET cToken = '" & Replace(ZeitS, "'", "''") & "', dTokenAblauf = '" & Now.AddHours(24).ToString("s") & "' WHERE cSchnittstelle = '" & Schnittstelle & "' AND cSchnittstelleName = '" & Replace(KanalName, "'", "''") & "'")
                     Next
                     If Not TokenList Is Nothing Then TokenList.Clear()
                     Return ZeitS
@@ -386,10 +386,10 @@ Public Class clTalraVan
             ' No stored row exists yet, so the UPDATE below only changes something if a config row
             ' for this interface and channel already exists.
             Dim Rückgabe As String = ""
-            If TokenList.Count > 0 Then
+            If TokenList IsNot Nothing AndAlso TokenList.Count > 0 Then
                 For Each Eintrag In TokenList
                     Rückgabe = Eintrag.access_token
-                    dbUpdate(dbString, "UPDATE dbo.SYLADOR_tAbgleichConfig SET cToken = '" & Replace(Rückgabe, "'", "''") & "', dTokenAblauf = '" & Convert.ToDateTime(Now.AddHours(24)) & "' WHERE cSchnittstelle = '" & Schnittstelle & "' AND cSchnittstelleName = '" & Replace(KanalName, "'", "''") & "'")
+                    dbUpdate(dbString, "UPDATE dbo.SYLADOR_tAbgleichConfig SET cToken = '" & Replace(Rückgabe, "'", "''") & "', dTokenAblauf = '" & Now.AddHours(24).ToString("s") & "' WHERE cSchnittstelle = '" & Schnittstelle & "' AND cSchnittstelleName = '" & Replace(KanalName, "'", "''") & "'")
                 Next
                 If Not TokenList Is Nothing Then TokenList.Clear()
                 Return Rückgabe

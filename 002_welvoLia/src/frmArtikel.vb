@@ -60,7 +60,7 @@ Public Class frmArtikel
                 End If
             Else
                 ' A successful check stamps the time and resets the failure counter to zero.
-                pelmeRa.Basis.dbUpdate(dbString, "UPDATE SYLADOR_api SET dLetzterCheck = '" & DateTime.Now & "', nPruefungen = '0'")
+                pelmeRa.Basis.dbUpdate(dbString, "UPDATE SYLADOR_api SET dLetzterCheck = '" & DateTime.Now.ToString("s") & "', nPruefungen = '0'")
             End If
         End If
     End Sub

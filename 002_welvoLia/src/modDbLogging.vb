@@ -6,7 +6,7 @@ Module modDbLogging
     End Function
 
     Public Function dbLogging(dbString As String, Vorgang As String, Status As String, VorgangID As String, Optional Message As String = "")
-        pelmeRa.Basis.dbUpdate(dbString, "INSERT INTO dbo.SYLADOR_tLogging (cVorgang, cStatus, cVorgangID, cMessage, dErstellt) VALUES ('" & SqlText(Vorgang) & "', '" & SqlText(Status) & "', '" & SqlText(VorgangID) & "', '" & SqlText(Message) & "', '" & DateTime.Now & "')")
+        pelmeRa.Basis.dbUpdate(dbString, "INSERT INTO dbo.SYLADOR_tLogging (cVorgang, cStatus, cVorgangID, cMessage, dErstellt) VALUES ('" & SqlText(Vorgang) & "', '" & SqlText(Status) & "', '" & SqlText(VorgangID) & "', '" & SqlText(Message) & "', '" & DateTime.Now.ToString("s") & "')")
     End Function
 
     Public Function SetOrderTableERP(dbString As String, ERPSystem As String, kShop As Integer, cSchnittstelle As String, cWawiBestellung As String, cMarktplatzBestellung As String, dOrderDate As Date, fSummeBrutto As Decimal, cArt As String, bBezahlt As String, cStatus As String, bStorno As String, bErledigt As String, bStatistik As String, cKdNrMarktplatz As String, bTracking As String)
@@ -23,8 +23,8 @@ Module modDbLogging
                 Dim iVorhanden As Integer = Convert.ToInt32(cVorhanden)
                 If CDbl(cVorhanden) < 1 Then
                     ' The decimal is turned into text in the current culture, so a comma separator
-                    ' becomes a point for SQL, e.g. 19,99 becomes 19.99.
-                    Dim sql As String = "INSERT INTO dbo.SYLADOR_tBestellung (kShop, cSchnittstelle, cWawiBestellung, cMarktplatzBestellung, dOrderDate, fSummeBrutto, cArt, bBezahlt, cStatus, bStorno, bErledigt, bStatistik, cKdNrMarktplatz, bTracking) VALUES ('" & kShop & "', '" & SqlText(cSchnittstelle) & "', '" & SqlText(cWawiBestellung) & "', '" & SqlText(cMarktplatzBestellung) & "', '" & dOrderDate & "', '" & Replace(fSummeBrutto, ",", ".") & "', '" & SqlText(cArt) & "', '" & SqlText(bBezahlt) & "', '" & SqlText(cStatus) & "', '" & SqlText(bStorno) & "', '" & SqlText(bErledigt) & "', '" & SqlText(bStatistik) & "', '" & SqlText(cKdNrMarktplatz) & "', '" & SqlText(bTracking) & "')"
+                    ' becomes a point for SQL, e.g. 19,99 becomes 19.99. The date goes in ISO 8601.
+                    Dim sql As String = "INSERT INTO dbo.SYLADOR_tBestellung (kShop, cSchnittstelle, cWawiBestellung, cMarktplatzBestellung, dOrderDate, fSummeBrutto, cArt, bBezahlt, cStatus, bStorno, bErledigt, bStatistik, cKdNrMarktplatz, bTracking) VALUES ('" & kShop & "', '" & SqlText(cSchnittstelle) & "', '" & SqlText(cWawiBestellung) & "', '" & SqlText(cMarktplatzBestellung) & "', '" & dOrderDate.ToString("s") & "', '" & Replace(fSummeBrutto, ",", ".") & "', '" & SqlText(cArt) & "', '" & SqlText(bBezahlt) & "', '" & SqlText(cStatus) & "', '" & SqlText(bStorno) & "', '" & SqlText(bErledigt) & "', '" & SqlText(bStatistik) & "', '" & SqlText(cKdNrMarktplatz) & "', '" & SqlText(bTracking) & "')"
                     pelmeRa.Basis.dbUpdate(dbString, sql)
                 Else
                     Dim sql As String = "UPDATE dbo.SYLADOR_tBestellung SET

@@ -325,8 +325,9 @@ Public Class SqlAusfuehrung
                                                   End Function)
     End Function
 
-    ''' <summary>Date texts in the forms the code writes: dd.MM.yyyy and MM/dd/yyyy, with time.</summary>
+    ''' <summary>Date texts in the forms the code writes: dd.MM.yyyy and MM/dd/yyyy, with time, and ISO 8601 (yyyy-MM-ddTHH:mm:ss).</summary>
     Public Shared Function DatumErkennen(ByVal t As String, ByRef d As Date) As Boolean
+        If Date.TryParseExact(t.Trim(), "s", Inv, DateTimeStyles.None, d) Then Return True
         Dim m As Match = Regex.Match(t.Trim(), "^(\d{1,2})([./])(\d{1,2})\2(\d{4})(\s+(\d{1,2}):(\d{2})(:(\d{2}))?\s*([AP]M)?)?$", RegexOptions.IgnoreCase)
         If Not m.Success Then Return False
         Dim tag As Integer = CInt(If(m.Groups(2).Value = ".", m.Groups(1).Value, m.Groups(3).Value))

@@ -1,8 +1,8 @@
 Namespace My
 
     ''' <summary>
-    ''' The web addresses the code calls. Their defaults are the services' own addresses; the
-    ''' program's config (welvoLia.settings.config) can point them elsewhere.
+    ''' The web addresses the code calls and the One DC account. Their defaults are the services' own
+    ''' addresses and account; the program's config (welvoLia.settings.config) can change them.
     ''' </summary>
     Partial Friend NotInheritable Class MySettings
 
@@ -36,6 +36,22 @@ Namespace My
         Public ReadOnly Property ShopsyncUrl() As String
             Get
                 Return CType(Me("ShopsyncUrl"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("test@testshop.example")>
+        Public ReadOnly Property OneDCEmail() As String
+            Get
+                Return CType(Me("OneDCEmail"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("123456789")>
+        Public ReadOnly Property OneDCApiKey() As String
+            Get
+                Return CType(Me("OneDCApiKey"), String)
             End Get
         End Property
     End Class
