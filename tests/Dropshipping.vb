@@ -32,6 +32,9 @@ Public Class Dropshipping
             db.SyladorTabellenAnlegen()
             db.WelvoLiaVerbinden()
             Lieferantenbestellung(db.Verbindung)
+            pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO Verkauf.tAuftragPosition (kAuftragPosition, kAuftrag, cName, fAnzahl, fVkNetto, fMwSt) VALUES (42, 1, 'Vrouw', 1, 5, 19)")
+            pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.tLieferscheinPos (kLieferscheinPos, kLieferschein, kBestellPos, fAnzahl) VALUES (32, 11, 42, 1)")
+            pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.tLieferantenBestellungPos (kLieferantenBestellung, cLieferantenArtNr, fMenge, fEKNetto, kLieferscheinPos) VALUES (21, 'FAH-1002', 1, 5, 32)")
             Using f As New welvoLia.frmDropshippingOrders()
                 f.Show()
                 CType(Element(f, "cmbDropshippingInterface"), ComboBox).SelectedIndex = 1
@@ -54,7 +57,7 @@ Public Class Dropshipping
                 Assert.Contains("OrderUpload/OK", log)
             End Using
             Assert.Equal("700", pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, "SELECT nStatus FROM dbo.tLieferantenBestellung WHERE kLieferantenBestellung = 21"))
-            Assert.StartsWith("3SFAH", pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, "SELECT cIdentCode FROM dbo.tVersand WHERE kLieferschein = 11"))
+            Assert.Matches("^3SFAH\d+1, 3SFAH\d+2$", pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, "SELECT cIdentCode FROM dbo.tVersand WHERE kLieferschein = 11"))
         End Using
     End Sub
 

@@ -4,10 +4,11 @@ Public Class WebDienste
     Implements IDisposable
 
     Public ReadOnly Dienste As WebServices.Dienste
+    Public ReadOnly Daten As String
 
     Public Sub New()
-        Dim daten As String = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(WebDienste).Assembly.Location), "..", "..", "..", "..", "stubs", "WebServices", "daten"))
-        Dienste = New WebServices.Dienste(0, daten)
+        Daten = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(WebDienste).Assembly.Location), "..", "..", "..", "..", "stubs", "WebServices", "daten"))
+        Dienste = New WebServices.Dienste(0, Daten)
         Dim basis As String = "http://127.0.0.1:" & Dienste.Port
         Dim einstellungen = Type.GetType("welvoLia.My.MySettings, welvoLia").GetProperty("Default").GetValue(Nothing)
         For Each e In {({"FloraAtHomeUrl", basis & "/floraathome/v2.0"}), ({"TalraVanUrl", basis & "/talravan"}), ({"MarktplatzHubUrl", basis & "/hub/{0}"}), ({"ShopsyncUrl", basis & "/shopsync"})}

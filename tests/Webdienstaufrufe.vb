@@ -55,6 +55,28 @@ Public Class Webdienstaufrufe
     End Sub
 
     <Fact>
+    Public Sub Mirakl_HoltAlleSeitenDerBestellungen()
+        Dim ordner As String = IO.Path.Combine(IO.Path.GetTempPath(), "sylador-mirakl-" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(ordner)
+        Dim vorlage = Newtonsoft.Json.Linq.JArray.Parse(IO.File.ReadAllText(IO.Path.Combine(web.Daten, "mirakl-bestellungen.json")))(0)
+        Dim bestellungen As New Newtonsoft.Json.Linq.JArray(Enumerable.Range(1, 11).Select(Function(i)
+                                                                                                 Dim o = vorlage.DeepClone()
+                                                                                                 o("order_id") = "M-" & i
+                                                                                                 Return o
+                                                                                             End Function))
+        IO.File.WriteAllText(IO.Path.Combine(ordner, "mirakl-bestellungen.json"), bestellungen.ToString())
+        Dim mirakl As New WebServices.Dienste(0, ordner)
+        Using db As New Datenbank()
+            db.SyladorTabellenAnlegen()
+            welvoLia.Basis.dbString = db.Verbindung
+            pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.SYLADOR_schnittstellen (name, var1, var2, var4, var5) VALUES ('Truffaut', 'Mirakl', 'MARKT', 'mirakl-schluessel', 'http://127.0.0.1:" & mirakl.Port & "/mirakl')")
+            Assert.Equal("200", CStr(welvoLia.clMirakl.GetOrders("Truffaut", #1/1/2000#)))
+            Assert.Equal(11, HN.Markt.Mirakl.OrderGet.OrderList(0).orders.Count)
+        End Using
+        mirakl.Beenden()
+    End Sub
+
+    <Fact>
     Public Sub ApiConfig_HubUndShopsyncLegenAnUndAendern()
         Assert.False(CBool(welvoLia.clAllgemein.UpdateAPIConfig("talravan", "key-1", "ftp.example", "u", "p", "/up", "/down", "1", "1")))
         Assert.True(CBool(welvoLia.clAllgemein.AddAPIConfig("talravan", "key-1", "ftp.example", "u", "p", "/up", "/down", "1", "1")))

@@ -602,7 +602,7 @@ Public Class clFloraAtHome
                         .message = "OK",
                         .status = "OK",
                         .statusCode = response.StatusCode.ToString(),
-                        .TrackingID = Track.order.barcodes(0).barcode
+                        .TrackingID = String.Join(", ", If(Track.order.barcodes, New Barcode() {}).Select(Function(b) b.barcode))
                     }
 
                     clOrderMiddleware.AddOrderFeedback(OrderFeed3)

@@ -121,49 +121,57 @@ Public Class clMirakl
         Dim request As RestRequest
         Dim response As RestResponse
 
-        request = New RestRequest("api/orders")
+        ' Mirakl returns the orders in pages; the following pages are added to the first one,
+        ' which the import reads, until total_count orders have arrived.
+        Dim offset As Integer = 0
+        Do
+            request = New RestRequest("api/orders")
 
-        request.AddHeader("content-type", "application/json")
-        request.AddHeader("Accept", "application/json")
-        request.AddHeader("Authorization", ALesen(0)(4))
+            request.AddHeader("content-type", "application/json")
+            request.AddHeader("Accept", "application/json")
+            request.AddHeader("Authorization", ALesen(0)(4))
 
-        request.AddQueryParameter("start_date", AbrufDatum.ToString("yyyy-MM-dd'T'HH:mm:ss'Z'"))
-        request.AddQueryParameter("customer_debited", True)
+            request.AddQueryParameter("start_date", AbrufDatum.ToString("yyyy-MM-dd'T'HH:mm:ss'Z'"))
+            request.AddQueryParameter("customer_debited", True)
+            request.AddQueryParameter("offset", offset)
 
-        response = client.Execute(request)
+            response = client.Execute(request)
 
-        If response.Content <> "" Then
+            If response.Content <> "" Then
 
-            Dim jsonObj As Object = JsonConvert.DeserializeObject(response.Content) 'Deserialisierung
+                Dim jsonObj As Object = JsonConvert.DeserializeObject(response.Content) 'Deserialisierung
 
-            If response.StatusCode = Net.HttpStatusCode.OK Then
+                If response.StatusCode = Net.HttpStatusCode.OK Then
 
-                Dim deserializedResponse As Rootobject = JsonConvert.DeserializeObject(Of OrderGet.Rootobject)(response.Content)
+                    Dim deserializedResponse As Rootobject = JsonConvert.DeserializeObject(Of OrderGet.Rootobject)(response.Content)
 
-                AddOrderListe(deserializedResponse)
+                    If offset = 0 Then AddOrderListe(deserializedResponse) Else OrderGet.OrderList(0).orders.AddRange(deserializedResponse.orders)
+                    offset += deserializedResponse.orders.Count
+                    If deserializedResponse.orders.Count > 0 AndAlso offset < deserializedResponse.total_count Then Continue Do
 
-                Return "200"
+                    Return "200"
 
-            ElseIf response.StatusCode = Net.HttpStatusCode.NotFound Then
+                ElseIf response.StatusCode = Net.HttpStatusCode.NotFound Then
 
-                Return "404"
+                    Return "404"
 
-            ElseIf response.StatusCode = Net.HttpStatusCode.InternalServerError Then
+                ElseIf response.StatusCode = Net.HttpStatusCode.InternalServerError Then
 
-                Return "500"
+                    Return "500"
+
+                Else
+
+                    ' Any status other than 200, 404 or 500 is reported as "999".
+                    Return "999"
+
+                End If
 
             Else
 
-                ' Any status other than 200, 404 or 500 is reported as "999".
-                Return "999"
+                Return False
 
             End If
-
-        Else
-
-            Return False
-
-        End If
+        Loop
 
     End Function
 

@@ -3,7 +3,7 @@
 ' one HttpListener on 127.0.0.1. It keeps offers, orders and products in memory and serves the
 ' catalogue and marketplace orders of its data folder: flora-produkte.json (products with
 ' "timestamp" and "status" added / updated / deleted), talravan-bestellungen.json (orders with
-' OrderDate) and mirakl-bestellungen.json (orders with created_date).
+' OrderDate) and mirakl-bestellungen.json (orders with created_date, in pages of offset / max).
 ' Start: mono WebServices.exe [port, default 18080] [data folder, default ./daten]
 Imports System.Globalization
 Imports System.IO
@@ -268,7 +268,9 @@ Public Class Dienste
             Case "api/orders"
                 Dim seit As Date = Datum(a.Werte("start_date"))
                 Dim treffer = _miraklBestellungen.Where(Function(o) Datum(CStr(o("created_date"))) >= seit).ToList()
-                Return New JObject From {{"orders", New JArray(treffer)}, {"total_count", treffer.Count}}
+                Dim ab As Integer = If(a.Werte.ContainsKey("offset"), CInt(a.Werte("offset")), 0)
+                Dim seite As Integer = If(a.Werte.ContainsKey("max"), CInt(a.Werte("max")), 10)
+                Return New JObject From {{"orders", New JArray(treffer.Skip(ab).Take(seite))}, {"total_count", treffer.Count}}
         End Select
         status = 404
         Return Meldung("Not found")
