@@ -23,22 +23,30 @@ Public Class Marktplatz
         End Using
     End Function
 
+    ''' <summary>A database at the version with the Truffaut channel at the given Mirakl address, its
+    ''' article, French and the tax for France.</summary>
+    Private Shared Sub MiraklEinrichten(ByVal db As Datenbank, ByVal version As String, ByVal adresse As String)
+        pelmeRa.Basis.dbUpdate(db.Verbindung, "UPDATE dbo.tVersion SET cVersion = '" & version & "'")
+        db.SyladorTabellenAnlegen()
+        db.WelvoLiaVerbinden()
+        Dim cs As String = db.Verbindung
+        pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tShop (kShop, cName) VALUES (3, 'Truffaut')")
+        pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.SYLADOR_schnittstellen (name, var1, var2, var3, var4, var5, var6, var7, var8, var9, var10, var11, var12, var13, var14, var15, var16) VALUES ('Truffaut', 'Mirakl', 'MARKT', '3', 'mirakl-schluessel', '" & adresse & "/mirakl', '', '1', '1', '1', 'True', 'TRU-', '1', '1', '1', '0', '1')")
+        pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.SYLADOR_tAbgleichConfig (cSchnittstelle, cSchnittstelleName) VALUES ('Mirakl', 'Truffaut')")
+        pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikel (kArtikel, cArtNr, kSteuerklasse, fEKNetto) VALUES (1, 'A-1', 1, 5)")
+        pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tSpracheUsed (kSprache, cNameDeu, cISO2, nStandard) VALUES (2, 'Französisch', 'fr', 0)")
+        pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikelBeschreibung (kArtikel, kSprache, kPlattform, cName) VALUES (1, 1, 1, 'Artikel A-1')")
+        pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tSteuercache (kFirma, kSteuerklasse, cVersandlandIso, cZiellandIso, fSteuersatz, kSteuerzone) VALUES (1, 1, 'DE', 'FR', 20, 1)")
+    End Sub
+
     <Theory>
     <InlineData("1.5.48.0", "SELECT COUNT(*) FROM dbo.tBestellung WHERE cInetBestellNr = 'TRU-TRU-1001-A'")>
     <InlineData("1.6.0.0", "SELECT COUNT(*) FROM Verkauf.tAuftrag WHERE cExterneAuftragsnummer = 'TRU-TRU-1001-A'")>
+    <InlineData("1.10.0.0", "SELECT COUNT(*) FROM Verkauf.tAuftrag WHERE cExterneAuftragsnummer = 'TRU-TRU-1001-A'")>
     Public Sub Mirakl_BestellungenWerdenEinmalInJtlAngelegt(ByVal version As String, ByVal zaehlen As String)
         Using db As New Datenbank()
-            pelmeRa.Basis.dbUpdate(db.Verbindung, "UPDATE dbo.tVersion SET cVersion = '" & version & "'")
-            db.SyladorTabellenAnlegen()
-            db.WelvoLiaVerbinden()
+            MiraklEinrichten(db, version, web.Adresse)
             Dim cs As String = db.Verbindung
-            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tShop (kShop, cName) VALUES (3, 'Truffaut')")
-            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.SYLADOR_schnittstellen (name, var1, var2, var3, var4, var5, var6, var7, var8, var9, var10, var11, var12, var13, var14, var15, var16) VALUES ('Truffaut', 'Mirakl', 'MARKT', '3', 'mirakl-schluessel', '" & web.Adresse & "/mirakl', '', '1', '1', '1', 'True', 'TRU-', '1', '1', '1', '0', '1')")
-            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.SYLADOR_tAbgleichConfig (cSchnittstelle, cSchnittstelleName) VALUES ('Mirakl', 'Truffaut')")
-            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikel (kArtikel, cArtNr, kSteuerklasse, fEKNetto) VALUES (1, 'A-1', 1, 5)")
-            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tSpracheUsed (kSprache, cNameDeu, cISO2, nStandard) VALUES (2, 'Französisch', 'fr', 0)")
-            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tArtikelBeschreibung (kArtikel, kSprache, kPlattform, cName) VALUES (1, 1, 1, 'Artikel A-1')")
-            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tSteuercache (kFirma, kSteuerklasse, cVersandlandIso, cZiellandIso, fSteuersatz, kSteuerzone) VALUES (1, 1, 'DE', 'FR', 20, 1)")
             Dim meldungen = MitAntwort(Sub() welvoLia.clOrderMiddleware.GetOpenOrderList(cs, "JTL", "Mirakl", "Truffaut", "2026-12-01", "Manuell"), "OK")
             Assert.Equal({"Bestellungen erfolgreich angelegt."}, meldungen)
             Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, zaehlen))
@@ -52,6 +60,21 @@ Public Class Marktplatz
             ' Two lines with 2.45 shipping each: the order's 4.90 shipping is booked once.
             Assert.Equal(44.8D, Math.Round(CDec(pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT fAuftragswertBrutto FROM Verkauf.lvAuftragsverwaltung")), 1))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub Mirakl_ohneMailAufAltemSchema_neuerKundeVonHeute()
+        Dim mirakl = web.MiraklMit(1, Sub(i, o) o("customer_notification_email") = "")
+        Using db As New Datenbank()
+            MiraklEinrichten(db, "1.2.0.0", "http://127.0.0.1:" & mirakl.Port)
+            Dim cs As String = db.Verbindung
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO dbo.tAdresse (kKunde, cMail, nTyp, nStandard) VALUES (99, '', 1, 1)")
+            Assert.Equal({"Bestellungen erfolgreich angelegt."}, MitAntwort(Sub() welvoLia.clOrderMiddleware.GetOpenOrderList(cs, "JTL", "Mirakl", "Truffaut", "2026-12-01", "Manuell"), "OK"))
+            Dim kKunde As String = pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT kKunde FROM dbo.tBestellung WHERE cInetBestellNr = 'TRU-TRU-1001-A'")
+            Assert.NotEqual("99", kKunde)
+            Assert.Equal(Date.Today, CDate(pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT dErstellt FROM dbo.tkunde WHERE kKunde = " & kKunde)).Date)
+        End Using
+        mirakl.Beenden()
     End Sub
 
     <Fact>

@@ -16,6 +16,22 @@ Public Class WebDienste
         Next
     End Sub
 
+    ''' <summary>A further stand-in whose Mirakl serves copies of the data folder's first order,
+    ''' each changed by the action with its number.</summary>
+    Public Function MiraklMit(ByVal anzahl As Integer, ByVal aendern As Action(Of Integer, Newtonsoft.Json.Linq.JToken)) As WebServices.Dienste
+        Dim ordner As String = IO.Path.Combine(IO.Path.GetTempPath(), "sylador-mirakl-" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(ordner)
+        Dim vorlage = Newtonsoft.Json.Linq.JArray.Parse(IO.File.ReadAllText(IO.Path.Combine(Daten, "mirakl-bestellungen.json")))(0)
+        Dim liste As New Newtonsoft.Json.Linq.JArray
+        For i As Integer = 1 To anzahl
+            Dim o = vorlage.DeepClone()
+            aendern(i, o)
+            liste.Add(o)
+        Next
+        IO.File.WriteAllText(IO.Path.Combine(ordner, "mirakl-bestellungen.json"), liste.ToString())
+        Return New WebServices.Dienste(0, ordner)
+    End Function
+
     Public ReadOnly Property Adresse As String
         Get
             Return "http://127.0.0.1:" & Dienste.Port

@@ -56,16 +56,7 @@ Public Class Webdienstaufrufe
 
     <Fact>
     Public Sub Mirakl_HoltAlleSeitenDerBestellungen()
-        Dim ordner As String = IO.Path.Combine(IO.Path.GetTempPath(), "sylador-mirakl-" & Guid.NewGuid().ToString("N"))
-        IO.Directory.CreateDirectory(ordner)
-        Dim vorlage = Newtonsoft.Json.Linq.JArray.Parse(IO.File.ReadAllText(IO.Path.Combine(web.Daten, "mirakl-bestellungen.json")))(0)
-        Dim bestellungen As New Newtonsoft.Json.Linq.JArray(Enumerable.Range(1, 11).Select(Function(i)
-                                                                                                 Dim o = vorlage.DeepClone()
-                                                                                                 o("order_id") = "M-" & i
-                                                                                                 Return o
-                                                                                             End Function))
-        IO.File.WriteAllText(IO.Path.Combine(ordner, "mirakl-bestellungen.json"), bestellungen.ToString())
-        Dim mirakl As New WebServices.Dienste(0, ordner)
+        Dim mirakl = web.MiraklMit(11, Sub(i, o) o("order_id") = "M-" & i)
         Using db As New Datenbank()
             db.SyladorTabellenAnlegen()
             welvoLia.Basis.dbString = db.Verbindung

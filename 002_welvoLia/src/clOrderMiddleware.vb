@@ -228,10 +228,9 @@ Public Class clOrderMiddleware
                 For Each DUOOrder In clTalraVan.OrderList(0).Data
                     Dim auftragsnummer As String = ""
 
-                    ' The dots are removed from the ERP version and the result is compared as text
-                    ' against "1600". That comparison decides whether the lookup uses
-                    ' Verkauf.tAuftrag or dbo.tBestellung.
-                    If Basis.ERPVersion.Replace(".", "") >= "1600" Then
+                    ' The ERP version is compared with 1.6, as in JTLCreateOrder. That comparison
+                    ' decides whether the lookup uses Verkauf.tAuftrag or dbo.tBestellung.
+                    If New Version(Basis.ERPVersion) >= New Version(1, 6, 0, 0) Then
                         auftragsnummer = dbAbfrageEinfach(Basis.dbString, "SELECT kAuftrag FROM Verkauf.tAuftrag WHERE cExterneAuftragsnummer = '" & SqlText(SchnittstellenListe(0)(11) & DUOOrder.DealerCarts(0).OrderId) & "'")
                     Else
                         auftragsnummer = dbAbfrageEinfach(Basis.dbString, "SELECT kBestellung FROM dbo.tBestellung WHERE cInetBestellNr = '" & SqlText(SchnittstellenListe(0)(11) & DUOOrder.DealerCarts(0).OrderId) & "'")
@@ -391,11 +390,12 @@ Public Class clOrderMiddleware
                         clOrderData.AddOrderList(Auftrag)
                         Dim kAuftrag As String = JTLCreateOrder(Basis.dbString)
 
-                        ' Only a non-empty key clears the staged order. An empty key skips
+                        ' The staged order is cleared either way. An empty or 0 key skips
                         ' positions, payment and logging for this order.
-                        If kAuftrag <> "" Then
+                        If kAuftrag <> "" AndAlso kAuftrag <> "0" Then
                             If clOrderData.OrderListe IsNot Nothing Then clOrderData.OrderListe.Clear()
                         Else
+                            If clOrderData.OrderListe IsNot Nothing Then clOrderData.OrderListe.Clear()
                             Continue For
                         End If
 
@@ -529,7 +529,7 @@ Public Class clOrderMiddleware
                     End If
 
                     Dim strOrderID As String = ""
-                    If Basis.ERPVersion.Replace(".", "") >= "1600" Then
+                    If New Version(Basis.ERPVersion) >= New Version(1, 6, 0, 0) Then
                         strOrderID = dbAbfrageEinfach(Basis.dbString, "SELECT kAuftrag FROM Verkauf.tAuftrag WHERE cExterneAuftragsnummer = '" & SqlText(SchnittstellenListe(0)(11) & ExternOrder.order_id) & "'")
                     Else
                         strOrderID = dbAbfrageEinfach(Basis.dbString, "SELECT kBestellung FROM dbo.tBestellung WHERE cInetBestellNr = '" & SqlText(SchnittstellenListe(0)(11) & ExternOrder.order_id) & "'")
@@ -681,11 +681,12 @@ Public Class clOrderMiddleware
                     clOrderData.AddOrderList(Auftrag)
                     Dim kAuftrag As String = JTLCreateOrder(Basis.dbString)
 
-                    ' Only a non-empty key clears the staged order. With an empty key the order is
+                    ' The staged order is cleared either way. With an empty or 0 key the order is
                     ' left out of this run.
-                    If kAuftrag <> "" Then
+                    If kAuftrag <> "" AndAlso kAuftrag <> "0" Then
                         If clOrderData.OrderListe IsNot Nothing Then clOrderData.OrderListe.Clear()
                     Else
+                        If clOrderData.OrderListe IsNot Nothing Then clOrderData.OrderListe.Clear()
                         Continue For
                     End If
 

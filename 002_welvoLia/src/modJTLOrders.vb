@@ -6,14 +6,15 @@ Class modJTLOrders
     ''' </summary>
     Public Shared Function JTLCreateOrder(ByVal dbString As String)
         Dim nEntwicklerversion As String = ERPVersion.Replace(".", "")
-        ' Declared outside the loop, so if creating an order throws, this keeps the key of the
-        ' previous order, or 0 for the first. The steps after creation still run with that value.
+        ' Declared outside the loop and set to 0 for each order, so an order whose creation
+        ' fails keeps 0, skips the steps after creation and is returned as 0.
         Dim nshopset As Integer
 
         For Each Order As clOrderData.Order In clOrderData.OrderListe
+            nshopset = 0
             ' An existing customer is matched only by the billing e-mail on an address with nTyp =
-            ' 1. No match leads to a new customer and a new customer number.
-            Dim kKunde As String = pelmeRa.Basis.dbAbfrageEinfach(Basis.dbString, "SELECT kKunde FROM dbo.tAdresse WHERE cMail = '" & SqlText(Order.cRAMail) & "' AND nTyp = 1")
+            ' 1. No match, or no e-mail, leads to a new customer and a new customer number.
+            Dim kKunde As String = If(Order.cRAMail = "", "", pelmeRa.Basis.dbAbfrageEinfach(Basis.dbString, "SELECT kKunde FROM dbo.tAdresse WHERE cMail = '" & SqlText(Order.cRAMail) & "' AND nTyp = 1"))
             Dim nKundenNr As Integer = 0
             Dim cKundenNr As String
             If kKunde = "" Or kKunde.Length <= 0 Then
@@ -21,9 +22,10 @@ Class modJTLOrders
                 ' branch runs. The number is consumed even if no branch below matches.
                 cKundenNr = pelmeRa.JTL.spNaechsteNummer(Basis.dbString, "Kunde", Order.kFirma)
                 Dim sql As String = ""
-                ' The version strings are compared as text, character by character, not as
-                ' numbers. "1600" sorts above "15370" because '6' > '5', so the branch order
-                ' decides which procedure runs, and the first matching branch wins.
+                ' From 1.6 on the version is compared as a version, so 1.10 counts above 1.6. Below
+                ' it the version strings are compared as text, character by character. "1600"
+                ' sorts above "15370" because '6' > '5', so the branch order decides which
+                ' procedure runs, and the first matching branch wins.
                 If nEntwicklerversion <= "10118" Then
                     Using DBConn As New SqlClient.SqlConnection(Basis.dbString)
                         DBConn.Open()
@@ -34,13 +36,13 @@ Class modJTLOrders
                                       "kKundenGruppe, nDrittland, nZahlungsziel, kSprache, cISO, cBundesland, cHerkunft, cKassenKunde, cStatus, " &
                                       "cHRNr, kZahlungsart, nDebitorennr, cSteuerNr, nKreditlimit, kKundenDrucktext, nMahnstopp, nMahnrhytmus) " &
                                     "Values ( '" & nKundenNr & "', '0', '0', '" & cKundenNr & "', '" & SqlText(Order.cRAFirma) & "', '" & SqlText(Order.cRAAnrede) & "', '" & SqlText(Order.cRATitel) & "', '" & SqlText(Order.cRAVorname) & "', '" & SqlText(Order.cRAName) & "', " &
-                                                "'" & SqlText(Order.cRAStrasse) & "', '" & SqlText(Order.cRAPLZ) & "', '" & SqlText(Order.cRAOrt) & "', '" & SqlText(Order.cRALand) & "', '" & SqlText(Order.cRATel) & "', '" & SqlText(Order.cRAFax) & "', '" & SqlText(Order.cRAMail) & "', '', " & Date.Now.ToString("yyyy-MM-dd") & ", 'Y', '" & SqlText(Order.cRAMobil) & "', 'N', '0', '" & SqlText(Order.cRAUSTID) & "', " &
+                                                "'" & SqlText(Order.cRAStrasse) & "', '" & SqlText(Order.cRAPLZ) & "', '" & SqlText(Order.cRAOrt) & "', '" & SqlText(Order.cRALand) & "', '" & SqlText(Order.cRATel) & "', '" & SqlText(Order.cRAFax) & "', '" & SqlText(Order.cRAMail) & "', '', '" & Date.Now.ToString("yyyy-MM-dd") & "', 'Y', '" & SqlText(Order.cRAMobil) & "', 'N', '0', '" & SqlText(Order.cRAUSTID) & "', " &
                                                 " 'N', '" & SqlText(Order.cRAZusatz) & "', '', '', '0', '" & SqlText(Order.cRAAdressZusatz) & "', '', '', 'N', '" & SqlText(Order.cRAPostID) & "', '" & Order.kKundenGruppe & "', '0', '0', '" & Order.kSprache & "', '" & SqlText(Order.cRAISO) & "', '" & SqlText(Order.cRABundesland) & "', '" & SqlText(Order.cHerkunft) & "', 'N', '', '" & SqlText(Order.cHRNr) & "', '" & Order.kZahlungsart & "', '0', '', '0', '', '0', '0')"
                         Dim C As New SqlClient.SqlCommand(sql, DBConn)
                         Dim rowsAffected As Integer = C.ExecuteNonQuery
                         DBConn.Close()
                     End Using
-                ElseIf nEntwicklerversion >= "1600" Then
+                ElseIf New Version(ERPVersion) >= New Version(1, 6, 0, 0) Then
                     nKundenNr = pelmeRa.JTL.spkundeInsertAb16(Basis.dbString, 1, 0, 0, cKundenNr, Order.cRAFirma, Order.cRAAnrede, Order.cRATitel, Order.cRAVorname, Order.cRAName, Order.cRAStrasse, Order.cRAPLZ, Order.cRAOrt, Order.cRALand, Order.cRATel, Order.cRAFax, Order.cRAMail, Order.cRAMobil, 0, Order.cRAUSTID, "N", Order.cRAZusatz, "", 0, Order.cRAAdressZusatz, "", "", "N", Order.cRAPostID, Order.kKundenGruppe, 0, 0, Order.kSprache, Order.cRAISO, Order.cRABundesland, Order.cHerkunft, Order.cHRNr, Order.kZahlungsart, 0, "", 0, 0, 0, 0, Order.kFirma, 0.0, 0, 0, 0)
                 ElseIf nEntwicklerversion >= "15370" Then
                     nKundenNr = pelmeRa.JTL.spkundeInsertAb15370(Basis.dbString, 1, 0, 0, cKundenNr, Order.cRAFirma, Order.cRAAnrede, Order.cRATitel, Order.cRAVorname, Order.cRAName, Order.cRAStrasse, Order.cRAPLZ, Order.cRAOrt, Order.cRALand, Order.cRATel, Order.cRAFax, Order.cRAMail, Order.cRAMobil, 0, Order.cRAUSTID, "N", Order.cRAZusatz, "", 0, Order.cRAAdressZusatz, "", "", "N", Order.cRAPostID, Order.kKundenGruppe, 0, 0, Order.kSprache, Order.cRAISO, Order.cRABundesland, Order.cHerkunft, Order.cHRNr, Order.kZahlungsart, 0, "", 0, 0, 0, 0, Order.kFirma, 0.0, 0, 0, 0)
@@ -56,7 +58,7 @@ Class modJTLOrders
                                      "kKundenGruppe, nDrittland, nZahlungsziel, kSprache, cISO, cBundesland, cHerkunft, cKassenKunde, cStatus, " &
                                      "cHRNr, kZahlungsart, nDebitorennr, cSteuerNr, nKreditlimit, kKundenDrucktext, nMahnstopp, nMahnrhythmus) " &
                                  "Values ( '" & nKundenNr & "', '0', '0', '" & cKundenNr & "', '" & SqlText(Order.cRAFirma) & "', '" & SqlText(Order.cRAAnrede) & "', '" & SqlText(Order.cRATitel) & "', '" & SqlText(Order.cRAVorname) & "', '" & SqlText(Order.cRAName) & "', " &
-                                             "'" & SqlText(Order.cRAStrasse) & "', '" & SqlText(Order.cRAPLZ) & "', '" & SqlText(Order.cRAOrt) & "', '" & SqlText(Order.cRALand) & "', '" & SqlText(Order.cRATel) & "', '" & SqlText(Order.cRAFax) & "', '" & SqlText(Order.cRAMail) & "', '', " & Date.Now.ToString("yyyy-MM-dd") & ", 'Y', '" & SqlText(Order.cRAMobil) & "', 'N', '0', '" & SqlText(Order.cRAUSTID) & "', " &
+                                             "'" & SqlText(Order.cRAStrasse) & "', '" & SqlText(Order.cRAPLZ) & "', '" & SqlText(Order.cRAOrt) & "', '" & SqlText(Order.cRALand) & "', '" & SqlText(Order.cRATel) & "', '" & SqlText(Order.cRAFax) & "', '" & SqlText(Order.cRAMail) & "', '', '" & Date.Now.ToString("yyyy-MM-dd") & "', 'Y', '" & SqlText(Order.cRAMobil) & "', 'N', '0', '" & SqlText(Order.cRAUSTID) & "', " &
                                              " 'N', '" & SqlText(Order.cRAZusatz) & "', '', '', '0', '" & SqlText(Order.cRAAdressZusatz) & "', '', '', 'N', '" & SqlText(Order.cRAPostID) & "', '" & Order.kKundenGruppe & "', '0', '0', '" & Order.kSprache & "', '" & SqlText(Order.cRAISO) & "', '" & SqlText(Order.cRABundesland) & "', '" & SqlText(Order.cHerkunft) & "', 'N', '', '" & SqlText(Order.cHRNr) & "', '" & Order.kZahlungsart & "', '0', '', '0', '', '0', '0')"
                         Dim C As New SqlClient.SqlCommand(sql, DBConn)
                         Dim rowsAffected As Integer = C.ExecuteNonQuery
@@ -78,7 +80,7 @@ Class modJTLOrders
             ' Below 1600, the addresses go into their own tables first and their keys are passed
             ' when the order is created. From 1600 on, the order is created first and the
             ' addresses are attached to it afterwards.
-            If nEntwicklerversion < "1600" Then
+            If New Version(ERPVersion) < New Version(1, 6, 0, 0) Then
                 Dim nRechnungsadresse As Integer = pelmeRa.JTL.spGetAndUpdatePK(Basis.dbString, "trechnungsadresse")
                 Dim nLieferadresse As Integer
 
@@ -91,13 +93,13 @@ Class modJTLOrders
                     "VALUES('" & nRechnungsadresse & "', '" & nKundenNr & "', '" & SqlText(Order.cRAFirma) & "', '" & SqlText(Order.cRAAnrede) & "', '" & SqlText(Order.cRATitel) & "', '" & SqlText(Order.cRAVorname) & "', '" & SqlText(Order.cRAName) & "', '" & SqlText(Order.cRAStrasse) & "', " &
                     "'" & SqlText(Order.cRAPLZ) & "', '" & SqlText(Order.cRAOrt) & "', '" & SqlText(Order.cRALand) & "', '" & SqlText(Order.cRATel) & "', '" & SqlText(Order.cRAZusatz) & "', '" & SqlText(Order.cRAAdressZusatz) & "', '" & SqlText(Order.cRAPostID) & "', '" & SqlText(Order.cRAMobil) & "', '" & SqlText(Order.cRAMail) & "', '" & SqlText(Order.cRAFax) & "', '" & SqlText(Order.cRABundesland) & "', '" & SqlText(Order.cRAISO) & "', '" & cKundenNr & "', '')"
                     Dim C As New SqlClient.SqlCommand(sql, DBConn)
-                    ' A failing insert is ignored. The key drawn from spGetAndUpdatePK is still
-                    ' passed to the order as the billing address.
+                    ' A failing insert skips the order, so no order points to a missing billing
+                    ' address; it is returned as 0.
                     Try
                         Dim rowsAffected As Integer = C.ExecuteNonQuery
 
                     Catch ex As Exception
-
+                        Continue For
                     End Try
                     DBConn.Close()
                 End Using
@@ -109,13 +111,12 @@ Class modJTLOrders
                     Dim sql = "INSERT INTO dbo.tlieferadresse (kLieferAdresse,kKunde,cFirma,cAnrede,cTitel,cVorname,cName,cStrasse,cPLZ,cOrt,cLand,cTel,cZusatz,cAdressZusatz,cPostID,cMobil,cMail,cFax,cBundesland,cISO) " &
                 "VALUES('" & nLieferadresse & "', '" & nKundenNr & "','" & SqlText(Order.cLAFirma) & "', '" & SqlText(Order.cLAAnrede) & "', '" & SqlText(Order.cLATitel) & "', '" & SqlText(Order.cLAVorname) & "', '" & SqlText(Order.cLAName) & "', '" & SqlText(Order.cLAStrasse) & "', '" & SqlText(Order.cLAPLZ) & "', '" & SqlText(Order.cLAOrt) & "', '" & SqlText(Order.cLALand) & "', '" & SqlText(Order.cLATel) & "', '" & SqlText(Order.cLAZusatz) & "', '" & SqlText(Order.cLAAdressZusatz) & "', '" & SqlText(Order.cLAPostID) & "', '" & SqlText(Order.cLAMobil) & "', '" & SqlText(Order.cLAMail) & "', '" & SqlText(Order.cLAFax) & "', '" & SqlText(Order.cLABundesland) & "', '" & SqlText(Order.cLAISO) & "')"
                     Dim C As New SqlClient.SqlCommand(sql, DBConn)
-                    ' A failing insert is ignored. The key drawn from spGetAndUpdatePK is still
-                    ' passed to the order as the delivery address.
+                    ' A failing insert skips the order, as for the billing address.
                     Try
 
                         Dim rowsAffected As Integer = C.ExecuteNonQuery
                     Catch ex As Exception
-
+                        Continue For
                     End Try
                     DBConn.Close()
                 End Using
@@ -127,8 +128,8 @@ Class modJTLOrders
                 ' call below; the external order number goes in cInetBestellnr.
                 Dim cVATNumber As String = pelmeRa.JTL.spNaechsteNummer(Basis.dbString, "Auftrag", Order.kFirma)
 
-                ' An exception here is only written to the console, and the loop goes on with the
-                ' next order.
+                ' An exception here is written to the console, and the loop goes on with the next
+                ' order.
                 Try
                     If nEntwicklerversion <= "10118" Then
                         nshopset = pelmeRa.JTL.spBestellungAnlegen(Basis.dbString, 1, Order.kBenutzer, 0, 0, nKundenNr, cVATNumber, "B", "", CDate(Date.Now.ToString("yyyy-MM-dd")), 0, Order.kVersandArt, 0, 0, 0, "", Nothing, "", "N", "N", Nothing, 0, "", "EUR", 1, Order.kShop, Order.kFirma, 0, 1, 1, 0, Nothing, Nothing, Order.cExterneAuftragsnummer, Order.kZahlungsartOrder, nLieferadresse, nRechnungsadresse, 0, 0, "", Nothing, Nothing, "", "", 0, Order.kFarbe, 0, "", 0, 0, 0, 0, Nothing, 0, 0, "", 0)
@@ -144,10 +145,11 @@ Class modJTLOrders
                 Catch ex As Exception
                     Console.WriteLine(ex.ToString)
                 End Try
+                If nshopset = 0 Then Continue For
 
             End If
 
-            If nEntwicklerversion >= "1600" Then
+            If New Version(ERPVersion) >= New Version(1, 6, 0, 0) Then
                 Dim nStandard As Integer = 0
                 Dim lAZhl As Integer = 0
                 Dim lAProise As Integer = 0
@@ -163,22 +165,23 @@ Class modJTLOrders
                 Dim fFaktor_D11 As Decimal = Convert.ToDouble(pelmeRa.Basis.dbAbfrageEinfach(Basis.dbString, "SELECT fFaktor FROM dbo.tWaehrung WHERE cEAMapping = '" & cWaehrung2 & "'"))
                 Dim cVerkaufsbelegnummer As String = pelmeRa.JTL.spNaechsteNummer(Basis.dbString, "Auftrag", Order.kFirma)
 
-                ' An exception here is only written to the console. The address and total steps
-                ' below still run with whatever nshopset then holds.
+                ' An exception here is written to the console. With no order created, the address
+                ' and total steps below are skipped.
                 Try
-                    ' These are checked from newest to oldest, because a text value at or above
-                    ' "1800" also passes the "1700" and "1600" tests. The 1600 variant takes two
-                    ' trailing zeros where the others take swkurs.
-                    If nEntwicklerversion >= "1800" Then
+                    ' These are checked from newest to oldest, because a version at or above 1.8
+                    ' also passes the 1.7 and 1.6 tests. The 1600 variant takes two trailing
+                    ' zeros where the others take swkurs.
+                    If New Version(ERPVersion) >= New Version(1, 8, 0, 0) Then
                         nshopset = pelmeRa.JTL.BestellungAnlegenAb18(Basis.dbString, Order.kBenutzer, Convert.ToInt32(nKundenNr), cVerkaufsbelegnummer, 1, nStandard, 0, "N", Order.cWaehrung, Convert.ToDecimal(1.0), Order.kShop, kFirmaHistory, Order.kPlattform, Order.kSpracheOrder, Order.cExterneAuftragsnummer, 0, "", "", 0, Convert.ToDecimal(0.0), Land4Bestellung, "", cWaehrung2, fFaktor_D11, Order.kVersandArt, Order.nZahlungsziel, "", "", Convert.ToDecimal(0.0), lAZhl, lAProise, lAPRab, lARbe, 0, 0, 0, Order.kZahlungsartOrder, 0, 0, 0, 0, "", 0, Order.cUstId, 0, 0, 0, 0, "", "", Order.dExternesErstelldatum.Value, Order.kFarbe, Convert.ToDecimal(0.0), 0, 0, 0, cKundenNr, Order.kKundengruppeOrder, Date.Now.ToString("yyyy-MM-dd HH: mm:ss"), "", Order.cRAUSTID, swkurs)
-                    ElseIf nEntwicklerversion >= "1700" Then
+                    ElseIf New Version(ERPVersion) >= New Version(1, 7, 0, 0) Then
                         nshopset = pelmeRa.JTL.BestellungAnlegenAb17(Basis.dbString, Order.kBenutzer, Convert.ToInt32(nKundenNr), cVerkaufsbelegnummer, 1, nStandard, 0, "N", Order.cWaehrung, Convert.ToDecimal(1.0), Order.kShop, kFirmaHistory, Order.kPlattform, Order.kSpracheOrder, Order.cExterneAuftragsnummer, 0, "", "", 0, Convert.ToDecimal(0.0), Land4Bestellung, "", cWaehrung2, fFaktor_D11, Order.kVersandArt, Order.nZahlungsziel, "", "", Convert.ToDecimal(0.0), lAZhl, lAProise, lAPRab, lARbe, 0, 0, 0, Order.kZahlungsartOrder, 0, 0, 0, 0, "", 0, Order.cUstId, 0, 0, 0, 0, "", "", Order.dExternesErstelldatum.Value, Order.kFarbe, Convert.ToDecimal(0.0), 0, 0, 0, cKundenNr, Order.kKundengruppeOrder, Date.Now.ToString("yyyy-MM-dd HH: mm:ss"), "", Order.cRAUSTID, swkurs)
-                    ElseIf nEntwicklerversion >= "1600" Then
+                    ElseIf New Version(ERPVersion) >= New Version(1, 6, 0, 0) Then
                         nshopset = pelmeRa.JTL.BestellungAnlegenAb16(Basis.dbString, Order.kBenutzer, Convert.ToInt32(nKundenNr), cVerkaufsbelegnummer, 1, nStandard, 0, "N", Order.cWaehrung, Convert.ToDecimal(1.0), Order.kShop, kFirmaHistory, Order.kPlattform, Order.kSpracheOrder, Order.cExterneAuftragsnummer, 0, "", "", 0, Convert.ToDecimal(0.0), Land4Bestellung, "", cWaehrung2, fFaktor_D11, Order.kVersandArt, Order.nZahlungsziel, "", "", Convert.ToDecimal(0.0), lAZhl, lAProise, lAPRab, lARbe, 0, 0, 0, Order.kZahlungsartOrder, 0, 0, 0, 0, "", 0, Order.cUstId, 0, 0, 0, 0, "", "", Order.dExternesErstelldatum.Value, Order.kFarbe, Convert.ToDecimal(0.0), 0, 0, 0, cKundenNr, Order.kKundengruppeOrder, Date.Now.ToString("yyyy-MM-dd HH: mm:ss"), "", Order.cRAUSTID, 0, 0)
                     End If
                 Catch ex As Exception
                     Console.WriteLine(ex.ToString)
                 End Try
+                If nshopset = 0 Then Continue For
 
                 ' This must run after the order is created, because it needs nshopset. The
                 ' delivery and billing calls differ only in their source fields and the
@@ -233,8 +236,7 @@ Class modJTLOrders
             kStSchl = Convert.ToInt32(pelmeRa.Basis.dbAbfrageEinfach(dbString, "SELECT kStSchl FROM dbo.tSteuersatz WHERE kSteuerzone = '" & SqlText(kSteuerzone) & "' AND kSteuerklasse = '" & kSteuerklasse & "'"))
             fEKNetto = "0.00"
         End If
-        Dim nEntwicklerversion As String = ERPVersion.Replace(".", "")
-        If nEntwicklerversion < "1600" Then
+        If New Version(ERPVersion) < New Version(1, 6, 0, 0) Then
             Dim kKunde As String = pelmeRa.Basis.dbAbfrageEinfach(dbString, "SELECT kKunde FROM dbo.tBestellung WHERE kBestellung = '" & SqlText(kBestellung) & "'")
             ' When the customer's default billing address (nStandard = 1, nTyp = 1) is outside
             ' "DE" and carries a VAT ID, the rate is set to 0. Without a VAT ID the passed rate
