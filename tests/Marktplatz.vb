@@ -50,15 +50,17 @@ Public Class Marktplatz
             Dim meldungen = MitAntwort(Sub() welvoLia.clOrderMiddleware.GetOpenOrderList(cs, "JTL", "Mirakl", "Truffaut", "2026-12-01", "Manuell"), "OK")
             Assert.Equal({"Bestellungen erfolgreich angelegt."}, meldungen)
             Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, zaehlen))
-            ' The second import, from the window: nothing new, and the grid lists the order.
+            ' The second import, from the window: nothing new, and the grid lists the order and
+            ' the shop's order that came another way.
+            pelmeRa.Basis.dbUpdate(cs, "INSERT INTO Verkauf.tAuftrag (kAuftrag, kShop, cAuftragsNr) VALUES (500, 3, 'AU-500')")
             Dim zeilen As Integer
             Abholen(zeilen)
-            Assert.Equal(1, zeilen)
+            Assert.Equal(2, zeilen)
             Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, zaehlen))
             Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM dbo.SYLADOR_tBestellung WHERE cMarktplatzBestellung LIKE '%TRU-1001-A'"))
             Assert.NotEqual("", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT dLastImport FROM dbo.SYLADOR_tAbgleichConfig WHERE cSchnittstelleName = 'Truffaut'"))
             ' Two lines with 2.45 shipping each: the order's 4.90 shipping is booked once.
-            Assert.Equal(44.8D, Math.Round(CDec(pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT fAuftragswertBrutto FROM Verkauf.lvAuftragsverwaltung")), 1))
+            Assert.Equal(44.8D, Math.Round(CDec(pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT fAuftragswertBrutto FROM Verkauf.lvAuftragsverwaltung WHERE kAuftrag <> 500")), 1))
         End Using
     End Sub
 

@@ -144,7 +144,7 @@ Module modDbAbfragenJTL
                                     SYLADOR_tBestellung.cStatus AS 'Sylador Status'
                                     FROM Verkauf.lvAuftragsverwaltung 
                                     LEFT JOIN dbo.SYLADOR_tBestellung ON SYLADOR_tBestellung.cWawiBestellung = kAuftrag AND SYLADOR_tBestellung.kShop = '" & SqlText(kShop) & "'
-                                    WHERE nLieferstatus = '" & SqlText(nStatus) & "' AND kShop = '" & SqlText(kShop) & "'"
+                                    WHERE nLieferstatus = '" & SqlText(nStatus) & "' AND lvAuftragsverwaltung.kShop = '" & SqlText(kShop) & "'"
         Return ReturnString
     End Function
 End Module
