@@ -66,6 +66,9 @@ Public Class TDEU
                 End Using
             Catch ex As Exception
                 Console.WriteLine(ex.Message)
+                ' The partial file is closed and removed, so nothing half-written is sent.
+                oWriter.Close()
+                File.Delete(dtStream.Name)
                 ' This return comes before the SYLADOR entry, so a failed order stays pending and
                 ' is picked up again on the next call.
                 Return "False"
@@ -130,6 +133,9 @@ Public Class TDEU
                 End Using
             Catch ex As Exception
                 Console.WriteLine(ex.Message)
+                ' The partial file is closed and removed, so nothing half-written is sent.
+                oWriter.Close()
+                File.Delete(dtStream.Name)
                 ' No SYLADOR entry is written on failure, so the supplier order is retried on the
                 ' next call.
                 Return "False"
@@ -203,7 +209,7 @@ Public Class TDEU
 
                             ' The currency is always written as EUR, and the net price is passed
                             ' on exactly as the database returns it.
-                            oWriter.WriteLine(cLieferscheinNr & ";" & dErstellt & ";" & cFirma & ";" & cVorname & ";" & cName & ";" & cStrasse & ";" & cPLZ & ";" & cOrt & ";" & cISO & ";" & fAnzahl & ";" & cArtNr & ";" & cName1 & ";" & "EUR" & ";" & cPreis)
+                            oWriter.WriteLine(cLieferscheinNr & ";" & dErstellt & ";" & CsvFeld(cFirma) & ";" & CsvFeld(cVorname) & ";" & CsvFeld(cName) & ";" & CsvFeld(cStrasse) & ";" & CsvFeld(cPLZ) & ";" & CsvFeld(cOrt) & ";" & CsvFeld(cISO) & ";" & fAnzahl & ";" & CsvFeld(cArtNr) & ";" & CsvFeld(cName1) & ";" & "EUR" & ";" & cPreis)
                         Else
                             Return "False"
                         End If
@@ -214,6 +220,9 @@ Public Class TDEU
                 End Using
             Catch ex As Exception
                 Console.WriteLine(ex.Message)
+                ' The partial file is closed and removed, so nothing half-written is sent.
+                oWriter.Close()
+                File.Delete(dtStream.Name)
                 Return "False"
             End Try
             oWriter.Close()
@@ -225,6 +234,15 @@ Public Class TDEU
         Else
             Return "False"
         End If
+    End Function
+
+    ''' <summary>
+    ''' Puts a field holding a semicolon, quote or line break in quotes, with inner quotes doubled,
+    ''' so it stays one column. Other fields are written as they are.
+    ''' </summary>
+    Private Shared Function CsvFeld(wert As String) As String
+        If wert.IndexOfAny({";"c, """"c, ControlChars.Cr, ControlChars.Lf}) < 0 Then Return wert
+        Return """" & wert.Replace("""", """""") & """"
     End Function
 
 #End Region
