@@ -53,6 +53,10 @@ Public Class PlattformenUndWorker
                 Dim log = EinDurchlauf(f, 60)
                 Assert.Contains("SUCCESS: Order 21 was send", log.Text)
                 Assert.Contains("SUCCESS: Tracking 21 received", log.Text)
+                ' An active interface without its type cannot be read again: the run's error is shown.
+                pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.SYLADOR_schnittstellen (name, var1, var10) VALUES ('Ohne Typ', 'Flora@Home', 'True')")
+                Klicken(f, "cmdStop_Click")
+                Assert.Contains("ERROR: ", EinDurchlauf(f, 60).Text)
                 Klicken(f, "cmdStop_Click")
             End Using
             Assert.Equal("700", pelmeRa.Basis.dbAbfrageEinfach(db.Verbindung, "SELECT nStatus FROM dbo.tLieferantenBestellung WHERE kLieferantenBestellung = 21"))
@@ -78,6 +82,17 @@ Public Class PlattformenUndWorker
                 Assert.Contains("Artikel mit IntId: A-1 wird hochgeladen", log.Text)
                 Klicken(f, "cmdStop_Click")
                 Assert.Contains("Worker beendet.", log.Text)
+                Assert.False(CType(Element(f, "WorkerTimer"), Timer).Enabled)
+                ' Stop during a pass ends it at the next article.
+                pelmeRa.Basis.dbUpdate(cs, "UPDATE dbo.tArtikelShop SET cInet = 'Y', nAktion = 1")
+                Klicken(f, "cmdStart_Click")
+                Klicken(f, "cmdStop_Click")
+                Dim ende = Date.Now.AddSeconds(60)
+                While Date.Now < ende AndAlso Not CType(Element(f, "cmdStart"), Button).Enabled AndAlso Not CType(Element(f, "WorkerTimer"), Timer).Enabled
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                End While
+                Assert.Contains("Worker auf Benutzerwunsch abgebrochen.", log.Text)
                 Assert.False(CType(Element(f, "WorkerTimer"), Timer).Enabled)
             End Using
             Assert.Equal("1", pelmeRa.Basis.dbAbfrageEinfach(cs, "SELECT COUNT(*) FROM Verkauf.tAuftrag WHERE cExterneAuftragsnummer = 'TV-TV-1001'"))

@@ -72,10 +72,12 @@ Public Class frmAutomatikWorker
     End Sub
     ''' <summary>
     ''' This handler runs on the UI thread. After a normal finish, Start stays disabled and the
-    ''' timer schedules the next run.
+    ''' timer schedules the next run; an error of the run is written to the log first. A stop
+    ''' request that the run did not reach still ends the worker.
     ''' </summary>
     Private Sub AutoWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles AutoWorker.RunWorkerCompleted
-        If e.Cancelled Then
+        If e.Error IsNot Nothing Then FehlerMeldungSchreiben("ERROR: " & e.Error.Message)
+        If e.Cancelled OrElse AutoWorker.CancellationPending Then
             AbgleichSchreiben("Worker auf Benutzerwunsch abgebrochen.")
             cmdStop.Enabled = False
             cmdStart.Enabled = True
@@ -163,6 +165,10 @@ Public Class frmAutomatikWorker
                 MArtikelArrayList = clAllgemein.kShopArtikelArrayListCheck(dbString, MInterfaceConfig(0)(4), cKShop, MInterfaceConfig(0)(1))
                 Invoke(New d_AbgleichSchreiben(AddressOf AbgleichSchreiben), MArtikelArrayList.Count.ToString & " Artikel Updates gelesen")
                 For i As Integer = 0 To MArtikelArrayList.Count - 1
+                    If AutoWorker.CancellationPending = True Then
+                        e.Cancel = True
+                        Exit Sub
+                    End If
                     ' Only the exact value "Y" counts as active. Any other value, or no matching
                     ' article, leads to a delete.
                     If dbAbfrageEinfach(dbString, "SELECT cAktiv FROM dbo.tArtikel WHERE kArtikel = '" & SqlWert(MArtikelArrayList(i)(1)) & "' ") = "Y" Then
@@ -190,14 +196,18 @@ Public Class frmAutomatikWorker
                         End If
                     End If
                     ' Waits 2000 ms per article. For example, 150 articles add 300 s of waiting,
-                    ' as long as the timer interval, and these loops do not check for
-                    ' cancellation.
+                    ' as long as the timer interval. Like the order loops, these loops check for
+                    ' cancellation once per article.
                     System.Threading.Thread.Sleep(2000)
                 Next
                 Dim MArtikelArrayList2 As New ArrayList
                 MArtikelArrayList2 = clAllgemein.kShopArtikelArrayList(dbString, MInterfaceConfig(0)(2), cKShop)
                 Invoke(New d_AbgleichSchreiben(AddressOf AbgleichSchreiben), MArtikelArrayList2.Count.ToString & " Artikel für 1. Abgleich gelesen")
                 For j As Integer = 0 To MArtikelArrayList2.Count - 1
+                    If AutoWorker.CancellationPending = True Then
+                        e.Cancel = True
+                        Exit Sub
+                    End If
                     'Übergabe der Daten an Artikelupload
                     If clArticleMiddleware.SendArticleFull(dbString, cERPSystem, cSchnittstelle, cName, cBranch, MArtikelArrayList2(j)(0), "Worker") = True Then
                         Invoke(New d_AbgleichSchreiben(AddressOf AbgleichSchreiben), "Artikel mit IntId: " & MArtikelArrayList2(j)(8) & " wird hochgeladen")
@@ -237,6 +247,10 @@ Public Class frmAutomatikWorker
                     MArtikelArrayList = clAllgemein.kShopArtikelArrayList(dbString, MInterfaceConfig(0)(2), cKShop)
                     Invoke(New d_AbgleichSchreiben(AddressOf AbgleichSchreiben), MArtikelArrayList.Count.ToString & " Artikel für 2. Abgleich gelesen")
                     For i As Integer = 0 To MArtikelArrayList.Count - 1
+                        If AutoWorker.CancellationPending = True Then
+                            e.Cancel = True
+                            Exit Sub
+                        End If
                         'Übergabe der Daten an Artikelupload
                         If clArticleMiddleware.SendArticleFull(dbString, cERPSystem, cSchnittstelle, cName, cBranch, MArtikelArrayList(i)(0), "Worker") = True Then
                             Invoke(New d_AbgleichSchreiben(AddressOf AbgleichSchreiben), "Artikel mit IntId: " & MArtikelArrayList(i)(8) & " wird hochgeladen")
