@@ -24,6 +24,9 @@ Public Class Artikelabgleich
                 CType(Element(f, "cmbPlattform"), ComboBox).SelectedIndex = 1
                 Dim grid = CType(Element(f, "adgvArtikel"), DataGridView)
                 Assert.Equal(1, grid.Rows.Count)
+                grid.CurrentCell = Nothing
+                Suchen(f, "adgvArtikelSuche_Search", "A-1")
+                Assert.Equal("A-1", grid.CurrentCell.Value)
                 Dim klick = f.GetType().GetMethod("adgvArtikel_CellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                 klick.Invoke(f, {Nothing, New DataGridViewCellEventArgs(0, 0)})
                 Assert.Equal("Artikelnummer: A-1", Element(f, "lblArtikelnummer").Text)

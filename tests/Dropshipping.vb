@@ -77,6 +77,9 @@ Public Class Dropshipping
                 Dim grid = CType(Element(f, "adgvDropshippingArticles"), DataGridView)
                 Assert.Equal(1, grid.Rows.Count)
                 Assert.Equal("FAH-1001", grid.Rows(0).Cells(2).Value)
+                grid.CurrentCell = Nothing
+                Suchen(f, "adgvDropshippingOrdersSearch_Search", "FAH-1001")
+                Assert.Equal("FAH-1001", grid.CurrentCell.Value)
                 grid.CurrentCell = grid.Rows(0).Cells(0)
                 grid.Rows(0).Selected = True
                 Assert.Equal({"Angefragte Menge ist verfügbar."}, MitAntwort(Sub() Klicken(f, "btnGetArticleStock_Click"), "OK"))
@@ -104,6 +107,9 @@ Public Class Dropshipping
                 Assert.Equal(0, grid.Rows.Count)
                 CType(Element(f, "cmbDropshippingArticleSelector"), ComboBox).SelectedIndex = 4
                 Assert.Equal({"FAH-1003"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("Artikelnummer").Value)).ToArray())
+                CType(Element(f, "cmbDropshippingInterface"), ComboBox).SelectedIndex = 0
+                CType(Element(f, "cmbDropshippingInterface"), ComboBox).SelectedIndex = 1
+                Assert.Equal(1, CType(Element(f, "cmbDropshippingKanalName"), ComboBox).Items.Count)
             End Using
         End Using
     End Sub
@@ -122,6 +128,21 @@ Public Class Dropshipping
     End Sub
 
     <Fact>
+    Public Sub Statusfenster_oeffnetAuchOhneAuftragsdaten()
+        Using db As New Datenbank()
+            db.SyladorTabellenAnlegen()
+            db.WelvoLiaVerbinden()
+            welvoLia.frmStatusWindow.StatusFensterList = Nothing
+            pelmeRa.Basis.dbUpdate(db.Verbindung, "INSERT INTO dbo.SYLADOR_tLogging (cVorgang, cStatus, cVorgangID, cMessage) VALUES ('OrderUpload', 'Error', '99', 'Keine Adresse')")
+            welvoLia.frmStatusWindow.AddStatusFenster(New welvoLia.frmStatusWindow.StatusFenster With {.Art = "DropshippingOrder", .ID = "99", .ERPSystem = "JTL", .Plattform = "Flora@Home"})
+            Using s As New welvoLia.frmStatusWindow()
+                s.Show()
+                Assert.Equal("Keine Adresse", CType(Element(s, "ListView1"), ListView).Items(0).SubItems(2).Text)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Suchleiste_findetDieNaechstePassendeZelle()
         Using db As New Datenbank()
             db.SyladorTabellenAnlegen()
@@ -134,6 +155,9 @@ Public Class Dropshipping
                 CType(Element(f, "cmbDropshippingKanalName"), ComboBox).SelectedIndex = 0
                 Dim grid = CType(Element(f, "adgvDropshippingOrders"), DataGridView)
                 Assert.Equal(3, grid.Rows.Count)
+                grid.CurrentCell = Nothing
+                Suchen(f, "adgvDropshippingOrdersSearch_Search", "LB-2")
+                Assert.Equal("LB-2", grid.CurrentCell.Value)
                 Dim suche = f.GetType().GetMethod("adgvDropshippingOrdersSearch_Search", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                 Dim args As New Zuby.ADGV.AdvancedDataGridViewSearchToolBarSearchEventArgs With {.ValueToSearch = "LB-", .FromBegin = True}
                 suche.Invoke(f, {Nothing, args})
@@ -145,6 +169,9 @@ Public Class Dropshipping
                 args.ValueToSearch = "LB-12"
                 suche.Invoke(f, {Nothing, args})
                 Assert.Equal("LB-12", grid.CurrentCell.Value)
+                CType(Element(f, "cmbDropshippingInterface"), ComboBox).SelectedIndex = 0
+                CType(Element(f, "cmbDropshippingInterface"), ComboBox).SelectedIndex = 1
+                Assert.Equal(1, CType(Element(f, "cmbDropshippingKanalName"), ComboBox).Items.Count)
             End Using
         End Using
     End Sub

@@ -9,6 +9,11 @@ Public Module Oberflaeche
         fenster.GetType().GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).Invoke(fenster, {Nothing, EventArgs.Empty})
     End Sub
 
+    ''' <summary>Runs the form's search handler for the text, continuing from the current cell.</summary>
+    Public Sub Suchen(ByVal fenster As Object, ByVal handler As String, ByVal text As String)
+        fenster.GetType().GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(fenster, {Nothing, New Zuby.ADGV.AdvancedDataGridViewSearchToolBarSearchEventArgs With {.ValueToSearch = text}})
+    End Sub
+
     ''' <summary>A control of the form by its Designer name.</summary>
     Public Function Element(ByVal fenster As Object, ByVal name As String) As Object
         Return fenster.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(fenster)

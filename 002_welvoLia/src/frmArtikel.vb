@@ -156,10 +156,10 @@ Public Class frmArtikel
         Dim currentColumnIndex As Integer = 0
         Dim currentRowIndex As Integer = 0
 
-        ' Continuing needs a CurrentCell. The search starts one cell after it and moves to the
+        ' Continuing from a CurrentCell starts the search one cell after it and moves to the
         ' next row at the row end. Example: with 5 columns, cell (row 2, col 4) continues at (row
         ' 3, col 0). On the very last cell it starts at that cell itself.
-        If (Not e.FromBegin) Then
+        If (Not e.FromBegin) AndAlso Me.adgvArtikel.CurrentCell IsNot Nothing Then
             Dim endOfRow As Boolean = (Me.adgvArtikel.CurrentCell.ColumnIndex + 1 >= Me.adgvArtikel.ColumnCount)
             Dim endOfRows As Boolean = (Me.adgvArtikel.CurrentCell.RowIndex + 1 >= Me.adgvArtikel.RowCount)
 

@@ -23,6 +23,7 @@ Public Class frmDropshippingArtikel
         ' Index 0 is the empty entry, meaning no interface is chosen.
         If cmbDropshippingInterface.SelectedIndex <> 0 Then
             cmbDropshippingKanalName.Enabled = True
+            cmbDropshippingKanalName.Items.Clear()
 
             Dim kanal As Array
             ' Single quotes are doubled so the selected name stays inside the SQL string literal.
@@ -52,7 +53,7 @@ Public Class frmDropshippingArtikel
             cmbDropshippingArticleSelector.Items.Add("Gelöschte von Flora@Home")
         End If
 
-        If cmbDropshippingKanalName.SelectedItem.ToString() <> "" Or cmbDropshippingKanalName.SelectedItem.ToString() <> " " Then
+        If cmbDropshippingKanalName.SelectedItem IsNot Nothing AndAlso cmbDropshippingKanalName.SelectedItem.ToString() <> "" AndAlso cmbDropshippingKanalName.SelectedItem.ToString() <> " " Then
             cmbDropshippingArticleSelector.Enabled = True
             ' When the index changes, setting it to 0 also raises the selector's
             ' SelectedIndexChanged, and index 0 reloads from the database there as well.
@@ -188,7 +189,7 @@ Public Class frmDropshippingArtikel
         ' Continued searches start one cell after the current cell and wrap to column 0 of the
         ' next row after the last column. For example, with 3 columns and the current cell at row
         ' 4, column 2, the search starts at row 5, column 0.
-        If Not e.FromBegin Then
+        If Not e.FromBegin AndAlso adgvDropshippingArticles.CurrentCell IsNot Nothing Then
             Dim _endColumn As Boolean =
                 adgvDropshippingArticles.CurrentCell.ColumnIndex + 1 >= adgvDropshippingArticles.ColumnCount
             Dim _endRow As Boolean = adgvDropshippingArticles.CurrentCell.RowIndex + 1 >= adgvDropshippingArticles.RowCount

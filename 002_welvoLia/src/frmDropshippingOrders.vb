@@ -104,10 +104,10 @@ Public Class frmDropshippingOrders
         Dim sr As Integer = 0
 
         'Get startint point
-        If Not e.FromBegin Then
+        If Not e.FromBegin AndAlso Me.adgvDropshippingOrders.CurrentCell IsNot Nothing Then
             ' Without FromBegin, the search starts at the cell after the current one, row by row.
             ' With 5 columns, current cell (row 2, column 4) gives a start at (row 3, column 0).
-            ' This path needs a current cell.
+            ' Without a current cell the search starts at the first cell.
             Dim colFinish As Boolean = Me.adgvDropshippingOrders.CurrentCell.ColumnIndex + 1 >= Me.adgvDropshippingOrders.ColumnCount
             Dim rowFinish As Boolean = Me.adgvDropshippingOrders.CurrentCell.RowIndex + 1 >= Me.adgvDropshippingOrders.RowCount
 
@@ -139,6 +139,7 @@ Public Class frmDropshippingOrders
         If cmbDropshippingInterface.SelectedIndex <> 0 Then
 
             cmbDropshippingKanalName.Enabled = True
+            cmbDropshippingKanalName.Items.Clear()
 
             Dim alKanalnamen As Array = Array1(dbString, "SELECT name FROM dbo.SYLADOR_schnittstellen WHERE var1 = '" & Replace(cmbDropshippingInterface.SelectedItem.ToString, "'", "''") & "' AND var2 = 'DROP'")
 
@@ -166,7 +167,7 @@ Public Class frmDropshippingOrders
 
     Private Sub cmbDropshippingKanalName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbDropshippingKanalName.SelectedIndexChanged
 
-        If cmbDropshippingKanalName.SelectedItem.ToString <> String.Empty Or cmbDropshippingKanalName.SelectedItem.ToString <> " " Then
+        If cmbDropshippingKanalName.SelectedItem IsNot Nothing AndAlso cmbDropshippingKanalName.SelectedItem.ToString <> String.Empty AndAlso cmbDropshippingKanalName.SelectedItem.ToString <> " " Then
             cmbStatus.Enabled = True
             ' Changing the index fires cmbStatus_SelectedIndexChanged, which already reloads. If
             ' the index was already 0 no event fires, so the reload below is still needed.

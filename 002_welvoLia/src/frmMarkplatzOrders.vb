@@ -62,7 +62,7 @@ Public Class frmMarkplatzOrders
         ' or continue from the cell after the current one
         Dim beginColumn As Integer = 0
         Dim beginRow As Integer = 0
-        If Not e.FromBegin Then
+        If Not e.FromBegin AndAlso adgvMarketplaceOrders.CurrentCell IsNot Nothing Then
             wrapAround = False
             ' When the current cell is the grid's last cell, the search restarts on that same
             ' cell; otherwise it moves one column right, wrapping to column 0 of the next row.
@@ -172,6 +172,8 @@ Public Class frmMarkplatzOrders
     End Sub
 
     Private Sub btnDropshippingOrderSend_Click(sender As Object, e As EventArgs) Handles btnDropshippingOrderSend.Click
+        ' Without a channel there is nothing to import.
+        If cmbMarktKanalName.SelectedItem Is Nothing Then Exit Sub
 
         If MessageBox.Show("Bestellungen seit " & dtpSinceDate.Value & vbCrLf & "für " & cmbMarktInterface.SelectedItem.ToString & vbCrLf & "Kanal " & cmbMarktKanalName.SelectedItem.ToString & vbCrLf & " importieren?", "Frage", MessageBoxButtons.YesNo) = DialogResult.Yes Then
 

@@ -61,7 +61,7 @@ Public Class frmMarktplatzArtikel
     Private Sub DatenNeuLaden()
         ArtikelDatenLeeren()
 
-        If cmbMarktInterface.SelectedIndex = 0 Or cmbMarktKanalName.SelectedItem.ToString = "" Then Exit Sub
+        If cmbMarktInterface.SelectedIndex = 0 OrElse cmbMarktKanalName.SelectedItem Is Nothing OrElse cmbMarktKanalName.SelectedItem.ToString = "" Then Exit Sub
 
         Dim Einstellungen As New ArrayList
         Einstellungen = pelmeRa.Basis.dbArrayList(dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & cmbMarktKanalName.SelectedItem.ToString.Replace("'", "''") & "' AND var1 = '" & Replace(CStr(cmbMarktInterface.SelectedItem), "'", "''") & "' AND var2 = '" & SchnittstellenTyp & "'")
@@ -105,7 +105,7 @@ Public Class frmMarktplatzArtikel
         Dim startColumn As Integer = 0
         Dim startRow As Integer = 0
 
-        If Not e.FromBegin Then
+        If Not e.FromBegin AndAlso Me.adgvMarktArticles.CurrentCell IsNot Nothing Then
             ' The search starts after the current cell, moving to the next row at a row's end.
             ' With 5 columns, row 2 col 4 gives row 3 col 0. On the very last cell it stays put.
             Dim endColumn As Boolean = Me.adgvMarktArticles.CurrentCell.ColumnIndex + 1 >= Me.adgvMarktArticles.ColumnCount

@@ -37,7 +37,7 @@ Public Class frmStatusWindow
 
                         Select Case StatusFenster.Plattform
                             Case "Flora@Home"
-                                JSONBody = clFloraAtHome.CreateOrderJSONBody(OrderData, OrderPositionData, OrderDeliveryAdress)
+                                If OrderData.Count > 0 AndAlso OrderDeliveryAdress.Count > 0 Then JSONBody = clFloraAtHome.CreateOrderJSONBody(OrderData, OrderPositionData, OrderDeliveryAdress)
 
                             Case Else
                                 Exit Select
@@ -49,10 +49,10 @@ Public Class frmStatusWindow
 
                 Me.Text = "Status für: " & VorgangsArt & " - " & StatusFenster.ID
 
-                ' Needs at least one row in both the order data and the delivery address, or the
-                ' index throws. The name label joins columns 0, 2 and 3 of the first address row
-                ' as "c0 - c2 c3".
-                BaueLabels(OrderDeliveryAdress(0)(0) & " - " & OrderDeliveryAdress(0)(2) & " " & OrderDeliveryAdress(0)(3), VorgangsArt, OrderData(0)(0))
+                ' Without a row in both the order data and the delivery address the labels stay
+                ' empty. The name label joins columns 0, 2 and 3 of the first address row as "c0 -
+                ' c2 c3".
+                If OrderData.Count > 0 AndAlso OrderDeliveryAdress.Count > 0 Then BaueLabels(OrderDeliveryAdress(0)(0) & " - " & OrderDeliveryAdress(0)(2) & " " & OrderDeliveryAdress(0)(3), VorgangsArt, OrderData(0)(0))
                 StatusList(LoggingArt, StatusFenster.ID)
 
                 txtJSON.Text = JSONBody
