@@ -72,12 +72,11 @@ Public Class frmAutomatikWorker
     End Sub
     ''' <summary>
     ''' This handler runs on the UI thread. After a normal finish, Start stays disabled and the
-    ''' timer schedules the next run; an error of the run is written to the log first. A stop
-    ''' request that the run did not reach still ends the worker.
+    ''' timer schedules the next run; an error of the run is written to the log first.
     ''' </summary>
     Private Sub AutoWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles AutoWorker.RunWorkerCompleted
         If e.Error IsNot Nothing Then FehlerMeldungSchreiben("ERROR: " & e.Error.Message)
-        If e.Cancelled OrElse AutoWorker.CancellationPending Then
+        If e.Cancelled Then
             AbgleichSchreiben("Worker auf Benutzerwunsch abgebrochen.")
             cmdStop.Enabled = False
             cmdStart.Enabled = True
@@ -262,6 +261,8 @@ Public Class frmAutomatikWorker
                 End If
             End If
         Next
+        ' A stop request that no loop reached still ends the run as cancelled.
+        If AutoWorker.CancellationPending = True Then e.Cancel = True
     End Sub
     ''' <summary>
     ''' While the worker is busy this only requests cancellation. The buttons and status are reset
