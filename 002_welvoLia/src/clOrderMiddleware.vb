@@ -392,12 +392,8 @@ Public Class clOrderMiddleware
 
                         ' The staged order is cleared either way. An empty or 0 key skips
                         ' positions, payment and logging for this order.
-                        If kAuftrag <> "" AndAlso kAuftrag <> "0" Then
-                            If clOrderData.OrderListe IsNot Nothing Then clOrderData.OrderListe.Clear()
-                        Else
-                            If clOrderData.OrderListe IsNot Nothing Then clOrderData.OrderListe.Clear()
-                            Continue For
-                        End If
+                        If clOrderData.OrderListe IsNot Nothing Then clOrderData.OrderListe.Clear()
+                        If kAuftrag = "" OrElse kAuftrag = "0" Then Continue For
 
                         ' Each dealer cart line item adds its articles and then one shipping
                         ' position of its own.
@@ -683,12 +679,8 @@ Public Class clOrderMiddleware
 
                     ' The staged order is cleared either way. With an empty or 0 key the order is
                     ' left out of this run.
-                    If kAuftrag <> "" AndAlso kAuftrag <> "0" Then
-                        If clOrderData.OrderListe IsNot Nothing Then clOrderData.OrderListe.Clear()
-                    Else
-                        If clOrderData.OrderListe IsNot Nothing Then clOrderData.OrderListe.Clear()
-                        Continue For
-                    End If
+                    If clOrderData.OrderListe IsNot Nothing Then clOrderData.OrderListe.Clear()
+                    If kAuftrag = "" OrElse kAuftrag = "0" Then Continue For
 
                     For Each ExternOrderPos In ExternOrder.order_lines
                         Dim defaultSteuerklasseID = dbAbfrageEinfach(Basis.dbString, "SELECT kSteuerklasse FROM dbo.tArtikel WHERE cArtNr = '" & SqlText(ExternOrderPos.offer_sku) & "'")
