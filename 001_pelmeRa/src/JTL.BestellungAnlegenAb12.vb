@@ -1,7 +1,5 @@
 Imports System.Data.Common
 Imports System.Data.SqlClient
-Imports System.Security.Cryptography
-Imports System.Runtime.Serialization.Formatters.Binary
 
 
 

@@ -15,263 +15,263 @@ Partial Public Class JTL
         ' which these columns are added must follow the column order of the table type behind
         ' @Daten. Moving, inserting or dropping a column shifts every later value into the wrong
         ' field.
-        Dim liefKundeTable As New DataTable
+        Dim kundeTable As New DataTable
         Dim IdColumn As New DataColumn
         IdColumn.DataType = System.Type.GetType("System.Int32")
         IdColumn.ColumnName = "kInternalId"
-        liefKundeTable.Columns.Add(IdColumn)
+        kundeTable.Columns.Add(IdColumn)
 
         Dim kInetKundeColumn As New DataColumn
         kInetKundeColumn.DataType = System.Type.GetType("System.Int32")
         kInetKundeColumn.ColumnName = "kInetKunde"
-        liefKundeTable.Columns.Add(kInetKundeColumn)
+        kundeTable.Columns.Add(kInetKundeColumn)
 
         Dim kKundenKategorieColumn As New DataColumn
         kKundenKategorieColumn.DataType = System.Type.GetType("System.Int32")
         kKundenKategorieColumn.ColumnName = "kKundenKategorie"
-        liefKundeTable.Columns.Add(kKundenKategorieColumn)
+        kundeTable.Columns.Add(kKundenKategorieColumn)
 
         Dim cKundenNrColumn As New DataColumn
         cKundenNrColumn.DataType = System.Type.GetType("System.String")
         cKundenNrColumn.ColumnName = "cKundenNr"
-        liefKundeTable.Columns.Add(cKundenNrColumn)
+        kundeTable.Columns.Add(cKundenNrColumn)
 
         Dim cFirmaColumn As New DataColumn
         cFirmaColumn.DataType = System.Type.GetType("System.String")
         cFirmaColumn.ColumnName = "cFirma"
-        liefKundeTable.Columns.Add(cFirmaColumn)
+        kundeTable.Columns.Add(cFirmaColumn)
 
         Dim cAnredeColumn As New DataColumn
         cAnredeColumn.DataType = System.Type.GetType("System.String")
         cAnredeColumn.ColumnName = "cAnrede"
-        liefKundeTable.Columns.Add(cAnredeColumn)
+        kundeTable.Columns.Add(cAnredeColumn)
 
         Dim cTitelColumn As New DataColumn
         cTitelColumn.DataType = System.Type.GetType("System.String")
         cTitelColumn.ColumnName = "cTitel"
-        liefKundeTable.Columns.Add(cTitelColumn)
+        kundeTable.Columns.Add(cTitelColumn)
 
         Dim cVornameColumn As New DataColumn
         cVornameColumn.DataType = System.Type.GetType("System.String")
         cVornameColumn.ColumnName = "cVorname"
-        liefKundeTable.Columns.Add(cVornameColumn)
+        kundeTable.Columns.Add(cVornameColumn)
 
         Dim cNameColumn As New DataColumn
         cNameColumn.DataType = System.Type.GetType("System.String")
         cNameColumn.ColumnName = "cName"
-        liefKundeTable.Columns.Add(cNameColumn)
+        kundeTable.Columns.Add(cNameColumn)
 
         Dim cStrasseColumn As New DataColumn
         cStrasseColumn.DataType = System.Type.GetType("System.String")
         cStrasseColumn.ColumnName = "cStrasse"
-        liefKundeTable.Columns.Add(cStrasseColumn)
+        kundeTable.Columns.Add(cStrasseColumn)
 
         Dim cPLZColumn As New DataColumn
         cPLZColumn.DataType = System.Type.GetType("System.String")
         cPLZColumn.ColumnName = "cPLZ"
-        liefKundeTable.Columns.Add(cPLZColumn)
+        kundeTable.Columns.Add(cPLZColumn)
 
         Dim cOrtColumn As New DataColumn
         cOrtColumn.DataType = System.Type.GetType("System.String")
         cOrtColumn.ColumnName = "cOrt"
-        liefKundeTable.Columns.Add(cOrtColumn)
+        kundeTable.Columns.Add(cOrtColumn)
 
         Dim cLandColumn As New DataColumn
         cLandColumn.DataType = System.Type.GetType("System.String")
         cLandColumn.ColumnName = "cLand"
-        liefKundeTable.Columns.Add(cLandColumn)
+        kundeTable.Columns.Add(cLandColumn)
 
         Dim cTelColumn As New DataColumn
         cTelColumn.DataType = System.Type.GetType("System.String")
         cTelColumn.ColumnName = "cTel"
-        liefKundeTable.Columns.Add(cTelColumn)
+        kundeTable.Columns.Add(cTelColumn)
 
         Dim cFaxColumn As New DataColumn
         cFaxColumn.DataType = System.Type.GetType("System.String")
         cFaxColumn.ColumnName = "cFax"
-        liefKundeTable.Columns.Add(cFaxColumn)
+        kundeTable.Columns.Add(cFaxColumn)
 
         Dim cEMailColumn As New DataColumn
         cEMailColumn.DataType = System.Type.GetType("System.String")
         cEMailColumn.ColumnName = "cEMail"
-        liefKundeTable.Columns.Add(cEMailColumn)
+        kundeTable.Columns.Add(cEMailColumn)
 
         ' dErstellt has no matching argument. It sits between cEMail and cMobil only to keep the
         ' positional order, and it is filled from the local clock further down.
-        Dim dErstellerColumn As New DataColumn
-        dErstellerColumn.DataType = System.Type.GetType("System.DateTime")
-        dErstellerColumn.ColumnName = "dErstellt"
-        liefKundeTable.Columns.Add(dErstellerColumn)
+        Dim dErstelltColumn As New DataColumn
+        dErstelltColumn.DataType = System.Type.GetType("System.DateTime")
+        dErstelltColumn.ColumnName = "dErstellt"
+        kundeTable.Columns.Add(dErstelltColumn)
 
         Dim cMobilColumn As New DataColumn
         cMobilColumn.DataType = System.Type.GetType("System.String")
         cMobilColumn.ColumnName = "cMobil"
-        liefKundeTable.Columns.Add(cMobilColumn)
+        kundeTable.Columns.Add(cMobilColumn)
 
         Dim fRabattColumn As New DataColumn
         fRabattColumn.DataType = System.Type.GetType("System.Decimal")
         fRabattColumn.ColumnName = "fRabatt"
-        liefKundeTable.Columns.Add(fRabattColumn)
+        kundeTable.Columns.Add(fRabattColumn)
 
         Dim cUstIdColumn As New DataColumn
         cUstIdColumn.DataType = System.Type.GetType("System.String")
         cUstIdColumn.ColumnName = "cUSTID"
-        liefKundeTable.Columns.Add(cUstIdColumn)
+        kundeTable.Columns.Add(cUstIdColumn)
 
         Dim cNewsletterColumn As New DataColumn
         cNewsletterColumn.DataType = System.Type.GetType("System.String")
         cNewsletterColumn.ColumnName = "cNewsletter"
-        liefKundeTable.Columns.Add(cNewsletterColumn)
+        kundeTable.Columns.Add(cNewsletterColumn)
 
         Dim cZusatzColumn As New DataColumn
         cZusatzColumn.DataType = System.Type.GetType("System.String")
         cZusatzColumn.ColumnName = "cZusatz"
-        liefKundeTable.Columns.Add(cZusatzColumn)
+        kundeTable.Columns.Add(cZusatzColumn)
 
         Dim cEbayNameColumn As New DataColumn
         cEbayNameColumn.DataType = System.Type.GetType("System.String")
         cEbayNameColumn.ColumnName = "cEbayName"
-        liefKundeTable.Columns.Add(cEbayNameColumn)
+        kundeTable.Columns.Add(cEbayNameColumn)
 
         Dim kBuyerColumn As New DataColumn
         kBuyerColumn.DataType = System.Type.GetType("System.Int32")
         kBuyerColumn.ColumnName = "kBuyer"
-        liefKundeTable.Columns.Add(kBuyerColumn)
+        kundeTable.Columns.Add(kBuyerColumn)
 
         Dim cAdressZusatzColumn As New DataColumn
         cAdressZusatzColumn.DataType = System.Type.GetType("System.String")
         cAdressZusatzColumn.ColumnName = "cAdressZusatz"
-        liefKundeTable.Columns.Add(cAdressZusatzColumn)
+        kundeTable.Columns.Add(cAdressZusatzColumn)
 
         Dim cGeburtstagColumn As New DataColumn
         cGeburtstagColumn.DataType = System.Type.GetType("System.String")
         cGeburtstagColumn.ColumnName = "cGeburtstag"
-        liefKundeTable.Columns.Add(cGeburtstagColumn)
+        kundeTable.Columns.Add(cGeburtstagColumn)
 
-        Dim cWWWColeumn As New DataColumn
-        cWWWColeumn.DataType = System.Type.GetType("System.String")
-        cWWWColeumn.ColumnName = "cWWW"
-        liefKundeTable.Columns.Add(cWWWColeumn)
+        Dim cWWWColumn As New DataColumn
+        cWWWColumn.DataType = System.Type.GetType("System.String")
+        cWWWColumn.ColumnName = "cWWW"
+        kundeTable.Columns.Add(cWWWColumn)
 
         Dim cSperreColumn As New DataColumn
         cSperreColumn.DataType = System.Type.GetType("System.String")
         cSperreColumn.ColumnName = "cSperre"
-        liefKundeTable.Columns.Add(cSperreColumn)
+        kundeTable.Columns.Add(cSperreColumn)
 
         Dim cPostIDColumn As New DataColumn
         cPostIDColumn.DataType = System.Type.GetType("System.String")
         cPostIDColumn.ColumnName = "cPostID"
-        liefKundeTable.Columns.Add(cPostIDColumn)
+        kundeTable.Columns.Add(cPostIDColumn)
 
         Dim kKundenGruppeColumn As New DataColumn
         kKundenGruppeColumn.DataType = System.Type.GetType("System.Int32")
         kKundenGruppeColumn.ColumnName = "kKundenGruppe"
-        liefKundeTable.Columns.Add(kKundenGruppeColumn)
+        kundeTable.Columns.Add(kKundenGruppeColumn)
 
         Dim nDrittlandColumn As New DataColumn
         nDrittlandColumn.DataType = System.Type.GetType("System.Int32")
         nDrittlandColumn.ColumnName = "nDrittland"
-        liefKundeTable.Columns.Add(nDrittlandColumn)
+        kundeTable.Columns.Add(nDrittlandColumn)
 
         Dim nZahlungszielColumn As New DataColumn
         nZahlungszielColumn.DataType = System.Type.GetType("System.Int32")
         nZahlungszielColumn.ColumnName = "nZahlungsziel"
-        liefKundeTable.Columns.Add(nZahlungszielColumn)
+        kundeTable.Columns.Add(nZahlungszielColumn)
 
         Dim kSpracheColumn As New DataColumn
         kSpracheColumn.DataType = System.Type.GetType("System.Int32")
         kSpracheColumn.ColumnName = "kSprache"
-        liefKundeTable.Columns.Add(kSpracheColumn)
+        kundeTable.Columns.Add(kSpracheColumn)
 
         Dim cISOColumn As New DataColumn
         cISOColumn.DataType = System.Type.GetType("System.String")
         cISOColumn.ColumnName = "cISO"
-        liefKundeTable.Columns.Add(cISOColumn)
+        kundeTable.Columns.Add(cISOColumn)
 
         Dim cBundeslandColumn As New DataColumn
         cBundeslandColumn.DataType = System.Type.GetType("System.String")
         cBundeslandColumn.ColumnName = "cBundesland"
-        liefKundeTable.Columns.Add(cBundeslandColumn)
+        kundeTable.Columns.Add(cBundeslandColumn)
 
         Dim cHerkunftColumn As New DataColumn
         cHerkunftColumn.DataType = System.Type.GetType("System.String")
         cHerkunftColumn.ColumnName = "cHerkunft"
-        liefKundeTable.Columns.Add(cHerkunftColumn)
+        kundeTable.Columns.Add(cHerkunftColumn)
 
         ' cKassenKunde has no matching argument either. It is always set to "N" below, as in the
         ' other two insert variants.
         Dim cKassenKundeColumn As New DataColumn
         cKassenKundeColumn.DataType = System.Type.GetType("System.String")
         cKassenKundeColumn.ColumnName = "cKassenKunde"
-        liefKundeTable.Columns.Add(cKassenKundeColumn)
+        kundeTable.Columns.Add(cKassenKundeColumn)
 
         Dim cHRNrColumn As New DataColumn
         cHRNrColumn.DataType = System.Type.GetType("System.String")
         cHRNrColumn.ColumnName = "cHRNr"
-        liefKundeTable.Columns.Add(cHRNrColumn)
+        kundeTable.Columns.Add(cHRNrColumn)
 
         Dim kZahlungsartColumn As New DataColumn
         kZahlungsartColumn.DataType = System.Type.GetType("System.Int32")
         kZahlungsartColumn.ColumnName = "kZahlungsart"
-        liefKundeTable.Columns.Add(kZahlungsartColumn)
+        kundeTable.Columns.Add(kZahlungsartColumn)
 
         Dim nDebitorennrColumn As New DataColumn
         nDebitorennrColumn.DataType = System.Type.GetType("System.Int32")
         nDebitorennrColumn.ColumnName = "nDebitorennr"
-        liefKundeTable.Columns.Add(nDebitorennrColumn)
+        kundeTable.Columns.Add(nDebitorennrColumn)
 
         Dim cSteuerNrColumn As New DataColumn
         cSteuerNrColumn.DataType = System.Type.GetType("System.String")
         cSteuerNrColumn.ColumnName = "cSteuerNr"
-        liefKundeTable.Columns.Add(cSteuerNrColumn)
+        kundeTable.Columns.Add(cSteuerNrColumn)
 
         Dim nKreditlimitColumn As New DataColumn
         nKreditlimitColumn.DataType = System.Type.GetType("System.Int32")
         nKreditlimitColumn.ColumnName = "nKreditlimit"
-        liefKundeTable.Columns.Add(nKreditlimitColumn)
+        kundeTable.Columns.Add(nKreditlimitColumn)
 
         Dim kKundenDrucktextColumn As New DataColumn
         kKundenDrucktextColumn.DataType = System.Type.GetType("System.Int32")
         kKundenDrucktextColumn.ColumnName = "kKundenDrucktext"
-        liefKundeTable.Columns.Add(kKundenDrucktextColumn)
+        kundeTable.Columns.Add(kKundenDrucktextColumn)
 
         Dim nMahnstoppColumn As New DataColumn
         nMahnstoppColumn.DataType = System.Type.GetType("System.Int32")
         nMahnstoppColumn.ColumnName = "nMahnstopp"
-        liefKundeTable.Columns.Add(nMahnstoppColumn)
+        kundeTable.Columns.Add(nMahnstoppColumn)
 
         Dim nMahnrhythmusColumn As New DataColumn
         nMahnrhythmusColumn.DataType = System.Type.GetType("System.Int32")
         nMahnrhythmusColumn.ColumnName = "nMahnrhythmus"
-        liefKundeTable.Columns.Add(nMahnrhythmusColumn)
+        kundeTable.Columns.Add(nMahnrhythmusColumn)
 
         Dim kFirmaColumn As New DataColumn
         kFirmaColumn.DataType = System.Type.GetType("System.Int32")
         kFirmaColumn.ColumnName = "kFirma"
-        liefKundeTable.Columns.Add(kFirmaColumn)
+        kundeTable.Columns.Add(kFirmaColumn)
 
         Dim fProvisionColumn As New DataColumn
         fProvisionColumn.DataType = System.Type.GetType("System.Decimal")
         fProvisionColumn.ColumnName = "fProvision"
-        liefKundeTable.Columns.Add(fProvisionColumn)
+        kundeTable.Columns.Add(fProvisionColumn)
 
         Dim nVertreterColumn As New DataColumn
         nVertreterColumn.DataType = System.Type.GetType("System.Int32")
         nVertreterColumn.ColumnName = "nVertreter"
-        liefKundeTable.Columns.Add(nVertreterColumn)
+        kundeTable.Columns.Add(nVertreterColumn)
 
         Dim fSkontoColumn As New DataColumn
         fSkontoColumn.DataType = System.Type.GetType("System.Decimal")
         fSkontoColumn.ColumnName = "fSkonto"
-        liefKundeTable.Columns.Add(fSkontoColumn)
+        kundeTable.Columns.Add(fSkontoColumn)
 
         Dim nSkontoInTagenColumn As New DataColumn
         nSkontoInTagenColumn.DataType = System.Type.GetType("System.Int32")
         nSkontoInTagenColumn.ColumnName = "nSkontoInTagen"
-        liefKundeTable.Columns.Add(nSkontoInTagenColumn)
+        kundeTable.Columns.Add(nSkontoInTagenColumn)
 
         'Kunden adden
-        Dim rowClient As DataRow = liefKundeTable.NewRow
+        Dim rowClient As DataRow = kundeTable.NewRow
         'kunde - kopfdaten
 
         rowClient("kInternalId") = kInternalId
@@ -332,7 +332,7 @@ Partial Public Class JTL
         rowClient("nSkontoInTagen") = nSkontoInTagen
 
 
-        liefKundeTable.Rows.Add(rowClient) 'Hier wird nämlich erst die neuzeile der tabelle des Kunden hinzugefügt!
+        kundeTable.Rows.Add(rowClient) 'Hier wird nämlich erst die neuzeile der tabelle des Kunden hinzugefügt!
 
         ' Assigning Nothing to an Integer gives 0. When an exception is swallowed below, the
         ' caller gets 0, which looks the same as a procedure that returned 0.
@@ -345,7 +345,7 @@ Partial Public Class JTL
                 ' With a DataTable as the value, the parameter is sent as a structured
                 ' (table-valued) parameter. No TypeName is set, and for a stored procedure call
                 ' the server takes the table type from the procedure's own declaration of @Daten.
-                Dim dbKundenDaten As SqlParameter = dbCommand.Parameters.AddWithValue("@Daten", liefKundeTable)
+                Dim dbKundenDaten As SqlParameter = dbCommand.Parameters.AddWithValue("@Daten", kundeTable)
                 ' This parameter receives the integer passed to RETURN inside Kunde.spkundeInsert,
                 ' not a result set or an output column. Its value is only available after
                 ' ExecuteNonQuery has completed.
@@ -515,7 +515,7 @@ Partial Public Class JTL
         Catch ex As System.Exception
             ' Only the exception message is logged here, not the stack trace as in
             ' spkundeInsertCompat. The method then returns 0.
-            System.Console.WriteLine(ex.Message.ToString)
+            System.Console.WriteLine(ex.Message)
         End Try
         Return returnValue
     End Function
@@ -613,7 +613,7 @@ Partial Public Class JTL
             End Using
 
         Catch ex As System.Exception
-            System.Console.WriteLine(ex.Message.ToString)
+            System.Console.WriteLine(ex.Message)
         End Try
         ' Reached only when an exception was caught. The success path returns inside the Using
         ' blocks.
@@ -625,27 +625,24 @@ Partial Public Class JTL
     ''' key as a String.
     ''' </summary>
     Public Shared Function ShopAnlegen(dbString As String, Shopname As String, kFirma As String) As Object
-        'dbConnection
-        Using dbConnection As New SqlConnection(dbString)
-            'tpk
-            Dim tShopID As String = CStr(Basis.tpk(dbString, "tShop"))
-            ' The key must parse as a number, otherwise CDbl throws and nothing here catches it.
-            ' Example: "41" becomes 42.0 and is stored as "42".
-            Dim tcShopID As String = CStr(CDbl(tShopID) + 1)
-            ' Doubling each single quote keeps the name inside the quoted T-SQL literal below. For
-            ' example, O'Neil becomes O''Neil.
-            Dim safeShopname As String = Replace(Shopname, "'", "''")
-            Dim safeFirma As String = Replace(kFirma, "'", "''")
-            ' The counter is advanced before the shop row is inserted. If the INSERT then fails,
-            ' this key is not handed out again.
-            Basis.dbUpdate(dbString, "UPDATE dbo.tpk SET nummer = '" & tcShopID & "' WHERE cName = 'tShop'") 'tpk
-            ' Every value is written as a quoted string literal, so numeric columns depend on the
-            ' server converting text such as '1' or '3'. The column list and the value list must
-            ' keep the same order and count.
-            Basis.dbUpdate(dbString, "INSERT INTO dbo.tShop (kShop, cAPIKey, cName, cServerWeb, cBenutzerWeb, cPasswortWeb, nHttpPut, nShopAuftragsNr, nGesperrt, kFirma, nAngebot, kKategorie, nTyp, kAlterShop) VALUES ('" & tShopID & "', '" & "sylador" & "', '" & safeShopname & "', '" & "sylador" & "', '" & "DO_NOT_CHANGE_1" & "', '" & "', '" & "1" & "', '" & "0" & "', '" & "0" & "', '" & safeFirma & "', '" & "0" & "', '" & "0" & "', '" & "3" & "', '" & "" & "')")
-            ' The pre-increment key is returned, which is the kShop just inserted, not the value
-            ' now stored in dbo.tpk.
-            Return tShopID
-        End Using
+        'tpk
+        Dim tShopID As String = Basis.tpk(dbString, "tShop")
+        ' The key must parse as a number, otherwise CDbl throws and nothing here catches it.
+        ' Example: "41" becomes 42.0 and is stored as "42".
+        Dim naechsteShopID As String = CStr(CDbl(tShopID) + 1)
+        ' Doubling each single quote keeps the name inside the quoted T-SQL literal below. For
+        ' example, O'Neil becomes O''Neil.
+        Dim safeShopname As String = Replace(Shopname, "'", "''")
+        Dim safeFirma As String = Replace(kFirma, "'", "''")
+        ' The counter is advanced before the shop row is inserted. If the INSERT then fails,
+        ' this key is not handed out again.
+        Basis.dbUpdate(dbString, "UPDATE dbo.tpk SET nummer = '" & naechsteShopID & "' WHERE cName = 'tShop'") 'tpk
+        ' Every value is written as a quoted string literal, so numeric columns depend on the
+        ' server converting text such as '1' or '3'. The column list and the value list must
+        ' keep the same order and count.
+        Basis.dbUpdate(dbString, "INSERT INTO dbo.tShop (kShop, cAPIKey, cName, cServerWeb, cBenutzerWeb, cPasswortWeb, nHttpPut, nShopAuftragsNr, nGesperrt, kFirma, nAngebot, kKategorie, nTyp, kAlterShop) VALUES ('" & tShopID & "', '" & "sylador" & "', '" & safeShopname & "', '" & "sylador" & "', '" & "DO_NOT_CHANGE_1" & "', '" & "', '" & "1" & "', '" & "0" & "', '" & "0" & "', '" & safeFirma & "', '" & "0" & "', '" & "0" & "', '" & "3" & "', '" & "" & "')")
+        ' The pre-increment key is returned, which is the kShop just inserted, not the value
+        ' now stored in dbo.tpk.
+        Return tShopID
     End Function
 End Class

@@ -398,17 +398,14 @@ Partial Public Class JTL
 
         Try
             Using connection = New SqlConnection(dbString)
-                Dim Kommandotext As String
-                Dim DatenParam As SqlParameter
                 Dim cmd As SqlCommand = connection.CreateCommand()
                 cmd.CommandType = CommandType.StoredProcedure
-                Kommandotext = "Kunde.spKundeUpdate"
-                cmd.CommandText = Kommandotext
+                cmd.CommandText = "Kunde.spKundeUpdate"
 
                 ' AddWithValue with a DataTable makes a Structured, table-valued parameter. No
                 ' TypeName is set; for a stored procedure call, the server takes the type from the
                 ' procedure's declaration of @Daten.
-                DatenParam = cmd.Parameters.AddWithValue("@Daten", table)
+                cmd.Parameters.AddWithValue("@Daten", table)
                 cmd.Parameters.Add(New SqlParameter("@kBenutzer", kBenutzer))
 
                 ' This receives the procedure's RETURN value, which the method hands back as the
@@ -442,7 +439,7 @@ Partial Public Class JTL
         Dim dat As String = System.DateTime.Now.Year & "-" & System.DateTime.Now.Month & "-" & System.DateTime.Now.Day
         ' The True argument marks kInternalId as taking the server default, so the kInternalId
         ' value given in SetValues is not sent.
-        Dim edFels As New SqlMetaData("kInternalId", SqlDbType.Int, True, False, SortOrder.Unspecified, -1)
+        Dim edkinternalid As New SqlMetaData("kInternalId", SqlDbType.Int, True, False, SortOrder.Unspecified, -1)
         Dim edkinetkunde As New SqlMetaData("kInetKunde", SqlDbType.Int)
         Dim edkkundenkategorie As New SqlMetaData("kKundenKategorie", SqlDbType.Int)
         Dim edckundennr As New SqlMetaData("cKundenNr", SqlDbType.VarChar, 30)
@@ -474,7 +471,7 @@ Partial Public Class JTL
         Dim edcsperre As New SqlMetaData("cSperre", SqlDbType.VarChar, 1)
         Dim edcpostid As New SqlMetaData("cPostID", SqlDbType.VarChar, 255)
         Dim edkkundengruppe As New SqlMetaData("kKundenGruppe", SqlDbType.Int)
-        Dim ednrdrittland As New SqlMetaData("nDrittland", SqlDbType.TinyInt)
+        Dim edndrittland As New SqlMetaData("nDrittland", SqlDbType.TinyInt)
         Dim ednzahlungsziel As New SqlMetaData("nZahlungsziel", SqlDbType.Int)
         Dim edksprache As New SqlMetaData("kSprache", SqlDbType.Int)
         Dim edciso As New SqlMetaData("cISO", SqlDbType.VarChar, 5)
@@ -490,20 +487,20 @@ Partial Public Class JTL
         Dim ednmahnstopp As New SqlMetaData("nMahnstopp", SqlDbType.TinyInt)
         Dim ednmahnrhythmus As New SqlMetaData("nMahnrhythmus", SqlDbType.Int)
         Dim edkfirma As New SqlMetaData("kFirma", SqlDbType.TinyInt)
-        Dim edfprov As New SqlMetaData("fProvision", SqlDbType.Decimal, 25, 13)
+        Dim edfprovision As New SqlMetaData("fProvision", SqlDbType.Decimal, 25, 13)
         Dim ednvertreter As New SqlMetaData("nVertreter", SqlDbType.TinyInt)
         Dim edfskonto As New SqlMetaData("fSkonto", SqlDbType.Decimal, 25, 13)
-        Dim ednskontointage As New SqlMetaData("nSkontoInTagen", SqlDbType.Int)
+        Dim ednskontointagen As New SqlMetaData("nSkontoInTagen", SqlDbType.Int)
 
         ' The server matches these columns to the table type behind @Daten by position, not by
         ' name. A column added or moved on the server needs the same change here and in SetValues
         ' below.
-        Dim RowDaten = New SqlDataRecord(edFels, edkinetkunde, edkkundenkategorie, edckundennr, edcfirma, edcanrede, edctitel, edcvorname,
+        Dim RowDaten = New SqlDataRecord(edkinternalid, edkinetkunde, edkkundenkategorie, edckundennr, edcfirma, edcanrede, edctitel, edcvorname,
                                          edcname, edcstrasse, edcplz, edcort, edcland, edctel, edcfax, edcemail, edderstellt, edcmobil,
                                          edfrabatt, edcustid, edcnewsletter, edczusatz, edcebayname, edkbuyer, edcadresszusatz, edcgeburtstag,
-                                         edcwww, edcsperre, edcpostid, edkkundengruppe, ednrdrittland, ednzahlungsziel, edksprache, edciso,
+                                         edcwww, edcsperre, edcpostid, edkkundengruppe, edndrittland, ednzahlungsziel, edksprache, edciso,
                                          edcbundesland, edcherkunft, edckassenkunde, edchrnr, edkzahlungsart, eddebitorennr, edcsteuernr, ednkreditlimit,
-                                         edkkundendrucktext, ednmahnstopp, ednmahnrhythmus, edkfirma, edfprov, ednvertreter, edfskonto, ednskontointage)
+                                         edkkundendrucktext, ednmahnstopp, ednmahnrhythmus, edkfirma, edfprovision, ednvertreter, edfskonto, ednskontointagen)
 
         ' Each value sits at the same index as its metadata above. TinyInt columns take a Byte,
         ' hence the CByte calls. A nMahnstopp, kFirma or nVertreter outside 0 to 255 throws
@@ -526,11 +523,11 @@ Partial Public Class JTL
                 Try
                     Using Kommando = New SqlClient.SqlCommand("Kunde.spkundeInsert", connection)
                         Kommando.CommandType = CommandType.StoredProcedure
-                        Dim parBestarray As New SqlClient.SqlParameter("@Daten", SqlDbType.Structured)
+                        Dim parDaten As New SqlClient.SqlParameter("@Daten", SqlDbType.Structured)
                         ' A table-valued parameter takes an enumerable of SqlDataRecord. The
                         ' one-element array sends exactly one row.
-                        parBestarray.SqlValue = New SqlDataRecord() {RowDaten}
-                        Kommando.Parameters.Add(parBestarray)
+                        parDaten.SqlValue = New SqlDataRecord() {RowDaten}
+                        Kommando.Parameters.Add(parDaten)
                         Kommando.Parameters.Add("@ReturnValue", SqlDbType.Int).Direction = ParameterDirection.ReturnValue
                         Kommando.ExecuteNonQuery()
                         kKunde = CInt(Kommando.Parameters("@ReturnValue").Value)

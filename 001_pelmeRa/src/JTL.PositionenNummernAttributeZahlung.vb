@@ -434,7 +434,7 @@ Partial Public Class JTL
                                                ByVal kZahlungsabgleichUmsatz As Integer, ByVal nZuweisungstyp As Integer,
                                                ByVal nZahlungstyp As Integer, ByVal cZuweisungsinfo As String,
                                                ByVal nZuweisungswertung As Integer, ByVal fOffenerBetrag As Decimal)
-        Dim zahlungIstKeineBestellungszahlung As Integer = 0
+        Dim returnValue As Integer = 0
         Try
             Dim myZahlung As New pelmeRa.spZahlungErstellen.MyZahlung
             With myZahlung
@@ -459,7 +459,7 @@ Partial Public Class JTL
 
             ' The record is wrapped in a one-element array so that @type receives it as a table
             ' value holding exactly one row.
-            Dim myzaheIstKeineBestellungszahlung() = {myZahlung.ToDataRecord}
+            Dim zahlungRecords() = {myZahlung.ToDataRecord}
             Using cn = New SqlConnection(dbString)
                 cn.Open()
                 Using SqlCommand = New SqlClient.SqlCommand("Zahlungsabgleich.spZahlungErstellen", cn)
@@ -468,28 +468,28 @@ Partial Public Class JTL
                     ' No TypeName is set. For a stored-procedure call, SQL Server takes the table
                     ' type from the procedure's own declaration of @type.
                     Dim sqlp As System.Data.SqlClient.SqlParameter = New SqlClient.SqlParameter("@type", SqlDbType.Structured)
-                    sqlp.SqlValue = myzaheIstKeineBestellungszahlung
+                    sqlp.SqlValue = zahlungRecords
                     ' Holds the procedure's RETURN value. SQL Server sets it even when the
                     ' procedure ends without an explicit RETURN, and it is then 0.
                     SqlCommand.Parameters.Add("@ReturnValue", SqlDbType.Int).Direction = ParameterDirection.ReturnValue
                     SqlCommand.Parameters.Add(sqlp)
 
                     SqlCommand.ExecuteNonQuery()
-                    zahlungIstKeineBestellungszahlung = CInt(SqlCommand.Parameters("@ReturnValue").Value)
+                    returnValue = CInt(SqlCommand.Parameters("@ReturnValue").Value)
                     ' Returning inside the Using blocks still disposes the command and the
                     ' connection on the way out.
-                    Return zahlungIstKeineBestellungszahlung
+                    Return returnValue
                 End Using
             End Using
         Catch ex As Exception
             ' Any failure, from filling the record to executing the call, is reported on the
             ' console and rethrown, since a 0 could not be told apart from a procedure that
             ' returned 0 itself.
-            Console.WriteLine(ex.Message.ToString)
+            Console.WriteLine(ex.Message)
             Throw
         End Try
 
-        Return zahlungIstKeineBestellungszahlung
+        Return returnValue
     End Function
 
 

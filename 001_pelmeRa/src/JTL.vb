@@ -5,11 +5,10 @@ Partial Public Class JTL
 
     ''' <summary>
     ''' Has no declared return type, so callers receive Object. The value is whatever
-    ''' Basis.dbAbfrageEinfach yields for the version table, converted with CStr.
+    ''' Basis.dbAbfrageEinfach yields for the version table.
     ''' </summary>
     Public Shared Function getJTLdbVersion(ByVal dbString As String)
-        Dim version As String = CStr(Basis.dbAbfrageEinfach(dbString, "SELECT * FROM dbo.tVersion"))
-        Return version
+        Return Basis.dbAbfrageEinfach(dbString, "SELECT * FROM dbo.tVersion")
     End Function
 
 #End Region
@@ -60,7 +59,7 @@ Partial Public Class JTL
             ' Any failure ends up here, whether opening the connection, running the procedure or
             ' building the record. The message goes only to the console and the method returns 0.
             ' A caller therefore cannot tell a failure apart from a procedure that returned 0.
-            System.Console.WriteLine(sqlex.Message.ToString)
+            System.Console.WriteLine(sqlex.Message)
         End Try
         Return returnvalue
 
