@@ -78,7 +78,7 @@ Public Class Dropshipping
                 Assert.Equal(1, grid.Rows.Count)
                 Assert.Equal("FAH-1001", grid.Rows(0).Cells(2).Value)
                 grid.CurrentCell = Nothing
-                Suchen(f, "adgvDropshippingOrdersSearch_Search", "FAH-1001")
+                Suchen(f, "adgvDropshippingArticleSearch_Search", "FAH-1001")
                 Assert.Equal("FAH-1001", grid.CurrentCell.Value)
                 grid.CurrentCell = grid.Rows(0).Cells(0)
                 grid.Rows(0).Selected = True

@@ -17,14 +17,14 @@ Public Class Marktplatz
             CType(Element(f, "cmbMarktKanalName"), ComboBox).SelectedIndex = 0
             CType(Element(f, "cmbStatus"), ComboBox).SelectedIndex = 0
             CType(Element(f, "dtpSinceDate"), DateTimePicker).Value = New Date(2026, 12, 1)
-            Dim boxen = MitAntwort(Sub() Klicken(f, "btnDropshippingOrderSend_Click"), "Yes", "Ja", "OK")
+            Dim boxen = MitAntwort(Sub() Klicken(f, "btnMarketplaceOrdersGet_Click"), "Yes", "Ja", "OK")
             Dim grid = CType(Element(f, "adgvMarketplaceOrders"), DataGridView)
             zeilen = grid.Rows.Count
             grid.CurrentCell = Nothing
-            Suchen(f, "adgvDropshippingOrdersSearch_Search", "Offen")
+            Suchen(f, "adgvMarketplaceOrdersSearch_Search", "Offen")
             Assert.Equal("Offen", grid.CurrentCell.Value)
             CType(Element(f, "cmbMarktKanalName"), ComboBox).SelectedIndex = -1
-            Assert.Empty(MitAntwort(Sub() Klicken(f, "btnDropshippingOrderSend_Click"), "Yes", "Ja", "OK"))
+            Assert.Empty(MitAntwort(Sub() Klicken(f, "btnMarketplaceOrdersGet_Click"), "Yes", "Ja", "OK"))
             Return boxen
         End Using
     End Function

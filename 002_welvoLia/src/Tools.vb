@@ -19,7 +19,7 @@ Public Class Tools
         Dim re As New System.Text.RegularExpressions.Regex(Suchmuster) 'Suchmuster setzen"
         text = re.Replace(text, Ersatz)
 
-#Region "String oe"
+#Region "String AE"
         'Ä
         Dim t2 As String = "Ã„"
         Dim s2 As String = "Ä"
@@ -30,7 +30,7 @@ Public Class Tools
         text = h2.Replace(text, s2)
 #End Region
 
-#Region "String ue"
+#Region "String OE"
         'Ö
         Dim t3 As String = "Ã–"
         Dim s3 As String = "Ö"
@@ -38,7 +38,7 @@ Public Class Tools
         text = h3.Replace(text, s3)
 #End Region
 
-#Region "String ae"
+#Region "String UE"
         'Ü 
         Dim t4 As String = "Ãœ"
         Dim s4 As String = "Ü"
@@ -46,7 +46,7 @@ Public Class Tools
         text = h4.Replace(text, s4)
 #End Region
 
-#Region "String AE"
+#Region "String ae"
         'ä
         Dim t5 As String = "Ã¤"
         Dim s5 As String = "ä"
@@ -54,7 +54,7 @@ Public Class Tools
         text = h5.Replace(text, s5)
 #End Region
 
-#Region "String ÖE"
+#Region "String oe"
         'ö
         Dim t6 As String = "Ã¶"
         Dim s6 As String = "ö"
@@ -62,7 +62,7 @@ Public Class Tools
         text = h6.Replace(text, s6)
 #End Region
 
-#Region "String UE"
+#Region "String ue"
         'ü
         Dim t7 As String = "Ã¼"
         Dim s7 As String = "ü"
@@ -97,10 +97,10 @@ Public Class Tools
 
         ' The stored value at index 11 passes through solroTec.Basis.Verschluessel before it is
         ' used as the password.
-        ftpClient.Credentials = New System.Net.NetworkCredential(Schnittstelle(10), solroTec.Basis.Verschluessel(Schnittstelle(11), "<ENCRYPTION_KEY>")) 'User/Kenntwort
+        ftpClient.Credentials = New System.Net.NetworkCredential(Schnittstelle(10), solroTec.Basis.Verschluessel(Schnittstelle(11), "<ENCRYPTION_KEY>")) 'User/Kennwort
         ftpClient.Connect()
 
-        Dim iii As Integer = 0
+        Dim nDateien As Integer = 0
 
         Dim ftpListing = ftpClient.GetListing(Schnittstelle(14)) 'Verzeichnis
 
@@ -118,12 +118,12 @@ Public Class Tools
                 ' The file is deleted only after the download call returns, so a download that
                 ' throws leaves it on the server for the next run.
                 ftpClient.DeleteFile(item.FullName)
-                iii = iii + 1
+                nDateien = nDateien + 1
             End If
         Next
         ftpClient.Disconnect()
         ' Returns the number of files fetched and removed.
-        Return iii
+        Return nDateien
     End Function
 #End Region
 
@@ -249,10 +249,10 @@ Public Class Tools
 
         Dim ftpClient = New FluentFTP.FtpClient(Schnittstelle(12)) 'Server
 
-        ftpClient.Credentials = New System.Net.NetworkCredential(Schnittstelle(10), solroTec.Basis.Verschluessel(Schnittstelle(11), "<ENCRYPTION_KEY>")) 'User/Kenntwort
+        ftpClient.Credentials = New System.Net.NetworkCredential(Schnittstelle(10), solroTec.Basis.Verschluessel(Schnittstelle(11), "<ENCRYPTION_KEY>")) 'User/Kennwort
         ftpClient.Connect()
 
-        Dim iii As Integer = 0
+        Dim nDateien As Integer = 0
 
         Dim ftpListing = ftpClient.GetListing("/FTP_out/tracking") 'Verzeichnis
 
@@ -264,10 +264,10 @@ Public Class Tools
             End If
             ftpClient.DownloadFile(cZiel, item.FullName)
             ftpClient.DeleteFile(item.FullName)
-            iii = iii + 1
+            nDateien = nDateien + 1
         Next
         ftpClient.Disconnect()
-        Return iii
+        Return nDateien
     End Function
 
     ''' <summary>
@@ -302,8 +302,7 @@ Public Class Tools
         ' characters. "Hauptstraße 12a" gives "12a", "Weg 5-7" gives "5-7", and "Am Markt" gives
         ' an empty text.
         Dim pattern As String = "\d+(\s|-)?\w*$"
-        Dim strreverse As String = System.Text.RegularExpressions.Regex.Match(Adress, pattern).Value
-        Return strreverse
+        Return System.Text.RegularExpressions.Regex.Match(Adress, pattern).Value
     End Function
 #End Region
 
@@ -351,7 +350,7 @@ Public Class Tools
         div = MwstInt / 100 + 1
         ' Berechnung Nettofloat
         Dim Netto As Decimal = BruttoFloat / div
-        ' Auf den zweiten Platz genau callen
+        ' Auf den zweiten Platz genau runden
         Netto = Math.Round(Netto, 2)
         ' Als Zahl zurückgeben
         Return Netto

@@ -61,10 +61,10 @@ Public Class clAllgemein
 
         Dim VkBrutto As Double = 0
 
-        Dim abc As Double = CDbl(fUStSatz)
-        Dim abc2 As Double = abc / 100
+        Dim UStSatz As Double = CDbl(fUStSatz)
+        Dim UStFaktor As Double = UStSatz / 100
 
-        VkBrutto = (CDbl(fNettoPreis) * abc2) + CDbl(fNettoPreis)
+        VkBrutto = (CDbl(fNettoPreis) * UStFaktor) + CDbl(fNettoPreis)
 
         Dim newProductPrice As String
         newProductPrice = VkBrutto
@@ -98,7 +98,7 @@ Public Class clAllgemein
         request.AddParameter("name", cBezeichnung)
         request.AddParameter("price", newProductPrice.Replace(",", "."))
         request.AddParameter("sku", cArtNr)
-        request.AddParameter("tax", abc)
+        request.AddParameter("tax", UStSatz)
         request.AddParameter("apikey", apikey)
         request.AddParameter("description", cBeschreibung)
         request.AddParameter("category_id", newProductID)
@@ -242,10 +242,10 @@ Public Class clAllgemein
 
         Dim VkBrutto As Double = 0
 
-        Dim abc As Double = CDbl(fUStSatz)
-        Dim abc2 As Double = abc / 100
+        Dim UStSatz As Double = CDbl(fUStSatz)
+        Dim UStFaktor As Double = UStSatz / 100
 
-        VkBrutto = (CDbl(fNettoPreis) * abc2) + CDbl(fNettoPreis)
+        VkBrutto = (CDbl(fNettoPreis) * UStFaktor) + CDbl(fNettoPreis)
 
 
         Dim newProductPrice As String
@@ -281,7 +281,7 @@ Public Class clAllgemein
         request.AddParameter("name", cBezeichnung)
         request.AddParameter("price", newProductPrice.Replace(",", "."))
         request.AddParameter("sku", cArtNr)
-        request.AddParameter("tax", abc)
+        request.AddParameter("tax", UStSatz)
         request.AddParameter("apikey", apikey)
         request.AddParameter("description", cBeschreibung)
         request.AddParameter("category_id", newProductID)
@@ -797,8 +797,8 @@ Public Class clAllgemein
 
     Public Shared Function JTLAmeise(cName As String, Typ As String, Template As String, Importtitel As String, Workflows As String)
 
-        Dim fIAc As String
-        Dim fO_inputfile As String
+        Dim WorkflowOption As String
+        Dim DateiOption As String
         Dim Process As Process
 
         Try
@@ -808,18 +808,18 @@ Public Class clAllgemein
         End Try
 
         If Workflows = False Then
-            fIAc = " --no_workflows"
+            WorkflowOption = " --no_workflows"
         ElseIf Workflows = True Then
-            fIAc = ""
+            WorkflowOption = ""
         Else
-            fIAc = ""
+            WorkflowOption = ""
         End If
 
-        fO_inputfile = "inputfile"
+        DateiOption = "inputfile"
         If Typ = "E" Then
-            fO_inputfile = "outputfile"
+            DateiOption = "outputfile"
         ElseIf Typ = "I" Then
-            fO_inputfile = "inputfile"
+            DateiOption = "inputfile"
         End If
 
         Dim startInfo As New ProcessStartInfo()
@@ -835,7 +835,7 @@ Public Class clAllgemein
             .RedirectStandardOutput = True
             .RedirectStandardInput = True
             .FileName = pfad._wawiDLL & "JTL-wawi-ameise.exe"
-            .Arguments = "--server=" & dbServer & " --database=" & dbName & " --dbuser=" & dbUser & " --dbpass=" & dbPasswort & " --templateid=" & Template & " --" & fO_inputfile & "=""" & Path.GetDirectoryName(Application.ExecutablePath) & "\Downloads\" & Importtitel & ".csv" & """" & fIAc
+            .Arguments = "--server=" & dbServer & " --database=" & dbName & " --dbuser=" & dbUser & " --dbpass=" & dbPasswort & " --templateid=" & Template & " --" & DateiOption & "=""" & Path.GetDirectoryName(Application.ExecutablePath) & "\Downloads\" & Importtitel & ".csv" & """" & WorkflowOption
             .CreateNoWindow = True
             .StandardOutputEncoding = encoding
             .StandardErrorEncoding = encoding

@@ -1,7 +1,5 @@
-Imports welvoLia.clArtikel
 Imports JTLwawiExtern
 Imports Newtonsoft.Json
-Imports welvoLia.modAlgemein
 Imports RestSharp
 Imports pelmeRa
 Imports pelmeRa.Basis
@@ -53,7 +51,7 @@ Public Class clArticleMiddleware
 
         Dim APIData As New ArrayList
 
-        APIData = DirectCast(dbArrayList(Basis.dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & SqlWert(KanalName) & "' AND var1 = '" & SqlWert(Dropshipper) & "' AND var2 = 'DROP'"), ArrayList)
+        APIData = dbArrayList(Basis.dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & SqlWert(KanalName) & "' AND var1 = '" & SqlWert(Dropshipper) & "' AND var2 = 'DROP'")
 
         If Dropshipper = "Flora@Home" Then
             Dim originalString As String = ""
@@ -86,7 +84,7 @@ Public Class clArticleMiddleware
 
         Dim APIData As New ArrayList
 
-        APIData = DirectCast(dbArrayList(Basis.dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & SqlWert(KanalName) & "' AND var1 = '" & SqlWert(Dropshipper) & "' AND var2 = 'DROP'"), ArrayList)
+        APIData = dbArrayList(Basis.dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & SqlWert(KanalName) & "' AND var1 = '" & SqlWert(Dropshipper) & "' AND var2 = 'DROP'")
         If Dropshipper = "Flora@Home" Then
             Dim originalString As String = ""
             If APIData.Item(0).Item(6) = "True" Then
@@ -114,7 +112,7 @@ Public Class clArticleMiddleware
 
         Dim APIData As New ArrayList
 
-        APIData = DirectCast(dbArrayList(Basis.dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & SqlWert(KanalName) & "' AND var1 = '" & SqlWert(Dropshipper) & "' AND var2 = 'DROP'"), ArrayList)
+        APIData = dbArrayList(Basis.dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & SqlWert(KanalName) & "' AND var1 = '" & SqlWert(Dropshipper) & "' AND var2 = 'DROP'")
 
         If Dropshipper = "Flora@Home" Then
             Dim originalString As String = ""
@@ -144,7 +142,7 @@ Public Class clArticleMiddleware
 
         Dim APIData As New ArrayList
 
-        APIData = DirectCast(dbArrayList(Basis.dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & SqlWert(KanalName) & "' AND var1 = '" & SqlWert(Dropshipper) & "' AND var2 = 'DROP'"), ArrayList)
+        APIData = dbArrayList(Basis.dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & SqlWert(KanalName) & "' AND var1 = '" & SqlWert(Dropshipper) & "' AND var2 = 'DROP'")
 
         If Dropshipper = "Flora@Home" Then
             Dim originalString As String = ""
@@ -170,7 +168,7 @@ Public Class clArticleMiddleware
     Public Shared Function GetArticleStock(dbString As String, ERPSystem As String, Dropshipper As String, KanalName As String, ArticleInternalID As String, Menge As String, AbgleichType As String)
         Dim APIData As New ArrayList
 
-        APIData = DirectCast(dbArrayList(Basis.dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & SqlWert(KanalName) & "' AND var1 = '" & SqlWert(Dropshipper) & "' AND var2 = 'DROP'"), ArrayList)
+        APIData = dbArrayList(Basis.dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & SqlWert(KanalName) & "' AND var1 = '" & SqlWert(Dropshipper) & "' AND var2 = 'DROP'")
 
 
         If Dropshipper = "Flora@Home" Then
@@ -218,17 +216,17 @@ Public Class clArticleMiddleware
 
 
         Dim ShopSystem As New ArrayList
-        ShopSystem = DirectCast(dbArrayList(Basis.dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & SqlWert(KanalName) & "' AND var1 = '" & SqlWert(Schnittstelle) & "' AND var2 = '" & SqlWert(SchnittstellenType) & "'"), ArrayList)
+        ShopSystem = dbArrayList(Basis.dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & SqlWert(KanalName) & "' AND var1 = '" & SqlWert(Schnittstelle) & "' AND var2 = '" & SqlWert(SchnittstellenType) & "'")
 
 
         Dim APIData As New ArrayList
 
-        APIData = DirectCast(dbArrayList(Basis.dbString, APIDataString(Schnittstelle, KanalName)), ArrayList)
+        APIData = dbArrayList(Basis.dbString, APIDataString(Schnittstelle, KanalName))
 
         If ERPSystem = "JTL" Then
             ' Column 3 of the shop row is the shop key (kShop). It limits the article query to
             ' this shop.
-            ArtikelData = DirectCast(dbArrayList(dbString, ArtikelDataString(ArticleInternalID, ShopSystem.Item(0).Item(3))), ArrayList)
+            ArtikelData = dbArrayList(dbString, ArtikelDataString(ArticleInternalID, ShopSystem.Item(0).Item(3)))
         End If
 
         ' Without article data nothing is sent to the shop and nothing is logged.
@@ -309,19 +307,19 @@ Public Class clArticleMiddleware
 
 
         Dim ShopSystem As New ArrayList
-        ShopSystem = DirectCast(dbArrayList(Basis.dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & SqlWert(KanalName) & "' AND var1 = '" & SqlWert(Schnittstelle) & "' AND var2 = '" & SqlWert(SchnittstellenType) & "'"), ArrayList)
+        ShopSystem = dbArrayList(Basis.dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & SqlWert(KanalName) & "' AND var1 = '" & SqlWert(Schnittstelle) & "' AND var2 = '" & SqlWert(SchnittstellenType) & "'")
 
 
         Dim APIData As New ArrayList
 
-        APIData = DirectCast(dbArrayList(Basis.dbString, APIDataString(Schnittstelle, KanalName)), ArrayList)
+        APIData = dbArrayList(Basis.dbString, APIDataString(Schnittstelle, KanalName))
 
         If ERPSystem = "JTL" Then
-            ArtikelData = DirectCast(dbArrayList(dbString, ArtikelDataString(ArticleInternalID, ShopSystem.Item(0).Item(3))), ArrayList)
+            ArtikelData = dbArrayList(dbString, ArtikelDataString(ArticleInternalID, ShopSystem.Item(0).Item(3)))
             ' An article no longer present in the ERP data is looked up from the sync tables
             ' instead, so it can still be removed from the shop.
             If ArtikelData.Count <= 0 Then
-                ArtikelData = DirectCast(dbArrayList(dbString, ArtikelDataStringOnlySylador(ArticleInternalID, ShopSystem.Item(0).Item(3))), ArrayList)
+                ArtikelData = dbArrayList(dbString, ArtikelDataStringOnlySylador(ArticleInternalID, ShopSystem.Item(0).Item(3)))
             End If
         End If
 

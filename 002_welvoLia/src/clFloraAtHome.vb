@@ -16,7 +16,7 @@ Public Class clFloraAtHome
     ''' </summary>
     Public Shared Function ProductsAvailability(apiKey As String, ArticleNumber As String, Optional Menge As String = "1")
 
-        Dim ThisObeject As Object
+        Dim ThisObject As Object
 
         'RestSharp Client
         Dim client = New RestClient(My.Settings.FloraAtHomeUrl)
@@ -34,7 +34,7 @@ Public Class clFloraAtHome
 
             ' Any non-empty body must be JSON, even on error statuses. Newtonsoft throws on
             ' anything else before the status is looked at.
-            ThisObeject = JsonConvert.DeserializeObject(response.Content)
+            ThisObject = JsonConvert.DeserializeObject(response.Content)
 
             If response.StatusCode = 200 Then
 
@@ -59,7 +59,7 @@ Public Class clFloraAtHome
     ''' </summary>
     Public Shared Function GetProducts(apiKey As String)
 
-        Dim ThisObeject As Object
+        Dim ThisObject As Object
 
         'RestSharp Client
         Dim client = New RestClient(My.Settings.FloraAtHomeUrl)
@@ -72,7 +72,7 @@ Public Class clFloraAtHome
 
         If response.Content <> "" Then
 
-            ThisObeject = JsonConvert.DeserializeObject(response.Content)
+            ThisObject = JsonConvert.DeserializeObject(response.Content)
 
             If response.StatusCode = 200 Then
 

@@ -67,20 +67,20 @@ Public Class clOrderMiddleware
                 End If
             End If
 
-            Dim URL As String = ""
-            ' The flag in column 6 is compared as the text "True". That text selects the URL in
+            Dim ApiKey As String = ""
+            ' The flag in column 6 is compared as the text "True". That text selects the ApiKey in
             ' column 5, and any other value selects column 4.
             If SchnittstellenListe(0)(6) = "True" Then
-                URL = SchnittstellenListe(0)(5)
+                ApiKey = SchnittstellenListe(0)(5)
             Else
-                URL = SchnittstellenListe(0)(4)
+                ApiKey = SchnittstellenListe(0)(4)
             End If
 
             Dim JSONBody As String = clFloraAtHome.CreateOrderJSONBody(OrderList, OrderPositionList, OrderDeliveryAdressList)
 
             ' OrderFeedbackList is read after this call in both branches, so it must hold at least
             ' one entry by then. If it was never created, the For Each fails.
-            If clFloraAtHome.CreateOrder(URL, JSONBody) = True Then
+            If clFloraAtHome.CreateOrder(ApiKey, JSONBody) = True Then
                 SetLoggings(ERPSystem, KanalName, OrderInternalID)
                 Call ChangeStatusOrderERP(dbString, ERPSystem, "In Bearbeitung", OrderInternalID)
                 ' Columns 4 and 5 of the first order row are passed as the two amounts to the
@@ -140,15 +140,15 @@ Public Class clOrderMiddleware
         If ERPSystem = "JTL" Then MarktOrderID = dbAbfrageEinfach(Basis.dbString, "SELECT cMarktplatzBestellung FROM dbo.SYLADOR_tBestellung WHERE cWawiBestellung = '" & SqlText(OrderInternalID) & "' AND cSchnittstelle = '" & SqlText(KanalName) & "' ")
 
         If Dropshipper = "Flora@Home" And MarktOrderID <> "0" Then
-            Dim URL As String = ""
+            Dim ApiKey As String = ""
 
             If SchnittstellenListe(0)(6) = "True" Then
-                URL = SchnittstellenListe(0)(5)
+                ApiKey = SchnittstellenListe(0)(5)
             Else
-                URL = SchnittstellenListe(0)(4)
+                ApiKey = SchnittstellenListe(0)(4)
             End If
 
-            If clFloraAtHome.GetShippingInformation(URL, MarktOrderID) = True Then
+            If clFloraAtHome.GetShippingInformation(ApiKey, MarktOrderID) = True Then
                 Dim TrackingID As String = ""
 
                 ' Each feedback entry is handled on its own. An entry with an empty TrackingID

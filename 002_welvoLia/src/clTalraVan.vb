@@ -329,8 +329,8 @@ Public Class clTalraVan
     ''' token can be obtained.
     ''' </summary>
     Public Shared Function GetApiToken(KanalName As String)
-        Dim Zeit As DateTime = Now
-        Dim ZeitS As String
+        Dim Jetzt As DateTime = Now
+        Dim cToken As String
         Dim ListKanalDetails As ArrayList = New ArrayList
         ' The channel must have a row for this interface and type. Column 4 is passed as the user
         ' name, and column 5 goes through Verschluessel with the interface name before it is
@@ -341,10 +341,10 @@ Public Class clTalraVan
         If ListAktuellerToken.Count > 0 Then
             ' Column 0 of the stored row is the token and column 1 its expiry. The expiry must be
             ' convertible to a date.
-            ZeitS = ListAktuellerToken(0)(0)
-            Dim ZeitD As DateTime = Convert.ToDateTime(ListAktuellerToken(0)(1))
+            cToken = ListAktuellerToken(0)(0)
+            Dim dTokenAblauf As DateTime = Convert.ToDateTime(ListAktuellerToken(0)(1))
             '1: Prüfung ob der Token noch nicht abgelaufen ist
-            If ZeitD > Zeit Then '= Aktueller Token ist funktionsfähig
+            If dTokenAblauf > Jetzt Then '= Aktueller Token ist funktionsfähig
                 ' A row with a current expiry but an empty token column still triggers a new
                 ' request. If that request yields no token, the empty value is returned at the end
                 ' of this branch.
@@ -353,29 +353,29 @@ Public Class clTalraVan
                     GetToken(ListKanalDetails(0)(4), solroTec.Basis.Verschluessel(ListKanalDetails(0)(5), Schnittstelle))
                     If TokenList IsNot Nothing AndAlso TokenList.Count > 0 Then
                         For Each Eintrag In TokenList
-                            ZeitS = Eintrag.access_token
+                            cToken = Eintrag.access_token
                             ' The new token is stored with an expiry of now plus 24 hours, matched
                             ' by interface and channel name.
-                            dbUpdate(dbString, "UPDATE dbo.SYLADOR_tAbgleichConfig SET cToken = '" & Replace(ZeitS, "'", "''") & "', dTokenAblauf = '" & Now.AddHours(24).ToString("s") & "' WHERE cSchnittstelle = '" & Schnittstelle & "' AND cSchnittstelleName = '" & Replace(KanalName, "'", "''") & "'")
+                            dbUpdate(dbString, "UPDATE dbo.SYLADOR_tAbgleichConfig SET cToken = '" & Replace(cToken, "'", "''") & "', dTokenAblauf = '" & Now.AddHours(24).ToString("s") & "' WHERE cSchnittstelle = '" & Schnittstelle & "' AND cSchnittstelleName = '" & Replace(KanalName, "'", "''") & "'")
                         Next
                         ' Clearing the shared list stops a later call for another channel from
                         ' picking up this token.
                         If Not TokenList Is Nothing Then TokenList.Clear()
-                        Return ZeitS
+                        Return cToken
                     End If
                 End If
-                Return ZeitS
+                Return cToken
             Else
                 ' An expired row always triggers a new token request. If that request adds
                 ' nothing, execution falls through to the final empty return.
                 GetToken(ListKanalDetails(0)(4), solroTec.Basis.Verschluessel(ListKanalDetails(0)(5), Schnittstelle))
                 If TokenList IsNot Nothing AndAlso TokenList.Count > 0 Then
                     For Each Eintrag In TokenList
-                        ZeitS = Eintrag.access_token
-                        dbUpdate(dbString, "UPDATE dbo.SYLADOR_tAbgleichConfig SET cToken = '" & Replace(ZeitS, "'", "''") & "', dTokenAblauf = '" & Now.AddHours(24).ToString("s") & "' WHERE cSchnittstelle = '" & Schnittstelle & "' AND cSchnittstelleName = '" & Replace(KanalName, "'", "''") & "'")
+                        cToken = Eintrag.access_token
+                        dbUpdate(dbString, "UPDATE dbo.SYLADOR_tAbgleichConfig SET cToken = '" & Replace(cToken, "'", "''") & "', dTokenAblauf = '" & Now.AddHours(24).ToString("s") & "' WHERE cSchnittstelle = '" & Schnittstelle & "' AND cSchnittstelleName = '" & Replace(KanalName, "'", "''") & "'")
                     Next
                     If Not TokenList Is Nothing Then TokenList.Clear()
-                    Return ZeitS
+                    Return cToken
                 End If
             End If
 
@@ -408,16 +408,16 @@ Public Class clTalraVan
         'ArtikelData(0)(3) = Sku
         Dim Token As String = GetApiToken(KanalName)
 
-        'Verwenden beim berechnen der VK-Netto
+        'Verwenden beim berechnen der VK-Brutto
         Dim MwST As String = dbAbfrageEinfach(dbString, "SELECT fSteuersatz FROM dbo.tSteuercache WHERE dbo.tSteuercache.kSteuerklasse = '" & ArtikelData(0)(5) & "' AND dbo.tSteuercache.kFirma = '" & Replace(kFirma, "'", "''") & "'")
 
-        Dim MeinVKNetto As Double = 0
-        Dim MeinVKBrutto As Double = MwST
+        Dim MeinVKBrutto As Double = 0
+        Dim MwStSatz As Double = MwST
         ' The stored rate is a percentage, so 19 becomes a factor of 0.19. MwST is a String and is
         ' converted to Double here, so the tax query must return a number.
-        Dim MeinFaktor As Double = MeinVKBrutto / 100
-        'Berechnen von mein VK-Netto
-        MeinVKNetto = ArtikelData(0)(0) * MeinFaktor + ArtikelData(0)(0)
+        Dim MeinFaktor As Double = MwStSatz / 100
+        'Berechnen von mein VK-Brutto
+        MeinVKBrutto = ArtikelData(0)(0) * MeinFaktor + ArtikelData(0)(0)
 
         'Bestand beim abgleich prüfen
         Dim Bestand As Integer = 0
@@ -436,7 +436,7 @@ Public Class clTalraVan
         End If
 
         Dim Data As String = JsonConvert.SerializeObject(New With {
-            Key .Price = Convert.ToDouble(Math.Round(MeinVKNetto, 2)),
+            Key .Price = Convert.ToDouble(Math.Round(MeinVKBrutto, 2)),
             Key .Quantity = Bestand,
             Key .OfferIdentifier = CStr(ArtikelData(0)(2)),
             Key .Sku = CStr(ArtikelData(0)(3))

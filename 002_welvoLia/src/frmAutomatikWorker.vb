@@ -102,11 +102,11 @@ Public Class frmAutomatikWorker
             ' The log methods change txtWorker, so from this thread they are only called through
             ' Invoke, which runs them on the UI thread.
             Invoke(New d_AbgleichSchreiben(AddressOf AbgleichSchreiben), "Aktive Schnittstelle: " & cName & " für " & cSchnittstelle)
-            ' The row is read again to get columns 8 and 3. If no row matches, MiraklInterface(0)
+            ' The row is read again to get columns 8 and 3. If no row matches, SchnittstellenZeile(0)
             ' throws and the run ends.
-            Dim MiraklInterface As ArrayList = dbArrayList(dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & SqlWert(cName) & "' AND var1 = '" & SqlWert(cSchnittstelle) & "' AND var2 = '" & SqlWert(cBranch) & "'")
-            Dim cKFirma As String = (MiraklInterface(0)(8))
-            Dim cLieferantennummer As String = (MiraklInterface(0)(3))
+            Dim SchnittstellenZeile As ArrayList = dbArrayList(dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & SqlWert(cName) & "' AND var1 = '" & SqlWert(cSchnittstelle) & "' AND var2 = '" & SqlWert(cBranch) & "'")
+            Dim cKFirma As String = SchnittstellenZeile(0)(8)
+            Dim cLieferantennummer As String = SchnittstellenZeile(0)(3)
             If cBranch = "DROP" Then
                 ' Orders with status 600 are sent. Orders with status 650 are queried for tracking
                 ' in the next block.

@@ -181,7 +181,7 @@ Public Class frmDropshippingArtikel
 
     End Sub
 
-    Private Sub adgvDropshippingOrdersSearch_Search(sender As Object, e As Zuby.ADGV.AdvancedDataGridViewSearchToolBarSearchEventArgs) Handles adgvDropshippingArticleSearch.Search
+    Private Sub adgvDropshippingArticleSearch_Search(sender As Object, e As Zuby.ADGV.AdvancedDataGridViewSearchToolBarSearchEventArgs) Handles adgvDropshippingArticleSearch.Search
         ArtikelDatenLeeren()
         Dim _startColumn As Integer = 0
         Dim _startRow As Integer = 0
@@ -216,7 +216,7 @@ Public Class frmDropshippingArtikel
 
         ' If nothing matches after the start position, the search runs again from the top-left
         ' cell, so it wraps around.
-        If dataGridViewCell Is Nothing AndAlso True Then
+        If dataGridViewCell Is Nothing Then
             dataGridViewCell = adgvDropshippingArticles.FindCell(
                 e.ValueToSearch,
                 If(e.ColumnToSearch IsNot Nothing, e.ColumnToSearch.Name, Nothing),

@@ -17,7 +17,7 @@ Public Class frmDropshippingOrders
 
     End Sub
 
-    Function ArtikelDatenLeeren()
+    Function OrderDatenLeeren()
 
         lblDatensaetze.Text = "Datensätze: n/a"
 
@@ -25,7 +25,7 @@ Public Class frmDropshippingOrders
 
     Private Sub DatenNeuLaden()
 
-        ArtikelDatenLeeren()
+        OrderDatenLeeren()
 
         Dim strStatus As String = "(Alle)"
 
@@ -60,7 +60,7 @@ Public Class frmDropshippingOrders
 
     Private Sub GetData(ByVal selectCommand As String)
 
-        ArtikelDatenLeeren()
+        OrderDatenLeeren()
 
         Try
 
@@ -68,15 +68,15 @@ Public Class frmDropshippingOrders
 
             Dim cb As New SqlCommandBuilder(da)
 
-            Dim dt4 As New DataTable
+            Dim tabelle As New DataTable
             ' The table locale governs string comparison when rows are sorted and filtered through
             ' the BindingSource.
-            dt4.Locale = Globalization.CultureInfo.InvariantCulture
+            tabelle.Locale = Globalization.CultureInfo.InvariantCulture
 
-            da.Fill(dt4)
+            da.Fill(tabelle)
             ' Each load binds a new table to the same BindingSource, so the grid's DataSource set
             ' in Load never needs resetting.
-            bs.DataSource = dt4
+            bs.DataSource = tabelle
 
             adgvDropshippingOrders.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCellsExceptHeader)
         Catch ex As SqlException
@@ -96,12 +96,12 @@ Public Class frmDropshippingOrders
 
     Private Sub adgvDropshippingOrdersSearch_Search(sender As Object, e As Zuby.ADGV.AdvancedDataGridViewSearchToolBarSearchEventArgs) Handles adgvDropshippingOrdersSearch.Search
 
-        ArtikelDatenLeeren()
+        OrderDatenLeeren()
 
         Dim wrapped As Boolean = True
         Dim cell As DataGridViewCell = Nothing
-        Dim sc As Integer = 0
-        Dim sr As Integer = 0
+        Dim startColumn As Integer = 0
+        Dim startRow As Integer = 0
 
         'Get startint point
         If Not e.FromBegin AndAlso Me.adgvDropshippingOrders.CurrentCell IsNot Nothing Then
@@ -114,16 +114,16 @@ Public Class frmDropshippingOrders
             ' On the very last cell there is no next cell, so the search starts at the current
             ' cell itself.
             If (colFinish And rowFinish) Then
-                sc = Me.adgvDropshippingOrders.CurrentCell.ColumnIndex
-                sr = Me.adgvDropshippingOrders.CurrentCell.RowIndex
+                startColumn = Me.adgvDropshippingOrders.CurrentCell.ColumnIndex
+                startRow = Me.adgvDropshippingOrders.CurrentCell.RowIndex
             Else
-                sc = If(colFinish, 0, Me.adgvDropshippingOrders.CurrentCell.ColumnIndex + 1)
-                sr = Me.adgvDropshippingOrders.CurrentCell.RowIndex + If(colFinish, 1, 0)
+                startColumn = If(colFinish, 0, Me.adgvDropshippingOrders.CurrentCell.ColumnIndex + 1)
+                startRow = Me.adgvDropshippingOrders.CurrentCell.RowIndex + If(colFinish, 1, 0)
             End If
         End If
 
         'Searching from the starting point to the end of datagridview
-        cell = Me.adgvDropshippingOrders.FindCell(e.ValueToSearch, If(Not (e.ColumnToSearch Is Nothing), e.ColumnToSearch.Name, Nothing), sr, sc, e.WholeWord, e.CaseSensitive)
+        cell = Me.adgvDropshippingOrders.FindCell(e.ValueToSearch, If(Not (e.ColumnToSearch Is Nothing), e.ColumnToSearch.Name, Nothing), startRow, startColumn, e.WholeWord, e.CaseSensitive)
         'If the searching didn't start from the beginning and we didn't find the value then are there values in the rows before the starting cell (if wrapping is choosen)?
         If cell Is Nothing AndAlso wrapped Then
             'Searching from the beginning to the end of the datagridview

@@ -25,7 +25,7 @@ Partial Class frmMarkplatzOrders
         Me.adgvMarketplaceOrders = New Zuby.ADGV.AdvancedDataGridView()
         Me.btnOrderStatus = New System.Windows.Forms.Button()
         Me.btnDropshippingOrderGetTracking = New System.Windows.Forms.Button()
-        Me.btnDropshippingOrderSend = New System.Windows.Forms.Button()
+        Me.btnMarketplaceOrdersGet = New System.Windows.Forms.Button()
         Me.cmbMarktKanalName = New System.Windows.Forms.ComboBox()
         Me.lblDatensaetze = New System.Windows.Forms.Label()
         Me.adgvMarketplaceOrdersSearch = New Zuby.ADGV.AdvancedDataGridViewSearchToolBar()
@@ -77,15 +77,15 @@ Partial Class frmMarkplatzOrders
         Me.btnDropshippingOrderGetTracking.Text = "Tracking senden"
         Me.btnDropshippingOrderGetTracking.UseVisualStyleBackColor = True
         '
-        'btnDropshippingOrderSend
+        'btnMarketplaceOrdersGet
         '
-        Me.btnDropshippingOrderSend.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.btnDropshippingOrderSend.Location = New System.Drawing.Point(873, 532)
-        Me.btnDropshippingOrderSend.Name = "btnDropshippingOrderSend"
-        Me.btnDropshippingOrderSend.Size = New System.Drawing.Size(123, 23)
-        Me.btnDropshippingOrderSend.TabIndex = 18
-        Me.btnDropshippingOrderSend.Text = "Bestellungen abholen"
-        Me.btnDropshippingOrderSend.UseVisualStyleBackColor = True
+        Me.btnMarketplaceOrdersGet.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.btnMarketplaceOrdersGet.Location = New System.Drawing.Point(873, 532)
+        Me.btnMarketplaceOrdersGet.Name = "btnMarketplaceOrdersGet"
+        Me.btnMarketplaceOrdersGet.Size = New System.Drawing.Size(123, 23)
+        Me.btnMarketplaceOrdersGet.TabIndex = 18
+        Me.btnMarketplaceOrdersGet.Text = "Bestellungen abholen"
+        Me.btnMarketplaceOrdersGet.UseVisualStyleBackColor = True
         '
         'cmbMarktKanalName
         '
@@ -157,7 +157,7 @@ Partial Class frmMarkplatzOrders
         Me.Controls.Add(Me.adgvMarketplaceOrders)
         Me.Controls.Add(Me.btnOrderStatus)
         Me.Controls.Add(Me.btnDropshippingOrderGetTracking)
-        Me.Controls.Add(Me.btnDropshippingOrderSend)
+        Me.Controls.Add(Me.btnMarketplaceOrdersGet)
         Me.Controls.Add(Me.cmbMarktKanalName)
         Me.Controls.Add(Me.lblDatensaetze)
         Me.Controls.Add(Me.adgvMarketplaceOrdersSearch)
@@ -174,7 +174,7 @@ Partial Class frmMarkplatzOrders
     Friend WithEvents adgvMarketplaceOrders As Zuby.ADGV.AdvancedDataGridView
     Friend WithEvents btnOrderStatus As Button
     Friend WithEvents btnDropshippingOrderGetTracking As Button
-    Friend WithEvents btnDropshippingOrderSend As Button
+    Friend WithEvents btnMarketplaceOrdersGet As Button
     Friend WithEvents cmbMarktKanalName As ComboBox
     Friend WithEvents lblDatensaetze As Label
     Friend WithEvents adgvMarketplaceOrdersSearch As Zuby.ADGV.AdvancedDataGridViewSearchToolBar

@@ -28,11 +28,11 @@ Public Class frmMarkplatzOrders
 
             ' Single quotes are doubled because the selection is concatenated into the SQL string
             ' literal.
-            Dim arrCustomers As Array = pelmeRa.Basis.Array1(Basis.dbString, "SELECT name FROM dbo.SYLADOR_schnittstellen WHERE var1 = '" & cmbMarktInterface.SelectedItem.ToString.Replace("'", "''") & "' AND var2 = 'MARKT'")
+            Dim arrKanalnamen As Array = pelmeRa.Basis.Array1(Basis.dbString, "SELECT name FROM dbo.SYLADOR_schnittstellen WHERE var1 = '" & cmbMarktInterface.SelectedItem.ToString.Replace("'", "''") & "' AND var2 = 'MARKT'")
 
-            If arrCustomers.GetLength(0) > 0 Then
-                For i As Integer = 0 To arrCustomers.GetLength(0) - 1
-                    cmbMarktKanalName.Items.Add(arrCustomers(i))
+            If arrKanalnamen.GetLength(0) > 0 Then
+                For i As Integer = 0 To arrKanalnamen.GetLength(0) - 1
+                    cmbMarktKanalName.Items.Add(arrKanalnamen(i))
                 Next
             End If
         Else
@@ -54,7 +54,7 @@ Public Class frmMarkplatzOrders
         lblDatensaetze.Text = "Datensätze: n/a"
     End Function
 
-    Private Sub adgvDropshippingOrdersSearch_Search(sender As Object, e As Zuby.ADGV.AdvancedDataGridViewSearchToolBarSearchEventArgs) Handles adgvMarketplaceOrdersSearch.Search
+    Private Sub adgvMarketplaceOrdersSearch_Search(sender As Object, e As Zuby.ADGV.AdvancedDataGridViewSearchToolBarSearchEventArgs) Handles adgvMarketplaceOrdersSearch.Search
         OrderDatenLeeren()
 
         Dim wrapAround As Boolean = True
@@ -121,14 +121,14 @@ Public Class frmMarkplatzOrders
             Dim cb As New SqlClient.SqlCommandBuilder(da)
 
 
-            Dim ds As New DataTable
+            Dim tabelle As New DataTable
             ' Fixing the locale keeps the table's string comparisons the same whatever the user's
             ' culture is.
-            ds.Locale = System.Globalization.CultureInfo.InvariantCulture
-            da.Fill(ds)
+            tabelle.Locale = System.Globalization.CultureInfo.InvariantCulture
+            da.Fill(tabelle)
 
             ' Bind the DataGrid control to the DataTable
-            bs.DataSource = ds
+            bs.DataSource = tabelle
 
             adgvMarketplaceOrders.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCellsExceptHeader)
 
@@ -171,7 +171,7 @@ Public Class frmMarkplatzOrders
         End If
     End Sub
 
-    Private Sub btnDropshippingOrderSend_Click(sender As Object, e As EventArgs) Handles btnDropshippingOrderSend.Click
+    Private Sub btnMarketplaceOrdersGet_Click(sender As Object, e As EventArgs) Handles btnMarketplaceOrdersGet.Click
         ' Without a channel there is nothing to import.
         If cmbMarktKanalName.SelectedItem Is Nothing Then Exit Sub
 

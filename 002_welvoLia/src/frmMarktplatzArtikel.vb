@@ -78,11 +78,11 @@ Public Class frmMarktplatzArtikel
             da = New SqlClient.SqlDataAdapter(selectCommand, dbString)
             Dim commandBuilder As SqlClient.SqlCommandBuilder = New SqlClient.SqlCommandBuilder(da)
 
-            Dim test As New DataTable
+            Dim tabelle As New DataTable
             ' Sorting and filtering compare strings the same way whatever the user's locale.
-            test.Locale = System.Globalization.CultureInfo.InvariantCulture
-            da.Fill(test)
-            bs.DataSource = test
+            tabelle.Locale = System.Globalization.CultureInfo.InvariantCulture
+            da.Fill(tabelle)
+            bs.DataSource = tabelle
 
             adgvMarktArticles.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCellsExceptHeader)
 

@@ -18,9 +18,8 @@ Module modDbLogging
                 ' Existence is keyed on cSchnittstelle, cWawiBestellung and cArt only. An existing
                 ' row gets just its status flags rewritten, so kShop, order date, sum and
                 ' marketplace data keep their first-insert values.
-                cVorhanden = CStr(pelmeRa.Basis.dbAbfrageEinfach(dbString, "SELECT COUNT(*) FROM dbo.SYLADOR_tBestellung WHERE cSchnittstelle = '" & SqlText(cSchnittstelle) & "' AND cWawiBestellung = '" & SqlText(cWawiBestellung) & "' AND cArt = '" & SqlText(cArt) & "'"))
+                cVorhanden = pelmeRa.Basis.dbAbfrageEinfach(dbString, "SELECT COUNT(*) FROM dbo.SYLADOR_tBestellung WHERE cSchnittstelle = '" & SqlText(cSchnittstelle) & "' AND cWawiBestellung = '" & SqlText(cWawiBestellung) & "' AND cArt = '" & SqlText(cArt) & "'")
 
-                Dim iVorhanden As Integer = Convert.ToInt32(cVorhanden)
                 If CDbl(cVorhanden) < 1 Then
                     ' The decimal is turned into text in the current culture, so a comma separator
                     ' becomes a point for SQL, e.g. 19,99 becomes 19.99. The date goes in ISO 8601.

@@ -8,10 +8,10 @@ Class modJTLOrders
         Dim nEntwicklerversion As String = ERPVersion.Replace(".", "")
         ' Declared outside the loop and set to 0 for each order, so an order whose creation
         ' fails keeps 0, skips the steps after creation and is returned as 0.
-        Dim nshopset As Integer
+        Dim kAuftrag As Integer
 
         For Each Order As clOrderData.Order In clOrderData.OrderListe
-            nshopset = 0
+            kAuftrag = 0
             ' An existing customer is matched only by the billing e-mail on an address with nTyp =
             ' 1. No match, or no e-mail, leads to a new customer and a new customer number.
             Dim kKunde As String = If(Order.cRAMail = "", "", pelmeRa.Basis.dbAbfrageEinfach(Basis.dbString, "SELECT kKunde FROM dbo.tAdresse WHERE cMail = '" & SqlText(Order.cRAMail) & "' AND nTyp = 1"))
@@ -126,43 +126,43 @@ Class modJTLOrders
                 Dim cUSTID As String = pelmeRa.Basis.dbAbfrageEinfach(Basis.dbString, "SELECT cUStId FROM dbo.tFirmaUStIdNr WHERE kFirma = '" & Order.kFirma & "' AND cLandISO = '" & Land & "'")
                 ' The next number from the "Auftrag" series is the order number of each creation
                 ' call below; the external order number goes in cInetBestellnr.
-                Dim cVATNumber As String = pelmeRa.JTL.spNaechsteNummer(Basis.dbString, "Auftrag", Order.kFirma)
+                Dim cAuftragsNr As String = pelmeRa.JTL.spNaechsteNummer(Basis.dbString, "Auftrag", Order.kFirma)
 
                 ' An exception here is written to the console, and the loop goes on with the next
                 ' order.
                 Try
                     If nEntwicklerversion <= "10118" Then
-                        nshopset = pelmeRa.JTL.spBestellungAnlegen(Basis.dbString, 1, Order.kBenutzer, 0, 0, nKundenNr, cVATNumber, "B", "", CDate(Date.Now.ToString("yyyy-MM-dd")), 0, Order.kVersandArt, 0, 0, 0, "", Nothing, "", "N", "N", Nothing, 0, "", "EUR", 1, Order.kShop, Order.kFirma, 0, 1, 1, 0, Nothing, Nothing, Order.cExterneAuftragsnummer, Order.kZahlungsartOrder, nLieferadresse, nRechnungsadresse, 0, 0, "", Nothing, Nothing, "", "", 0, Order.kFarbe, 0, "", 0, 0, 0, 0, Nothing, 0, 0, "", 0)
+                        kAuftrag = pelmeRa.JTL.spBestellungAnlegen(Basis.dbString, 1, Order.kBenutzer, 0, 0, nKundenNr, cAuftragsNr, "B", "", CDate(Date.Now.ToString("yyyy-MM-dd")), 0, Order.kVersandArt, 0, 0, 0, "", Nothing, "", "N", "N", Nothing, 0, "", "EUR", 1, Order.kShop, Order.kFirma, 0, 1, 1, 0, Nothing, Nothing, Order.cExterneAuftragsnummer, Order.kZahlungsartOrder, nLieferadresse, nRechnungsadresse, 0, 0, "", Nothing, Nothing, "", "", 0, Order.kFarbe, 0, "", 0, 0, 0, 0, Nothing, 0, 0, "", 0)
                     ElseIf nEntwicklerversion >= "1500" Then
-                        nshopset = pelmeRa.JTL.spBestellungAnlegenAb15(Basis.dbString, 1, Order.kBenutzer, 0, 0, nKundenNr, cVATNumber, "B", "", CDate(Date.Now.ToString("yyyy-MM-dd")), 0, Order.kVersandArt, 0, 0, 0, "", Nothing, "", "N", "N", Nothing, 0, "", "EUR", 1, Order.kShop, Order.kFirma, 0, 1, 1, 0, Nothing, Nothing, Order.cExterneAuftragsnummer, Order.kZahlungsartOrder, nLieferadresse, nRechnungsadresse, 0, 0, "", Nothing, Nothing, "", "", 0, Order.kFarbe, 0, "", 0, 0, 0, 0, Nothing, 0, 0, "", 0, 0, 0, 0, "", "", "", "", "", "", 0, Land, cUSTID)
+                        kAuftrag = pelmeRa.JTL.spBestellungAnlegenAb15(Basis.dbString, 1, Order.kBenutzer, 0, 0, nKundenNr, cAuftragsNr, "B", "", CDate(Date.Now.ToString("yyyy-MM-dd")), 0, Order.kVersandArt, 0, 0, 0, "", Nothing, "", "N", "N", Nothing, 0, "", "EUR", 1, Order.kShop, Order.kFirma, 0, 1, 1, 0, Nothing, Nothing, Order.cExterneAuftragsnummer, Order.kZahlungsartOrder, nLieferadresse, nRechnungsadresse, 0, 0, "", Nothing, Nothing, "", "", 0, Order.kFarbe, 0, "", 0, 0, 0, 0, Nothing, 0, 0, "", 0, 0, 0, 0, "", "", "", "", "", "", 0, Land, cUSTID)
                     ElseIf nEntwicklerversion >= "1300" Then
-                        nshopset = pelmeRa.JTL.spBestellungAnlegenAb13(Basis.dbString, 1, Order.kBenutzer, 0, 0, nKundenNr, cVATNumber, "B", "", CDate(Date.Now.ToString("yyyy-MM-dd")), 0, Order.kVersandArt, 0, 0, 0, "", Nothing, "", "N", "N", Nothing, 0, "", "EUR", 1, Order.kShop, Order.kFirma, 0, 1, 1, 0, Nothing, Nothing, Order.cExterneAuftragsnummer, Order.kZahlungsartOrder, nLieferadresse, nRechnungsadresse, 0, 0, "", Nothing, Nothing, "", "", 0, Order.kFarbe, 0, "", 0, 0, 0, 0, Nothing, 0, 0, "", 0, 0, 0, 0, "", "", "", "", "", "", 0, Land, cUSTID)
+                        kAuftrag = pelmeRa.JTL.spBestellungAnlegenAb13(Basis.dbString, 1, Order.kBenutzer, 0, 0, nKundenNr, cAuftragsNr, "B", "", CDate(Date.Now.ToString("yyyy-MM-dd")), 0, Order.kVersandArt, 0, 0, 0, "", Nothing, "", "N", "N", Nothing, 0, "", "EUR", 1, Order.kShop, Order.kFirma, 0, 1, 1, 0, Nothing, Nothing, Order.cExterneAuftragsnummer, Order.kZahlungsartOrder, nLieferadresse, nRechnungsadresse, 0, 0, "", Nothing, Nothing, "", "", 0, Order.kFarbe, 0, "", 0, 0, 0, 0, Nothing, 0, 0, "", 0, 0, 0, 0, "", "", "", "", "", "", 0, Land, cUSTID)
                     ElseIf nEntwicklerversion >= "1200" Then
-                        nshopset = pelmeRa.JTL.spBestellungAnlegenAb12(Basis.dbString, 1, Order.kBenutzer, 0, 0, nKundenNr, cVATNumber, "B", "", CDate(Date.Now.ToString("yyyy-MM-dd")), 0, Order.kVersandArt, 0, 0, 0, "", Nothing, "", "N", "N", Nothing, 0, "", "EUR", 1, Order.kShop, Order.kFirma, 0, 1, 1, 0, Nothing, Nothing, Order.cExterneAuftragsnummer, Order.kZahlungsartOrder, nLieferadresse, nRechnungsadresse, 0, 0, "", Nothing, Nothing, "", "", 0, Order.kFarbe, 0, "", 0, 0, 0, 0, Nothing, 0, 0, "", 0, 0, "", 0, "")
+                        kAuftrag = pelmeRa.JTL.spBestellungAnlegenAb12(Basis.dbString, 1, Order.kBenutzer, 0, 0, nKundenNr, cAuftragsNr, "B", "", CDate(Date.Now.ToString("yyyy-MM-dd")), 0, Order.kVersandArt, 0, 0, 0, "", Nothing, "", "N", "N", Nothing, 0, "", "EUR", 1, Order.kShop, Order.kFirma, 0, 1, 1, 0, Nothing, Nothing, Order.cExterneAuftragsnummer, Order.kZahlungsartOrder, nLieferadresse, nRechnungsadresse, 0, 0, "", Nothing, Nothing, "", "", 0, Order.kFarbe, 0, "", 0, 0, 0, 0, Nothing, 0, 0, "", 0, 0, "", 0, "")
                     ElseIf nEntwicklerversion >= "1100" Then
-                        nshopset = pelmeRa.JTL.spBestellungAnlegenAb11(Basis.dbString, 1, Order.kBenutzer, 0, 0, nKundenNr, cVATNumber, "B", "", CDate(Date.Now.ToString("yyyy-MM-dd")), 0, Order.kVersandArt, 0, 0, 0, "", Nothing, "", "N", "N", Nothing, 0, "", "EUR", 1, Order.kShop, Order.kFirma, 0, 1, 1, 0, Nothing, Nothing, Order.cExterneAuftragsnummer, Order.kZahlungsartOrder, nLieferadresse, nRechnungsadresse, 0, 0, "", Nothing, Nothing, "", "", 0, Order.kFarbe, 0, "", 0, 0, 0, 0, Nothing, 0, 0, "", 0, 0)
+                        kAuftrag = pelmeRa.JTL.spBestellungAnlegenAb11(Basis.dbString, 1, Order.kBenutzer, 0, 0, nKundenNr, cAuftragsNr, "B", "", CDate(Date.Now.ToString("yyyy-MM-dd")), 0, Order.kVersandArt, 0, 0, 0, "", Nothing, "", "N", "N", Nothing, 0, "", "EUR", 1, Order.kShop, Order.kFirma, 0, 1, 1, 0, Nothing, Nothing, Order.cExterneAuftragsnummer, Order.kZahlungsartOrder, nLieferadresse, nRechnungsadresse, 0, 0, "", Nothing, Nothing, "", "", 0, Order.kFarbe, 0, "", 0, 0, 0, 0, Nothing, 0, 0, "", 0, 0)
                     End If
                 Catch ex As Exception
                     Console.WriteLine(ex.ToString)
                 End Try
-                If nshopset = 0 Then Continue For
+                If kAuftrag = 0 Then Continue For
 
             End If
 
             If New Version(ERPVersion) >= New Version(1, 6, 0, 0) Then
-                Dim nStandard As Integer = 0
-                Dim lAZhl As Integer = 0
-                Dim lAProise As Integer = 0
-                Dim lAPRab As Integer = 0
-                Dim lARbe As Integer = 0
-                Dim swkurs As Decimal = 0
+                Dim kShopauftrag As Integer = 0
+                Dim nSkontoTage As Integer = 0
+                Dim kVorgangsstatus As Integer = 0
+                Dim nStorno As Integer = 0
+                Dim nKomplettAusgeliefert As Integer = 0
+                Dim nPending As Decimal = 0
 
                 ' This takes the newest history row of the company, the one with the highest key.
                 Dim kFirmaHistory As Integer = Convert.ToInt32(pelmeRa.Basis.dbAbfrageEinfach(Basis.dbString, "SELECT TOP 1 kFirmaHistory FROM dbo.tFirmaHistory WHERE kFirma = '" & Order.kFirma & " ' ORDER BY kFirmaHistory DESC"))
-                Dim Land4Bestellung As String = pelmeRa.Basis.dbAbfrageEinfach(Basis.dbString, "Select cLandISO FROM dbo.tFirma WHERE kFirma = '" & Order.kFirma & "'")
+                Dim cVersandlandISO As String = pelmeRa.Basis.dbAbfrageEinfach(Basis.dbString, "Select cLandISO FROM dbo.tFirma WHERE kFirma = '" & Order.kFirma & "'")
 
-                Dim cWaehrung2 As String = pelmeRa.Basis.dbAbfrageEinfach(Basis.dbString, "SELECT cWaehrung FROM dbo.tland WHERE cISO = '" & Land4Bestellung & "'")
-                Dim fFaktor_D11 As Decimal = Convert.ToDouble(pelmeRa.Basis.dbAbfrageEinfach(Basis.dbString, "SELECT fFaktor FROM dbo.tWaehrung WHERE cEAMapping = '" & cWaehrung2 & "'"))
+                Dim cVersandlandWaehrung As String = pelmeRa.Basis.dbAbfrageEinfach(Basis.dbString, "SELECT cWaehrung FROM dbo.tland WHERE cISO = '" & cVersandlandISO & "'")
+                Dim fVersandlandWaehrungFaktor As Decimal = Convert.ToDouble(pelmeRa.Basis.dbAbfrageEinfach(Basis.dbString, "SELECT fFaktor FROM dbo.tWaehrung WHERE cEAMapping = '" & cVersandlandWaehrung & "'"))
                 Dim cVerkaufsbelegnummer As String = pelmeRa.JTL.spNaechsteNummer(Basis.dbString, "Auftrag", Order.kFirma)
 
                 ' An exception here is written to the console. With no order created, the address
@@ -170,34 +170,34 @@ Class modJTLOrders
                 Try
                     ' These are checked from newest to oldest, because a version at or above 1.8
                     ' also passes the 1.7 and 1.6 tests. The 1600 variant takes two trailing
-                    ' zeros where the others take swkurs.
+                    ' zeros where the others take nPending.
                     If New Version(ERPVersion) >= New Version(1, 8, 0, 0) Then
-                        nshopset = pelmeRa.JTL.BestellungAnlegenAb18(Basis.dbString, Order.kBenutzer, Convert.ToInt32(nKundenNr), cVerkaufsbelegnummer, 1, nStandard, 0, "N", Order.cWaehrung, Convert.ToDecimal(1.0), Order.kShop, kFirmaHistory, Order.kPlattform, Order.kSpracheOrder, Order.cExterneAuftragsnummer, 0, "", "", 0, Convert.ToDecimal(0.0), Land4Bestellung, "", cWaehrung2, fFaktor_D11, Order.kVersandArt, Order.nZahlungsziel, "", "", Convert.ToDecimal(0.0), lAZhl, lAProise, lAPRab, lARbe, 0, 0, 0, Order.kZahlungsartOrder, 0, 0, 0, 0, "", 0, Order.cUstId, 0, 0, 0, 0, "", "", Order.dExternesErstelldatum.Value, Order.kFarbe, Convert.ToDecimal(0.0), 0, 0, 0, cKundenNr, Order.kKundengruppeOrder, Date.Now.ToString("yyyy-MM-dd HH: mm:ss"), "", Order.cRAUSTID, swkurs)
+                        kAuftrag = pelmeRa.JTL.BestellungAnlegenAb18(Basis.dbString, Order.kBenutzer, Convert.ToInt32(nKundenNr), cVerkaufsbelegnummer, 1, kShopauftrag, 0, "N", Order.cWaehrung, Convert.ToDecimal(1.0), Order.kShop, kFirmaHistory, Order.kPlattform, Order.kSpracheOrder, Order.cExterneAuftragsnummer, 0, "", "", 0, Convert.ToDecimal(0.0), cVersandlandISO, "", cVersandlandWaehrung, fVersandlandWaehrungFaktor, Order.kVersandArt, Order.nZahlungsziel, "", "", Convert.ToDecimal(0.0), nSkontoTage, kVorgangsstatus, nStorno, nKomplettAusgeliefert, 0, 0, 0, Order.kZahlungsartOrder, 0, 0, 0, 0, "", 0, Order.cUstId, 0, 0, 0, 0, "", "", Order.dExternesErstelldatum.Value, Order.kFarbe, Convert.ToDecimal(0.0), 0, 0, 0, cKundenNr, Order.kKundengruppeOrder, Date.Now.ToString("yyyy-MM-dd HH: mm:ss"), "", Order.cRAUSTID, nPending)
                     ElseIf New Version(ERPVersion) >= New Version(1, 7, 0, 0) Then
-                        nshopset = pelmeRa.JTL.BestellungAnlegenAb17(Basis.dbString, Order.kBenutzer, Convert.ToInt32(nKundenNr), cVerkaufsbelegnummer, 1, nStandard, 0, "N", Order.cWaehrung, Convert.ToDecimal(1.0), Order.kShop, kFirmaHistory, Order.kPlattform, Order.kSpracheOrder, Order.cExterneAuftragsnummer, 0, "", "", 0, Convert.ToDecimal(0.0), Land4Bestellung, "", cWaehrung2, fFaktor_D11, Order.kVersandArt, Order.nZahlungsziel, "", "", Convert.ToDecimal(0.0), lAZhl, lAProise, lAPRab, lARbe, 0, 0, 0, Order.kZahlungsartOrder, 0, 0, 0, 0, "", 0, Order.cUstId, 0, 0, 0, 0, "", "", Order.dExternesErstelldatum.Value, Order.kFarbe, Convert.ToDecimal(0.0), 0, 0, 0, cKundenNr, Order.kKundengruppeOrder, Date.Now.ToString("yyyy-MM-dd HH: mm:ss"), "", Order.cRAUSTID, swkurs)
+                        kAuftrag = pelmeRa.JTL.BestellungAnlegenAb17(Basis.dbString, Order.kBenutzer, Convert.ToInt32(nKundenNr), cVerkaufsbelegnummer, 1, kShopauftrag, 0, "N", Order.cWaehrung, Convert.ToDecimal(1.0), Order.kShop, kFirmaHistory, Order.kPlattform, Order.kSpracheOrder, Order.cExterneAuftragsnummer, 0, "", "", 0, Convert.ToDecimal(0.0), cVersandlandISO, "", cVersandlandWaehrung, fVersandlandWaehrungFaktor, Order.kVersandArt, Order.nZahlungsziel, "", "", Convert.ToDecimal(0.0), nSkontoTage, kVorgangsstatus, nStorno, nKomplettAusgeliefert, 0, 0, 0, Order.kZahlungsartOrder, 0, 0, 0, 0, "", 0, Order.cUstId, 0, 0, 0, 0, "", "", Order.dExternesErstelldatum.Value, Order.kFarbe, Convert.ToDecimal(0.0), 0, 0, 0, cKundenNr, Order.kKundengruppeOrder, Date.Now.ToString("yyyy-MM-dd HH: mm:ss"), "", Order.cRAUSTID, nPending)
                     ElseIf New Version(ERPVersion) >= New Version(1, 6, 0, 0) Then
-                        nshopset = pelmeRa.JTL.BestellungAnlegenAb16(Basis.dbString, Order.kBenutzer, Convert.ToInt32(nKundenNr), cVerkaufsbelegnummer, 1, nStandard, 0, "N", Order.cWaehrung, Convert.ToDecimal(1.0), Order.kShop, kFirmaHistory, Order.kPlattform, Order.kSpracheOrder, Order.cExterneAuftragsnummer, 0, "", "", 0, Convert.ToDecimal(0.0), Land4Bestellung, "", cWaehrung2, fFaktor_D11, Order.kVersandArt, Order.nZahlungsziel, "", "", Convert.ToDecimal(0.0), lAZhl, lAProise, lAPRab, lARbe, 0, 0, 0, Order.kZahlungsartOrder, 0, 0, 0, 0, "", 0, Order.cUstId, 0, 0, 0, 0, "", "", Order.dExternesErstelldatum.Value, Order.kFarbe, Convert.ToDecimal(0.0), 0, 0, 0, cKundenNr, Order.kKundengruppeOrder, Date.Now.ToString("yyyy-MM-dd HH: mm:ss"), "", Order.cRAUSTID, 0, 0)
+                        kAuftrag = pelmeRa.JTL.BestellungAnlegenAb16(Basis.dbString, Order.kBenutzer, Convert.ToInt32(nKundenNr), cVerkaufsbelegnummer, 1, kShopauftrag, 0, "N", Order.cWaehrung, Convert.ToDecimal(1.0), Order.kShop, kFirmaHistory, Order.kPlattform, Order.kSpracheOrder, Order.cExterneAuftragsnummer, 0, "", "", 0, Convert.ToDecimal(0.0), cVersandlandISO, "", cVersandlandWaehrung, fVersandlandWaehrungFaktor, Order.kVersandArt, Order.nZahlungsziel, "", "", Convert.ToDecimal(0.0), nSkontoTage, kVorgangsstatus, nStorno, nKomplettAusgeliefert, 0, 0, 0, Order.kZahlungsartOrder, 0, 0, 0, 0, "", 0, Order.cUstId, 0, 0, 0, 0, "", "", Order.dExternesErstelldatum.Value, Order.kFarbe, Convert.ToDecimal(0.0), 0, 0, 0, cKundenNr, Order.kKundengruppeOrder, Date.Now.ToString("yyyy-MM-dd HH: mm:ss"), "", Order.cRAUSTID, 0, 0)
                     End If
                 Catch ex As Exception
                     Console.WriteLine(ex.ToString)
                 End Try
-                If nshopset = 0 Then Continue For
+                If kAuftrag = 0 Then Continue For
 
-                ' This must run after the order is created, because it needs nshopset. The
+                ' This must run after the order is created, because it needs kAuftrag. The
                 ' delivery and billing calls differ only in their source fields and the
                 ' second-to-last argument, 0 here and 1 below.
-                pelmeRa.JTL.VerkaufAdresseAnlegen(Basis.dbString, nshopset, nKundenNr, Order.cLAFirma, Order.cLAAnrede, Order.cLATitel, Order.cLAVorname, Order.cLAName, Order.cLAStrasse, Order.cLAPLZ, Order.cLAOrt, Order.cLALand, Order.cLATel, Order.cLAZusatz, Order.cLAAdressZusatz, Order.cLAPostID, Order.cLAMobil, Order.cLAMail, Order.cLAFax, Order.cLABundesland, Order.cLAISO, 0, 0)
-                pelmeRa.JTL.VerkaufAdresseAnlegen(Basis.dbString, nshopset, nKundenNr, Order.cRAFirma, Order.cRAAnrede, Order.cRATitel, Order.cRAVorname, Order.cRAName, Order.cRAStrasse, Order.cRAPLZ, Order.cRAOrt, Order.cRALand, Order.cRATel, Order.cRAZusatz, Order.cRAAdressZusatz, Order.cRAPostID, Order.cRAMobil, Order.cRAMail, Order.cRAFax, Order.cRABundesland, Order.cRAISO, 1, 0)
+                pelmeRa.JTL.VerkaufAdresseAnlegen(Basis.dbString, kAuftrag, nKundenNr, Order.cLAFirma, Order.cLAAnrede, Order.cLATitel, Order.cLAVorname, Order.cLAName, Order.cLAStrasse, Order.cLAPLZ, Order.cLAOrt, Order.cLALand, Order.cLATel, Order.cLAZusatz, Order.cLAAdressZusatz, Order.cLAPostID, Order.cLAMobil, Order.cLAMail, Order.cLAFax, Order.cLABundesland, Order.cLAISO, 0, 0)
+                pelmeRa.JTL.VerkaufAdresseAnlegen(Basis.dbString, kAuftrag, nKundenNr, Order.cRAFirma, Order.cRAAnrede, Order.cRATitel, Order.cRAVorname, Order.cRAName, Order.cRAStrasse, Order.cRAPLZ, Order.cRAOrt, Order.cRALand, Order.cRATel, Order.cRAZusatz, Order.cRAAdressZusatz, Order.cRAPostID, Order.cRAMobil, Order.cRAMail, Order.cRAFax, Order.cRABundesland, Order.cRAISO, 1, 0)
             End If
 
             ' Runs for every order in every version branch, after all positions that exist at that
             ' point.
-            pelmeRa.JTL.spAuftragEckdatenBerechnen(Basis.dbString, nshopset)
+            pelmeRa.JTL.spAuftragEckdatenBerechnen(Basis.dbString, kAuftrag)
 
         Next
 
         ' Only the key of the last order in the list is returned; earlier keys are not kept.
-        Return nshopset
+        Return kAuftrag
     End Function
     ''' <summary>
     ''' Adds one position to order kBestellung. From 1600 on, it also adds one position per part
@@ -278,11 +278,11 @@ Class modJTLOrders
             End If
             ' The return value is the key of the new position. Both line totals are unit price
             ' times quantity: net 10.00 x 2 = 20.00, gross 11.90 x 2 = 23.80.
-            Dim nentwicklerversion1 As String = pelmeRa.JTL.BestellpositionAnlegen(dbString, Convert.ToInt64(kArtikel), Convert.ToInt64(kBestellung), cArtNr, 0, cArtikelBeschreibung, "", nAnzahl, Convert.ToDecimal(fEKNetto), fVKNetto, 0.0, fSteuersatz, Convert.ToInt32(nSort), cArtikelBeschreibung, CInt(kSteuerklasse), nType, "", 0, 0, 0, 0, 0, 0, 1, kStSchl, fVKNetto * nAnzahl, Convert.ToDecimal(fVKBrutto) * nAnzahl, "")
+            Dim kAuftragPosition As String = pelmeRa.JTL.BestellpositionAnlegen(dbString, Convert.ToInt64(kArtikel), Convert.ToInt64(kBestellung), cArtNr, 0, cArtikelBeschreibung, "", nAnzahl, Convert.ToDecimal(fEKNetto), fVKNetto, 0.0, fSteuersatz, Convert.ToInt32(nSort), cArtikelBeschreibung, CInt(kSteuerklasse), nType, "", 0, 0, 0, 0, 0, 0, 1, kStSchl, fVKNetto * nAnzahl, Convert.ToDecimal(fVKBrutto) * nAnzahl, "")
             If CInt(kStueckliste) > 0 Then
                 ' The head position points to itself as its bill-of-materials head. Each part
                 ' passes the same key in its call below, which ties the parts to this head.
-                pelmeRa.Basis.dbUpdate(dbString, "UPDATE Verkauf.tAuftragPosition SET kAuftragStueckliste = '" & nentwicklerversion1 & "' WHERE kAuftragPosition = '" & nentwicklerversion1 & "'")
+                pelmeRa.Basis.dbUpdate(dbString, "UPDATE Verkauf.tAuftragPosition SET kAuftragStueckliste = '" & kAuftragPosition & "' WHERE kAuftragPosition = '" & kAuftragPosition & "'")
 
                 Dim Stuecklistearray As New ArrayList
                 ' The loop reads column 1 of each row as the part article and column 2 as the
@@ -312,7 +312,7 @@ Class modJTLOrders
                     ' The part quantity is the ordered quantity times the quantity per unit, for
                     ' example 3 x 2 = 6. Parts carry zero prices, so the amount stays on the head
                     ' position.
-                    pelmeRa.JTL.BestellpositionAnlegen(dbString, Convert.ToInt64(Stueckliste(1)), Convert.ToInt64(kBestellung), tArtikelBeschreibung(0)(0), 0, tArtikelBeschreibung(0)(1), "", nAnzahl * Stueckliste(2), 0.0, 0.0, 0.0, 0.0, Convert.ToInt32(nSort), tArtikelBeschreibung(0)(1), CInt(cSteuersatz), 1, "", 0, 0, 0, 0, CInt(nentwicklerversion1), 0, 1, kStSchlStueckliste, Decimal.Zero, Decimal.Zero, "")
+                    pelmeRa.JTL.BestellpositionAnlegen(dbString, Convert.ToInt64(Stueckliste(1)), Convert.ToInt64(kBestellung), tArtikelBeschreibung(0)(0), 0, tArtikelBeschreibung(0)(1), "", nAnzahl * Stueckliste(2), 0.0, 0.0, 0.0, 0.0, Convert.ToInt32(nSort), tArtikelBeschreibung(0)(1), CInt(cSteuersatz), 1, "", 0, 0, 0, 0, CInt(kAuftragPosition), 0, 1, kStSchlStueckliste, Decimal.Zero, Decimal.Zero, "")
                 Next
             End If
         End If
