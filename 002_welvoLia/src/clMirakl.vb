@@ -61,11 +61,11 @@ Public Class clMirakl
 
 #Region " Befüllung der Attribut-Werte "
 
-            Dim AnzahlAttributVorhanden As String = pelmeRa.Basis.dbAbfrageEinfach(dbString, "  SELECT COUNT(*) FROM dbo.tAttributSprache WHERE cName = 'TruffautCategories|sylador'")
+            Dim AnzahlKategorienVorhanden As String = pelmeRa.Basis.dbAbfrageEinfach(dbString, "  SELECT COUNT(*) FROM dbo.tAttributSprache WHERE cName = 'TruffautCategories|sylador'")
 
             ' Updating when the attribute exists and creating it otherwise lets repeated calls
             ' refresh the value list without adding a duplicate attribute.
-            If CInt(AnzahlAttributVorhanden) > 0 Then
+            If CInt(AnzahlKategorienVorhanden) > 0 Then
 
                 ' Single quotes are doubled so the value list stays inside the SQL string literal.
                 pelmeRa.Basis.dbUpdate(dbString, "UPDATE dbo.tAttributSprache SET cWertListe = '" & Replace(CStr(modMirakl.returnTruffautCategories), "'", "''") & "' WHERE  cName = 'TruffautCategories|sylador'")
@@ -76,9 +76,9 @@ Public Class clMirakl
 
             End If
 
-            Dim AnzahlAttributVorhanden2 As String = pelmeRa.Basis.dbAbfrageEinfach(dbString, "  SELECT COUNT(*) FROM dbo.tAttributSprache WHERE cName = 'TruffautProductType|sylador'")
+            Dim AnzahlProduktTypVorhanden As String = pelmeRa.Basis.dbAbfrageEinfach(dbString, "  SELECT COUNT(*) FROM dbo.tAttributSprache WHERE cName = 'TruffautProductType|sylador'")
 
-            If CInt(AnzahlAttributVorhanden2) > 0 Then
+            If CInt(AnzahlProduktTypVorhanden) > 0 Then
 
                 pelmeRa.Basis.dbUpdate(dbString, "UPDATE dbo.tAttributSprache SET cWertListe = '" & Replace(CStr(modMirakl.returnTruffautProductType), "'", "''") & "' WHERE  cName = 'TruffautProductType|sylador'")
 
@@ -107,16 +107,16 @@ Public Class clMirakl
         ' list not yet created.
         OrderGet.OrderList?.Clear()
 
-        Dim ALesen As New ArrayList
+        Dim KanalZeilen As New ArrayList
 
         ' Only the first matching row is used, so a channel row with this name, interface and type
         ' must exist.
-        ALesen = pelmeRa.Basis.dbArrayList(Basis.dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & Replace(KanalName, "'", "''") & "' AND var1 = '" & Schnittstelle & "' AND var2 = '" & SchnittstellenType & "'")
+        KanalZeilen = pelmeRa.Basis.dbArrayList(Basis.dbString, "SELECT * FROM dbo.SYLADOR_schnittstellen WHERE name = '" & Replace(KanalName, "'", "''") & "' AND var1 = '" & Schnittstelle & "' AND var2 = '" & SchnittstellenType & "'")
 
 
 
         ' Column 5 serves as the base URL and column 4 as the Authorization value.
-        Dim client As RestClient = New RestClient(CStr(ALesen(0)(5)))
+        Dim client As RestClient = New RestClient(CStr(KanalZeilen(0)(5)))
 
         Dim request As RestRequest
         Dim response As RestResponse
@@ -129,7 +129,7 @@ Public Class clMirakl
 
             request.AddHeader("content-type", "application/json")
             request.AddHeader("Accept", "application/json")
-            request.AddHeader("Authorization", ALesen(0)(4))
+            request.AddHeader("Authorization", KanalZeilen(0)(4))
 
             request.AddQueryParameter("start_date", AbrufDatum.ToString("yyyy-MM-dd'T'HH:mm:ss'Z'"))
             request.AddQueryParameter("customer_debited", True)
