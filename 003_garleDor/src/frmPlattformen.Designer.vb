@@ -28,8 +28,8 @@ Partial Class frmPlattformen
         Me.lvPlattformen = New System.Windows.Forms.ListView()
         Me.colPlattform = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.GroupBox2 = New System.Windows.Forms.GroupBox()
-        Me.TabControl1 = New System.Windows.Forms.TabControl()
-        Me.TabPage1 = New System.Windows.Forms.TabPage()
+        Me.tcEinstellungen = New System.Windows.Forms.TabControl()
+        Me.tpAllgemein = New System.Windows.Forms.TabPage()
         Me.GroupBox4 = New System.Windows.Forms.GroupBox()
         Me.Label5 = New System.Windows.Forms.Label()
         Me.Label1 = New System.Windows.Forms.Label()
@@ -59,7 +59,7 @@ Partial Class frmPlattformen
         Me.tpImExport = New System.Windows.Forms.TabPage()
         Me.GroupBox11 = New System.Windows.Forms.GroupBox()
         Me.numArtikelUpdateMenge = New System.Windows.Forms.NumericUpDown()
-        Me.NumericUpDown4 = New System.Windows.Forms.NumericUpDown()
+        Me.numArtikelUpdateTime = New System.Windows.Forms.NumericUpDown()
         Me.numArtikelKomplettMenge = New System.Windows.Forms.NumericUpDown()
         Me.numArtikelKomplettTime = New System.Windows.Forms.NumericUpDown()
         Me.Label35 = New System.Windows.Forms.Label()
@@ -108,14 +108,14 @@ Partial Class frmPlattformen
         Me.lblSpeicherHilfe = New System.Windows.Forms.Label()
         Me.GroupBox1.SuspendLayout()
         Me.GroupBox2.SuspendLayout()
-        Me.TabControl1.SuspendLayout()
-        Me.TabPage1.SuspendLayout()
+        Me.tcEinstellungen.SuspendLayout()
+        Me.tpAllgemein.SuspendLayout()
         Me.GroupBox4.SuspendLayout()
         Me.GroupBox3.SuspendLayout()
         Me.tpImExport.SuspendLayout()
         Me.GroupBox11.SuspendLayout()
         CType(Me.numArtikelUpdateMenge, System.ComponentModel.ISupportInitialize).BeginInit()
-        CType(Me.NumericUpDown4, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.numArtikelUpdateTime, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.numArtikelKomplettMenge, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.numArtikelKomplettTime, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.GroupBox6.SuspendLayout()
@@ -157,7 +157,7 @@ Partial Class frmPlattformen
         '
         'GroupBox2
         '
-        Me.GroupBox2.Controls.Add(Me.TabControl1)
+        Me.GroupBox2.Controls.Add(Me.tcEinstellungen)
         Me.GroupBox2.Location = New System.Drawing.Point(391, 12)
         Me.GroupBox2.Name = "GroupBox2"
         Me.GroupBox2.Size = New System.Drawing.Size(684, 456)
@@ -165,31 +165,31 @@ Partial Class frmPlattformen
         Me.GroupBox2.TabStop = False
         Me.GroupBox2.Text = "Einstellungen"
         '
-        'TabControl1
+        'tcEinstellungen
         '
-        Me.TabControl1.Controls.Add(Me.TabPage1)
-        Me.TabControl1.Controls.Add(Me.tpImExport)
-        Me.TabControl1.Controls.Add(Me.tpFTP)
-        Me.TabControl1.Controls.Add(Me.tpFFA)
-        Me.TabControl1.Dock = System.Windows.Forms.DockStyle.Top
-        Me.TabControl1.Location = New System.Drawing.Point(3, 18)
-        Me.TabControl1.Name = "TabControl1"
-        Me.TabControl1.SelectedIndex = 0
-        Me.TabControl1.Size = New System.Drawing.Size(678, 432)
-        Me.TabControl1.TabIndex = 0
+        Me.tcEinstellungen.Controls.Add(Me.tpAllgemein)
+        Me.tcEinstellungen.Controls.Add(Me.tpImExport)
+        Me.tcEinstellungen.Controls.Add(Me.tpFTP)
+        Me.tcEinstellungen.Controls.Add(Me.tpFFA)
+        Me.tcEinstellungen.Dock = System.Windows.Forms.DockStyle.Top
+        Me.tcEinstellungen.Location = New System.Drawing.Point(3, 18)
+        Me.tcEinstellungen.Name = "tcEinstellungen"
+        Me.tcEinstellungen.SelectedIndex = 0
+        Me.tcEinstellungen.Size = New System.Drawing.Size(678, 432)
+        Me.tcEinstellungen.TabIndex = 0
         '
-        'TabPage1
+        'tpAllgemein
         '
-        Me.TabPage1.Controls.Add(Me.GroupBox4)
-        Me.TabPage1.Controls.Add(Me.GroupBox3)
-        Me.TabPage1.Controls.Add(Me.Label3)
-        Me.TabPage1.Location = New System.Drawing.Point(4, 22)
-        Me.TabPage1.Name = "TabPage1"
-        Me.TabPage1.Padding = New System.Windows.Forms.Padding(3)
-        Me.TabPage1.Size = New System.Drawing.Size(670, 406)
-        Me.TabPage1.TabIndex = 0
-        Me.TabPage1.Text = "Allgemein"
-        Me.TabPage1.UseVisualStyleBackColor = True
+        Me.tpAllgemein.Controls.Add(Me.GroupBox4)
+        Me.tpAllgemein.Controls.Add(Me.GroupBox3)
+        Me.tpAllgemein.Controls.Add(Me.Label3)
+        Me.tpAllgemein.Location = New System.Drawing.Point(4, 22)
+        Me.tpAllgemein.Name = "tpAllgemein"
+        Me.tpAllgemein.Padding = New System.Windows.Forms.Padding(3)
+        Me.tpAllgemein.Size = New System.Drawing.Size(670, 406)
+        Me.tpAllgemein.TabIndex = 0
+        Me.tpAllgemein.Text = "Allgemein"
+        Me.tpAllgemein.UseVisualStyleBackColor = True
         '
         'GroupBox4
         '
@@ -464,7 +464,7 @@ Partial Class frmPlattformen
         'GroupBox11
         '
         Me.GroupBox11.Controls.Add(Me.numArtikelUpdateMenge)
-        Me.GroupBox11.Controls.Add(Me.NumericUpDown4)
+        Me.GroupBox11.Controls.Add(Me.numArtikelUpdateTime)
         Me.GroupBox11.Controls.Add(Me.numArtikelKomplettMenge)
         Me.GroupBox11.Controls.Add(Me.numArtikelKomplettTime)
         Me.GroupBox11.Controls.Add(Me.Label35)
@@ -494,16 +494,16 @@ Partial Class frmPlattformen
         Me.numArtikelUpdateMenge.TabIndex = 17
         Me.numArtikelUpdateMenge.Value = New Decimal(New Integer() {25, 0, 0, 0})
         '
-        'NumericUpDown4
+        'numArtikelUpdateTime
         '
-        Me.NumericUpDown4.Enabled = False
-        Me.NumericUpDown4.Location = New System.Drawing.Point(60, 147)
-        Me.NumericUpDown4.Maximum = New Decimal(New Integer() {10000, 0, 0, 0})
-        Me.NumericUpDown4.Minimum = New Decimal(New Integer() {120, 0, 0, 0})
-        Me.NumericUpDown4.Name = "NumericUpDown4"
-        Me.NumericUpDown4.Size = New System.Drawing.Size(100, 22)
-        Me.NumericUpDown4.TabIndex = 16
-        Me.NumericUpDown4.Value = New Decimal(New Integer() {120, 0, 0, 0})
+        Me.numArtikelUpdateTime.Enabled = False
+        Me.numArtikelUpdateTime.Location = New System.Drawing.Point(60, 147)
+        Me.numArtikelUpdateTime.Maximum = New Decimal(New Integer() {10000, 0, 0, 0})
+        Me.numArtikelUpdateTime.Minimum = New Decimal(New Integer() {120, 0, 0, 0})
+        Me.numArtikelUpdateTime.Name = "numArtikelUpdateTime"
+        Me.numArtikelUpdateTime.Size = New System.Drawing.Size(100, 22)
+        Me.numArtikelUpdateTime.TabIndex = 16
+        Me.numArtikelUpdateTime.Value = New Decimal(New Integer() {120, 0, 0, 0})
         '
         'numArtikelKomplettMenge
         '
@@ -955,9 +955,9 @@ Partial Class frmPlattformen
         Me.Text = "Plattformen konfigurieren"
         Me.GroupBox1.ResumeLayout(False)
         Me.GroupBox2.ResumeLayout(False)
-        Me.TabControl1.ResumeLayout(False)
-        Me.TabPage1.ResumeLayout(False)
-        Me.TabPage1.PerformLayout()
+        Me.tcEinstellungen.ResumeLayout(False)
+        Me.tpAllgemein.ResumeLayout(False)
+        Me.tpAllgemein.PerformLayout()
         Me.GroupBox4.ResumeLayout(False)
         Me.GroupBox4.PerformLayout()
         Me.GroupBox3.ResumeLayout(False)
@@ -967,7 +967,7 @@ Partial Class frmPlattformen
         Me.GroupBox11.ResumeLayout(False)
         Me.GroupBox11.PerformLayout()
         CType(Me.numArtikelUpdateMenge, System.ComponentModel.ISupportInitialize).EndInit()
-        CType(Me.NumericUpDown4, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.numArtikelUpdateTime, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.numArtikelKomplettMenge, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.numArtikelKomplettTime, System.ComponentModel.ISupportInitialize).EndInit()
         Me.GroupBox6.ResumeLayout(False)
@@ -990,8 +990,8 @@ Partial Class frmPlattformen
     Friend WithEvents cmdSpeichern As System.Windows.Forms.Button
     Friend WithEvents lvPlattformen As System.Windows.Forms.ListView
     Friend WithEvents colPlattform As System.Windows.Forms.ColumnHeader
-    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
-    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents tcEinstellungen As System.Windows.Forms.TabControl
+    Friend WithEvents tpAllgemein As System.Windows.Forms.TabPage
     Friend WithEvents tpFTP As System.Windows.Forms.TabPage
     Friend WithEvents chkPlattformAktiv As System.Windows.Forms.CheckBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
@@ -1058,7 +1058,7 @@ Partial Class frmPlattformen
     Friend WithEvents Label38 As System.Windows.Forms.Label
     Friend WithEvents Label39 As System.Windows.Forms.Label
     Friend WithEvents numArtikelUpdateMenge As System.Windows.Forms.NumericUpDown
-    Friend WithEvents NumericUpDown4 As System.Windows.Forms.NumericUpDown
+    Friend WithEvents numArtikelUpdateTime As System.Windows.Forms.NumericUpDown
     Friend WithEvents numArtikelKomplettMenge As System.Windows.Forms.NumericUpDown
     Friend WithEvents numArtikelKomplettTime As System.Windows.Forms.NumericUpDown
     Friend WithEvents txtShopName As System.Windows.Forms.TextBox

@@ -80,10 +80,10 @@ Public Class frmPlattformen
     ''' uses, in its own order.
     ''' </summary>
     Private Sub tabsEntfernen()
-        TabControl1.TabPages.Remove(TabPage1)
-        TabControl1.TabPages.Remove(tpFTP)
-        TabControl1.TabPages.Remove(tpImExport)
-        TabControl1.TabPages.Remove(tpFFA)
+        tcEinstellungen.TabPages.Remove(tpAllgemein)
+        tcEinstellungen.TabPages.Remove(tpFTP)
+        tcEinstellungen.TabPages.Remove(tpImExport)
+        tcEinstellungen.TabPages.Remove(tpFFA)
     End Sub
 
     ''' <summary>
@@ -99,37 +99,37 @@ Public Class frmPlattformen
     ''' </summary>
     Private Sub PlattformSpeichern()
 
-        Dim kFirmadbString As String = dbAbfrageEinfach(dbString, "SELECT kFirma FROM dbo.tfirma WHERE cName = '" & SqlWert(cmbFirma.SelectedItem) & "'")
-        Dim kBenutzerdbString As String = dbAbfrageEinfach(dbString, "SELECT kBenutzer FROM dbo.tbenutzer WHERE cLogin = '" & SqlWert(cmbBenutzer.SelectedItem) & "'")
-        Dim kKundengruppedbString As String = dbAbfrageEinfach(dbString, "SELECT kKundengruppe FROM dbo.tKundengruppe WHERE cName = '" & SqlWert(cmbKundengruppe.SelectedItem) & "'")
+        Dim kFirma As String = dbAbfrageEinfach(dbString, "SELECT kFirma FROM dbo.tfirma WHERE cName = '" & SqlWert(cmbFirma.SelectedItem) & "'")
+        Dim kBenutzer As String = dbAbfrageEinfach(dbString, "SELECT kBenutzer FROM dbo.tbenutzer WHERE cLogin = '" & SqlWert(cmbBenutzer.SelectedItem) & "'")
+        Dim kKundengruppe As String = dbAbfrageEinfach(dbString, "SELECT kKundengruppe FROM dbo.tKundengruppe WHERE cName = '" & SqlWert(cmbKundengruppe.SelectedItem) & "'")
         ' The local variable has the same name as the function, so Me. is needed to call the
         ' function.
         Dim kColor As String = Me.kColor(cmbFarbwahl.SelectedItem)
-        Dim kVersanddbString As String = dbAbfrageEinfach(dbString, "SELECT kVersandart FROM dbo.tversandart WHERE cName = '" & SqlWert(cmbVersandart.SelectedItem) & "'")
-        Dim kSprachedbString As String = dbAbfrageEinfach(dbString, "SELECT kSprache FROM dbo.tSpracheUsed WHERE cNameDeu = '" & SqlWert(cmbSprache.SelectedItem) & "'")
-        Dim kZahlungsartdbString As String = dbAbfrageEinfach(dbString, "SELECT kZahlungsart FROM dbo.tZahlungsart WHERE cName = '" & SqlWert(cmbZahlungsart.SelectedItem) & "'")
+        Dim kVersandart As String = dbAbfrageEinfach(dbString, "SELECT kVersandart FROM dbo.tversandart WHERE cName = '" & SqlWert(cmbVersandart.SelectedItem) & "'")
+        Dim kSprache As String = dbAbfrageEinfach(dbString, "SELECT kSprache FROM dbo.tSpracheUsed WHERE cNameDeu = '" & SqlWert(cmbSprache.SelectedItem) & "'")
+        Dim kZahlungsart As String = dbAbfrageEinfach(dbString, "SELECT kZahlungsart FROM dbo.tZahlungsart WHERE cName = '" & SqlWert(cmbZahlungsart.SelectedItem) & "'")
 
 
         ' Keeps one language row per shop: it is updated if present and inserted as the standard
         ' language otherwise. The customer group below follows the same pattern.
         Dim ExsSprache As String = dbAbfrageEinfach(dbString, "SELECT kSprache FROM dbo.tShopSprache WHERE kWebShop = '" & SchnittstellenArray(1) & "'")
         If ExsSprache <> "" Then
-            dbUpdate(dbString, "UPDATE dbo.tShopSprache SET kSprache = '" & kSprachedbString & "' WHERE kWebShop = '" & SchnittstellenArray(1) & "'")
+            dbUpdate(dbString, "UPDATE dbo.tShopSprache SET kSprache = '" & kSprache & "' WHERE kWebShop = '" & SchnittstellenArray(1) & "'")
         Else
-            dbUpdate(dbString, "INSERT INTO dbo.tShopSprache (kWebShop, kSprache, nStandard) VALUES ('" & SchnittstellenArray(1) & "', '" & kSprachedbString & "', '1')")
+            dbUpdate(dbString, "INSERT INTO dbo.tShopSprache (kWebShop, kSprache, nStandard) VALUES ('" & SchnittstellenArray(1) & "', '" & kSprache & "', '1')")
         End If
 
         Dim ExsKundengruppe As String = dbAbfrageEinfach(dbString, "SELECT kKundenGruppe FROM dbo.tShopKundenGruppe WHERE kWebShop = '" & SchnittstellenArray(1) & "'")
         If ExsKundengruppe <> "" Then
-            dbUpdate(dbString, "UPDATE dbo.tShopKundenGruppe SET kKundenGruppe = '" & kKundengruppedbString & "' WHERE kWebShop = '" & SchnittstellenArray(1) & "'")
+            dbUpdate(dbString, "UPDATE dbo.tShopKundenGruppe SET kKundenGruppe = '" & kKundengruppe & "' WHERE kWebShop = '" & SchnittstellenArray(1) & "'")
         Else
-            dbUpdate(dbString, "INSERT INTO dbo.tShopKundenGruppe (kWebShop, kKundengruppe, nStandard) VALUES ('" & SchnittstellenArray(1) & "', '" & kKundengruppedbString & "', '1')")
+            dbUpdate(dbString, "INSERT INTO dbo.tShopKundenGruppe (kWebShop, kKundengruppe, nStandard) VALUES ('" & SchnittstellenArray(1) & "', '" & kKundengruppe & "', '1')")
         End If
 
         '######################################################
         ' Schnittstelle Konfiguration
 
-        Dim kAdempiereImportvorlage As String = dbAbfrageEinfach(dbString, "SELECT kImportVorlage FROM dbo.ameise_importvorlage WHERE cName = '" & SqlWert(cmbFFAImportvorlage.SelectedItem) & "'")
+        Dim kAmeiseImportvorlage As String = dbAbfrageEinfach(dbString, "SELECT kImportVorlage FROM dbo.ameise_importvorlage WHERE cName = '" & SqlWert(cmbFFAImportvorlage.SelectedItem) & "'")
         Dim kFFALager As String = dbAbfrageEinfach(dbString, "SELECT kWarenLager FROM dbo.tWarenLager WHERE cName = '" & SqlWert(cmbFFALager.SelectedItem) & "'")
 
 
@@ -140,13 +140,13 @@ Public Class frmPlattformen
 
         ' The four values are stored as text. On load they come back through CInt and must fit the
         ' NumericUpDown ranges.
-        dbUpdate(dbString, "UPDATE dbo.SYLADOR_tAbgleichConfig SET cArtikelKomplettTime = '" & numArtikelKomplettTime.Value.ToString & "', cArtikelKomplettMenge = '" & numArtikelKomplettMenge.Value.ToString & "', cArtikelUpdateTime = '" & NumericUpDown4.Value.ToString & "', cArtikelUpdateMenge = '" & numArtikelUpdateMenge.Value.ToString & "'WHERE cSchnittstelle = '" & PlattformGewählt & "'")
+        dbUpdate(dbString, "UPDATE dbo.SYLADOR_tAbgleichConfig SET cArtikelKomplettTime = '" & numArtikelKomplettTime.Value.ToString & "', cArtikelKomplettMenge = '" & numArtikelKomplettMenge.Value.ToString & "', cArtikelUpdateTime = '" & numArtikelUpdateTime.Value.ToString & "', cArtikelUpdateMenge = '" & numArtikelUpdateMenge.Value.ToString & "'WHERE cSchnittstelle = '" & PlattformGewählt & "'")
 
         ' Check boxes are stored as "True"/"False" text and assigned back to Checked on load. var6
         ' holds the colour name and var7 holds its kColor value. var11 goes through Entschluessel
         ' with the same key that FelderFüllen passes to Verschluessel, so both calls and the key
         ' must change together; welvoLia's FTP downloads read var11 with that key too.
-        dbUpdate(dbString, "UPDATE dbo.SYLADOR_schnittstellen SET var2 = '" & CStr(chkPlattformAktiv.Checked) & "', var3 = '" & kFirmadbString & "', var4 = '" & kBenutzerdbString & "', var5 = '" & kKundengruppedbString & "', var6 = '" & cmbFarbwahl.SelectedItem & "', var7 = '" & kColor & "', var8 = '" & kVersanddbString & "', var9 = '" & kSprachedbString & "', var10 = '" & SqlWert(txtUserFTP.Text) & "', var11= '" & SqlWert(Entschluessel(txtKennwortFTP.Text, "<ENCRYPTION_KEY>")) & "', var12 = '" & SqlWert(txtAdresseFTP.Text) & "', var13 = '" & SqlWert(txtVerzeichnisImport.Text) & "', var14 = '" & SqlWert(txtVerzeichnissExport.Text) & "', var15 = '" & SqlWert(txtTextVorNummer.Text) & "', var16 = '" & chkArtikelExport.Checked.ToString & "', var17 = '" & chkBestellungImport.Checked.ToString & "', var18 = '" & kZahlungsartdbString & "', var19 = '" & kFFALager & "', var20 = '" & chkLagerbestandImport.Checked.ToString & "', var21 = '" & chkBestelldatenExport.Checked.ToString & "', var22 = '" & kAdempiereImportvorlage & "', var23 = '" & chkEinlagerungExport.Checked.ToString & "' WHERE name = '" & PlattformGewählt & "'")
+        dbUpdate(dbString, "UPDATE dbo.SYLADOR_schnittstellen SET var2 = '" & CStr(chkPlattformAktiv.Checked) & "', var3 = '" & kFirma & "', var4 = '" & kBenutzer & "', var5 = '" & kKundengruppe & "', var6 = '" & cmbFarbwahl.SelectedItem & "', var7 = '" & kColor & "', var8 = '" & kVersandart & "', var9 = '" & kSprache & "', var10 = '" & SqlWert(txtUserFTP.Text) & "', var11= '" & SqlWert(Entschluessel(txtKennwortFTP.Text, "<ENCRYPTION_KEY>")) & "', var12 = '" & SqlWert(txtAdresseFTP.Text) & "', var13 = '" & SqlWert(txtVerzeichnisImport.Text) & "', var14 = '" & SqlWert(txtVerzeichnissExport.Text) & "', var15 = '" & SqlWert(txtTextVorNummer.Text) & "', var16 = '" & chkArtikelExport.Checked.ToString & "', var17 = '" & chkBestellungImport.Checked.ToString & "', var18 = '" & kZahlungsart & "', var19 = '" & kFFALager & "', var20 = '" & chkLagerbestandImport.Checked.ToString & "', var21 = '" & chkBestelldatenExport.Checked.ToString & "', var22 = '" & kAmeiseImportvorlage & "', var23 = '" & chkEinlagerungExport.Checked.ToString & "' WHERE name = '" & PlattformGewählt & "'")
 
     End Sub
 
@@ -211,8 +211,8 @@ Public Class frmPlattformen
         BenutzerLength = BenutzerLength - 1
 
         For BenutzerCounter As Integer = 0 To BenutzerLength
-            Dim Benutze As String = Benutzer(BenutzerCounter)
-            cmbBenutzer.Items.Add(Benutze)
+            Dim Login As String = Benutzer(BenutzerCounter)
+            cmbBenutzer.Items.Add(Login)
         Next
 
         Dim Kundengruppen As Array = Array1(dbString, "SELECT cName FROM dbo.tKundenGruppe")
@@ -253,13 +253,13 @@ Public Class frmPlattformen
         Next
 
         ' Only templates with import type 13 are offered.
-        Dim AdempiereImportvorlagen As Array = Array1(dbString, "SELECT cName FROM eazybusiness.dbo.ameise_importvorlage WHERE kImportTyp = '13'")
-        Dim AdempiereImportvorlagenLength As Integer = AdempiereImportvorlagen.GetLength(0)
-        AdempiereImportvorlagenLength = AdempiereImportvorlagenLength - 1
+        Dim AmeiseImportvorlagen As Array = Array1(dbString, "SELECT cName FROM eazybusiness.dbo.ameise_importvorlage WHERE kImportTyp = '13'")
+        Dim AmeiseImportvorlagenLength As Integer = AmeiseImportvorlagen.GetLength(0)
+        AmeiseImportvorlagenLength = AmeiseImportvorlagenLength - 1
 
-        For AdempiereImportvorlagenCounter As Integer = 0 To AdempiereImportvorlagenLength
-            Dim AdempiereImportvorlage As String = AdempiereImportvorlagen(AdempiereImportvorlagenCounter)
-            cmbFFAImportvorlage.Items.Add(AdempiereImportvorlage)
+        For AmeiseImportvorlagenCounter As Integer = 0 To AmeiseImportvorlagenLength
+            Dim AmeiseImportvorlage As String = AmeiseImportvorlagen(AmeiseImportvorlagenCounter)
+            cmbFFAImportvorlage.Items.Add(AmeiseImportvorlage)
         Next
 
         Dim FFALagerarten As Array = Array1(dbString, "SELECT cName FROM dbo.tWarenlager")
@@ -386,7 +386,7 @@ Public Class frmPlattformen
         If IsDBNull(AbgleichConfig(1)) = True Then
         Else
             ' Setting a value outside Minimum/Maximum throws. The allowed ranges are 120 to 600
-            ' here, 25 to 10,000,000 for both quantities, and 120 to 10,000 for NumericUpDown4.
+            ' here, 25 to 10,000,000 for both quantities, and 120 to 10,000 for numArtikelUpdateTime.
             ' The inserted defaults 120, 25, 125 and 25 fall within these ranges.
             numArtikelKomplettTime.Value = CInt(AbgleichConfig(1))
         End If
@@ -398,7 +398,7 @@ Public Class frmPlattformen
 
         If IsDBNull(AbgleichConfig(3)) = True Then
         Else
-            NumericUpDown4.Value = CInt(AbgleichConfig(3))
+            numArtikelUpdateTime.Value = CInt(AbgleichConfig(3))
         End If
 
         If IsDBNull(AbgleichConfig(4)) = True Then
@@ -444,7 +444,7 @@ Public Class frmPlattformen
 
         If PlattformGewählt = "talravan" Then
 
-            TabControl1.TabPages.Add(TabPage1)
+            tcEinstellungen.TabPages.Add(tpAllgemein)
             ' Saving and switching platforms stay locked until btnDUOPrüfen confirms the FTP
             ' login.
             cmdSpeichern.Enabled = False
@@ -468,8 +468,8 @@ Public Class frmPlattformen
 
                 AbgleichConfig = dbAbgleichConfig(dbString, PlattformGewählt)
 
-                TabControl1.TabPages.Add(tpFTP)
-                TabControl1.TabPages.Add(tpImExport)
+                tcEinstellungen.TabPages.Add(tpFTP)
+                tcEinstellungen.TabPages.Add(tpImExport)
                 FelderFüllen()
 
             Else
@@ -487,15 +487,15 @@ Public Class frmPlattformen
                 SchnittstellenArray = SchnittstellenLaden(dbString, "talravan")
                 AbgleichConfig = dbAbgleichConfig(dbString, PlattformGewählt)
 
-                TabControl1.TabPages.Add(tpFTP)
-                TabControl1.TabPages.Add(tpImExport)
+                tcEinstellungen.TabPages.Add(tpFTP)
+                tcEinstellungen.TabPages.Add(tpImExport)
                 FelderFüllen()
 
             End If
 
         ElseIf PlattformGewählt = "Cdiscount" Then
 
-            TabControl1.TabPages.Add(TabPage1)
+            tcEinstellungen.TabPages.Add(tpAllgemein)
 
             Dim Cdiscount As String = ""
 
@@ -520,10 +520,10 @@ Public Class frmPlattformen
 
             ' TDEU-Halle also uses the fulfilment tab and, like talravan, stays locked until the
             ' FTP test passes.
-            TabControl1.TabPages.Add(TabPage1)
-            TabControl1.TabPages.Add(tpImExport)
-            TabControl1.TabPages.Add(tpFTP)
-            TabControl1.TabPages.Add(tpFFA)
+            tcEinstellungen.TabPages.Add(tpAllgemein)
+            tcEinstellungen.TabPages.Add(tpImExport)
+            tcEinstellungen.TabPages.Add(tpFTP)
+            tcEinstellungen.TabPages.Add(tpFFA)
 
             lvPlattformen.Enabled = False
             cmdSpeichern.Enabled = False
