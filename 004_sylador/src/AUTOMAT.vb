@@ -16,7 +16,7 @@ Public Class Automat
     Public duospieluser As String
     Public duospielpass As String
     Public duospielKdGr As String
-    Public duospielKdGr22 As Integer
+    Public duospielkKundenGruppe As Integer
     Public duospielVerz As String
     Public duospielEigenPreis As String
     Public duospielsprache As String

@@ -22,7 +22,7 @@ Public Class duoexport
     ''' only digits reach that text. It stays 0, or keeps the value from an earlier call, when no
     ''' group name matches.
     ''' </summary>
-    Public duospielKdGr22 As Integer
+    Public duospielkKundenGruppe As Integer
     Public duospielVerz As String
     Public duospielEigenPreis As String
     Public duospielsprache As String
@@ -31,11 +31,11 @@ Public Class duoexport
 
     Sub export()
         Dim duospielEigenPreisSQL As String
-        Dim duospiel1 As String
-        Dim duospiel2 As String
-        Dim duospiel3 As String
-        Dim duospiel4 As String
-        Dim duospiel5 As String
+        Dim duospielErsatzPreis1 As String
+        Dim duospielErsatzPreis2 As String
+        Dim duospielErsatzPreis3 As String
+        Dim duospielErsatzPreis4 As String
+        Dim duospielErsatzPreis5 As String
         Dim steuerzone As String
         Dim sprach As String
         Dim kunden As String
@@ -52,11 +52,11 @@ Public Class duoexport
                     ' var22 is the first price source. var23 to var27 are the fallbacks, tried in
                     ' that order.
                     duospielEigenPreisSQL = duoreader("var22")
-                    duospiel1 = duoreader("var23")
-                    duospiel2 = duoreader("var24")
-                    duospiel3 = duoreader("var25")
-                    duospiel4 = duoreader("var26")
-                    duospiel5 = duoreader("var27")
+                    duospielErsatzPreis1 = duoreader("var23")
+                    duospielErsatzPreis2 = duoreader("var24")
+                    duospielErsatzPreis3 = duoreader("var25")
+                    duospielErsatzPreis4 = duoreader("var26")
+                    duospielErsatzPreis5 = duoreader("var27")
                     duospielftp = duoreader("var4")
                     duospielpass = duoreader("var3")
                     duospieluser = duoreader("var2")
@@ -83,7 +83,7 @@ Public Class duoexport
                 verbindung.Open()
                 Dim readBefehl1 As SqlDataReader = vCommand.ExecuteReader()
                 While readBefehl1.Read() = True
-                    duospielKdGr22 = readBefehl1.Item(0)
+                    duospielkKundenGruppe = readBefehl1.Item(0)
                 End While
                 verbindung.Close()
             Catch ex As Exception
@@ -92,12 +92,12 @@ Public Class duoexport
             End Try
             Console.ReadLine()
         End Using
-        Dim querty3 As String
-        querty3 = "SELECT T1.kSprache FROM dbo.tSpracheUsed AS T1 WHERE T1.cNameDeu = @sprache "
+        Dim query3 As String
+        query3 = "SELECT T1.kSprache FROM dbo.tSpracheUsed AS T1 WHERE T1.cNameDeu = @sprache "
         Dim vCommand3 As SqlCommand
         Dim readBefehl3 As SqlDataReader
         Using verbindung As New SqlConnection(cn2)
-            vCommand3 = New SqlCommand(querty3, verbindung)
+            vCommand3 = New SqlCommand(query3, verbindung)
             ' A Nothing language becomes "" so the parameter still has a value. The query then
             ' just matches no row, and sprach stays Nothing.
             vCommand3.Parameters.AddWithValue("@sprache", If(duospielsprache, ""))
@@ -116,12 +116,12 @@ Public Class duoexport
         End Using
 
         'Steuerzone
-        Dim querty As String
-        querty = "SELECT T1.kSteuerzone FROM dbo.tSteuerzone AS T1 WHERE T1.cName = @steuer "
+        Dim query As String
+        query = "SELECT T1.kSteuerzone FROM dbo.tSteuerzone AS T1 WHERE T1.cName = @steuer "
         Dim vCommand2 As SqlCommand
         Dim readBefehl2 As SqlDataReader
         Using verbindung As New SqlConnection(cn2)
-            vCommand2 = New SqlCommand(querty, verbindung)
+            vCommand2 = New SqlCommand(query, verbindung)
             vCommand2.Parameters.AddWithValue("@steuer", If(duoSteuer, ""))
             Try
                 verbindung.Open()
@@ -138,10 +138,10 @@ Public Class duoexport
         End Using
 
         'Kundengruppe
-        Dim querty5 As String
-        querty5 = "SELECT T1.kKundenGruppe FROM dbo.tKundenGruppe AS T1 WHERE T1.cName = @kdgr "
+        Dim query5 As String
+        query5 = "SELECT T1.kKundenGruppe FROM dbo.tKundenGruppe AS T1 WHERE T1.cName = @kdgr "
         Using verbindung As New SqlConnection(cn2)
-            Dim vCommand5 As SqlCommand = New SqlCommand(querty5, verbindung)
+            Dim vCommand5 As SqlCommand = New SqlCommand(query5, verbindung)
             vCommand5.Parameters.AddWithValue("@kdgr", If(duospielKdGr, ""))
             Try
                 verbindung.Open()
@@ -163,7 +163,7 @@ Public Class duoexport
         If Variablen.WawiVers = "0.9.9923" Then
             ' A missing group price comes back as 0, not NULL. The fallback chain can then move on
             ' to the next source.
-            expoString = "SELECT DISTINCT Artikel.fMwSt AS SteuerProzent, Artikel.cArtNr AS ArtikelNr, Artikel.fVKNetto AS NettoPreis, Artikel.fUVP AS UVPPreis, Artikel.fEbayPreis AS EbayPreis, Artikel.fAmazonVK AS AmazonPreis, Artikel.cBarcode AS EAN, Artikel.cName AS Artikelname, Lager.fVerfuegbar AS Bestand, CASE WHEN KdPreise.fNettoPreis IS NULL THEN '0' ELSE KdPreise.fNettoPreis END AS KundenPreis FROM dbo.tartikel AS Artikel INNER JOIN dbo.tlagerbestand AS Lager ON Lager.kArtikel = Artikel.kArtikel LEFT JOIN dbo.tPreise AS KdPreise ON KdPreise.kArtikel = artikel.kArtikel AND KdPreise.kKundenGruppe = '" & duospielKdGr22 & "' WHERE artikel.cAktiv = 'Y' AND Lager.fVerfuegbar > 0"
+            expoString = "SELECT DISTINCT Artikel.fMwSt AS SteuerProzent, Artikel.cArtNr AS ArtikelNr, Artikel.fVKNetto AS NettoPreis, Artikel.fUVP AS UVPPreis, Artikel.fEbayPreis AS EbayPreis, Artikel.fAmazonVK AS AmazonPreis, Artikel.cBarcode AS EAN, Artikel.cName AS Artikelname, Lager.fVerfuegbar AS Bestand, CASE WHEN KdPreise.fNettoPreis IS NULL THEN '0' ELSE KdPreise.fNettoPreis END AS KundenPreis FROM dbo.tartikel AS Artikel INNER JOIN dbo.tlagerbestand AS Lager ON Lager.kArtikel = Artikel.kArtikel LEFT JOIN dbo.tPreise AS KdPreise ON KdPreise.kArtikel = artikel.kArtikel AND KdPreise.kKundenGruppe = '" & duospielkKundenGruppe & "' WHERE artikel.cAktiv = 'Y' AND Lager.fVerfuegbar > 0"
             Using connection As New SqlConnection(cn2)
                 Dim command As New SqlCommand(expoString, connection)
                 Try
@@ -176,7 +176,7 @@ Public Class duoexport
                     Dim reader As SqlDataReader = command.ExecuteReader()
                     While reader.Read()
                         Dim endpreis As Double = 0
-                        Dim endpreise As Double = 0
+                        Dim bruttopreis As Double = 0
                         ' Only these five exact, case-sensitive names select a column. Any other
                         ' value leaves the price at 0.
                         If duospielEigenPreisSQL = "UVP" Then
@@ -193,67 +193,67 @@ Public Class duoexport
                         ' Each fallback is tried only while the price is exactly 0. The first
                         ' non-zero source wins, even a negative one.
                         If endpreis = 0 Then
-                            If duospiel1 = "UVP" Then
+                            If duospielErsatzPreis1 = "UVP" Then
                                 endpreis = reader.Item(3)
-                            ElseIf duospiel1 = "ebay" Then
+                            ElseIf duospielErsatzPreis1 = "ebay" Then
                                 endpreis = reader.Item(4)
-                            ElseIf duospiel1 = "Amazon" Then
+                            ElseIf duospielErsatzPreis1 = "Amazon" Then
                                 endpreis = reader.Item(5)
-                            ElseIf duospiel1 = "Standard VK" Then
+                            ElseIf duospielErsatzPreis1 = "Standard VK" Then
                                 endpreis = reader.Item(2)
-                            ElseIf duospiel1 = "Kundengruppe" Then
+                            ElseIf duospielErsatzPreis1 = "Kundengruppe" Then
                                 endpreis = reader.Item(9)
                             End If
                         End If
                         If endpreis = 0 Then
-                            If duospiel2 = "UVP" Then
+                            If duospielErsatzPreis2 = "UVP" Then
                                 endpreis = reader.Item(3)
-                            ElseIf duospiel2 = "ebay" Then
+                            ElseIf duospielErsatzPreis2 = "ebay" Then
                                 endpreis = reader.Item(4)
-                            ElseIf duospiel2 = "Amazon" Then
+                            ElseIf duospielErsatzPreis2 = "Amazon" Then
                                 endpreis = reader.Item(5)
-                            ElseIf duospiel2 = "Standard VK" Then
+                            ElseIf duospielErsatzPreis2 = "Standard VK" Then
                                 endpreis = reader.Item(2)
-                            ElseIf duospiel2 = "Kundengruppe" Then
+                            ElseIf duospielErsatzPreis2 = "Kundengruppe" Then
                                 endpreis = reader.Item(9)
                             End If
                         End If
                         If endpreis = 0 Then
-                            If duospiel3 = "UVP" Then
+                            If duospielErsatzPreis3 = "UVP" Then
                                 endpreis = reader.Item(3)
-                            ElseIf duospiel3 = "ebay" Then
+                            ElseIf duospielErsatzPreis3 = "ebay" Then
                                 endpreis = reader.Item(4)
-                            ElseIf duospiel3 = "Amazon" Then
+                            ElseIf duospielErsatzPreis3 = "Amazon" Then
                                 endpreis = reader.Item(5)
-                            ElseIf duospiel3 = "Standard VK" Then
+                            ElseIf duospielErsatzPreis3 = "Standard VK" Then
                                 endpreis = reader.Item(2)
-                            ElseIf duospiel3 = "Kundengruppe" Then
+                            ElseIf duospielErsatzPreis3 = "Kundengruppe" Then
                                 endpreis = reader.Item(9)
                             End If
                         End If
                         If endpreis = 0 Then
-                            If duospiel4 = "UVP" Then
+                            If duospielErsatzPreis4 = "UVP" Then
                                 endpreis = reader.Item(3)
-                            ElseIf duospiel4 = "ebay" Then
+                            ElseIf duospielErsatzPreis4 = "ebay" Then
                                 endpreis = reader.Item(4)
-                            ElseIf duospiel4 = "Amazon" Then
+                            ElseIf duospielErsatzPreis4 = "Amazon" Then
                                 endpreis = reader.Item(5)
-                            ElseIf duospiel4 = "Standard VK" Then
+                            ElseIf duospielErsatzPreis4 = "Standard VK" Then
                                 endpreis = reader.Item(2)
-                            ElseIf duospiel4 = "Kundengruppe" Then
+                            ElseIf duospielErsatzPreis4 = "Kundengruppe" Then
                                 endpreis = reader.Item(9)
                             End If
                         End If
                         If endpreis = 0 Then
-                            If duospiel5 = "UVP" Then
+                            If duospielErsatzPreis5 = "UVP" Then
                                 endpreis = reader.Item(3)
-                            ElseIf duospiel5 = "ebay" Then
+                            ElseIf duospielErsatzPreis5 = "ebay" Then
                                 endpreis = reader.Item(4)
-                            ElseIf duospiel5 = "Amazon" Then
+                            ElseIf duospielErsatzPreis5 = "Amazon" Then
                                 endpreis = reader.Item(5)
-                            ElseIf duospiel5 = "Standard VK" Then
+                            ElseIf duospielErsatzPreis5 = "Standard VK" Then
                                 endpreis = reader.Item(2)
-                            ElseIf duospiel5 = "Kundengruppe" Then
+                            ElseIf duospielErsatzPreis5 = "Kundengruppe" Then
                                 endpreis = reader.Item(9)
                             End If
                         End If
@@ -261,17 +261,17 @@ Public Class duoexport
                         If endpreis > 0.01 Then
                             ' CInt rounds fractional stock to the nearest even integer on ties,
                             ' e.g. 2.5 gives 2 and 3.5 gives 4.
-                            Dim nch8 As Integer = CInt(Convert.ToDouble(reader.Item(8)))
-                            Dim nch9 As Integer = nch8.ToString("0,00")
-                            Dim tn As Double = reader.Item(0)
-                            Dim tnr As Double = tn / 100
+                            Dim bestand As Integer = CInt(Convert.ToDouble(reader.Item(8)))
+                            Dim menge As Integer = bestand.ToString("0,00")
+                            Dim steuersatz As Double = reader.Item(0)
+                            Dim steuerfaktor As Double = steuersatz / 100
                             ' In this schema every source, UVP included, is treated as net and
                             ' gets the article's tax added, e.g. 10.00 at 19 gives 11.90.
-                            endpreise = (endpreis * tnr) + endpreis
+                            bruttopreis = (endpreis * steuerfaktor) + endpreis
                             ' Only EAN, title and article number go through the {0}..{2}
                             ' placeholders. Quantity, price and rate are concatenated, so they are
                             ' written in the current culture's number format.
-                            sw.WriteLine("EAN" & vbTab & "{0}" & vbTab & "{1}" & vbTab & "NEW" & vbTab & "{2}" & vbTab & nch9 & vbTab & endpreise & vbTab & tn, reader.Item(6), reader.Item(7), reader.Item(1))
+                            sw.WriteLine("EAN" & vbTab & "{0}" & vbTab & "{1}" & vbTab & "NEW" & vbTab & "{2}" & vbTab & menge & vbTab & bruttopreis & vbTab & steuersatz, reader.Item(6), reader.Item(7), reader.Item(1))
                         End If
                     End While
                     reader.Close()
@@ -285,7 +285,7 @@ Public Class duoexport
         Else
             ' Both steuerzone and sprach filter the rows. If either lookup found nothing, the
             ' query gets "" and the file holds only the header.
-            expoString = "SELECT DISTINCT steuer.fSteuersatz AS SteuerProzent, artikel.cArtNr AS ArtikelNr, artikel.fVKNetto AS NettoPreis, artikel.fUVP AS UVPPreis, artikel.fEbayPreis AS EbayPreis, artikel.fAmazonVK AS AmazonPreis, artikel.cBarcode AS EAN, ArtikelBeschreibung.cName AS Artikelname, Lagerbestand.fVerfuegbar AS Lagerbestand, Kundengruppenpreis = CASE WHEN DetailPreis.fNettoPreis IS NULL THEN '0' ELSE DetailPreis.fNettoPreis END FROM tSteuersatz AS steuer INNER JOIN tArtikel AS artikel ON steuer.kSteuerklasse = artikel.kSteuerklasse INNER JOIN tArtikelBeschreibung AS ArtikelBeschreibung ON artikel.kArtikel = ArtikelBeschreibung.kArtikel INNER JOIN tlagerbestand AS Lagerbestand ON artikel.kArtikel = Lagerbestand.kArtikel LEFT JOIN tPreis AS PreisGrund ON artikel.kArtikel = PreisGrund.kArtikel AND PreisGrund.kKundenGruppe = '" & duospielKdGr22 & "' LEFT JOIN tPreisDetail AS DetailPreis ON PreisGrund.kPreis = DetailPreis.kPreis WHERE (steuer.kSteuerzone = @steuerzone) AND (ArtikelBeschreibung.kSprache = @sprach) AND (ArtikelBeschreibung.kPlattform = '1') AND (Lagerbestand.fVerfuegbar > 0) AND (artikel.cAktiv = 'Y')"
+            expoString = "SELECT DISTINCT steuer.fSteuersatz AS SteuerProzent, artikel.cArtNr AS ArtikelNr, artikel.fVKNetto AS NettoPreis, artikel.fUVP AS UVPPreis, artikel.fEbayPreis AS EbayPreis, artikel.fAmazonVK AS AmazonPreis, artikel.cBarcode AS EAN, ArtikelBeschreibung.cName AS Artikelname, Lagerbestand.fVerfuegbar AS Lagerbestand, Kundengruppenpreis = CASE WHEN DetailPreis.fNettoPreis IS NULL THEN '0' ELSE DetailPreis.fNettoPreis END FROM tSteuersatz AS steuer INNER JOIN tArtikel AS artikel ON steuer.kSteuerklasse = artikel.kSteuerklasse INNER JOIN tArtikelBeschreibung AS ArtikelBeschreibung ON artikel.kArtikel = ArtikelBeschreibung.kArtikel INNER JOIN tlagerbestand AS Lagerbestand ON artikel.kArtikel = Lagerbestand.kArtikel LEFT JOIN tPreis AS PreisGrund ON artikel.kArtikel = PreisGrund.kArtikel AND PreisGrund.kKundenGruppe = '" & duospielkKundenGruppe & "' LEFT JOIN tPreisDetail AS DetailPreis ON PreisGrund.kPreis = DetailPreis.kPreis WHERE (steuer.kSteuerzone = @steuerzone) AND (ArtikelBeschreibung.kSprache = @sprach) AND (ArtikelBeschreibung.kPlattform = '1') AND (Lagerbestand.fVerfuegbar > 0) AND (artikel.cAktiv = 'Y')"
             Using connection As New SqlConnection(cn2)
                 Dim command As New SqlCommand(expoString, connection)
                 command.Parameters.AddWithValue("@steuerzone", If(steuerzone, ""))
@@ -297,102 +297,102 @@ Public Class duoexport
                     connection.Open()
                     Dim reader As SqlDataReader = command.ExecuteReader()
                     While reader.Read()
-                        Dim tn As Double = reader.Item(0)
+                        Dim steuersatz As Double = reader.Item(0)
                         ' The factor to apply tax, e.g. 19 gives 1.19.
-                        Dim tnr As Double = (tn / 100) + 1
+                        Dim steuerfaktor As Double = (steuersatz / 100) + 1
                         Dim endpreis As Double
-                        Dim endpreis2 As Double
+                        Dim bruttopreis As Double
                         endpreis = 0
-                        endpreis2 = 0
+                        bruttopreis = 0
                         If duospielEigenPreisSQL = "UVP" Then
                             ' UVP, eBay and Amazon prices are taken as gross and turned into net
                             ' here, e.g. 23.80 / 1.19 = 20.00. Standard VK and the group price are
                             ' used as stored net.
-                            endpreis = reader.Item(3) / tnr
+                            endpreis = reader.Item(3) / steuerfaktor
                         ElseIf duospielEigenPreisSQL = "ebay" Then
-                            endpreis = reader.Item(4) / tnr
+                            endpreis = reader.Item(4) / steuerfaktor
                         ElseIf duospielEigenPreisSQL = "Amazon" Then
-                            endpreis = reader.Item(5) / tnr
+                            endpreis = reader.Item(5) / steuerfaktor
                         ElseIf duospielEigenPreisSQL = "Standard VK" Then
                             endpreis = reader.Item(2)
                         ElseIf duospielEigenPreisSQL = "Kundengruppe" Then
                             endpreis = reader.Item(9)
                         End If
                         If endpreis = 0 Then
-                            If duospiel1 = "UVP" Then
-                                endpreis = reader.Item(3) / tnr
-                            ElseIf duospiel1 = "ebay" Then
-                                endpreis = reader.Item(4) / tnr
-                            ElseIf duospiel1 = "Amazon" Then
-                                endpreis = reader.Item(5) / tnr
-                            ElseIf duospiel1 = "Standard VK" Then
+                            If duospielErsatzPreis1 = "UVP" Then
+                                endpreis = reader.Item(3) / steuerfaktor
+                            ElseIf duospielErsatzPreis1 = "ebay" Then
+                                endpreis = reader.Item(4) / steuerfaktor
+                            ElseIf duospielErsatzPreis1 = "Amazon" Then
+                                endpreis = reader.Item(5) / steuerfaktor
+                            ElseIf duospielErsatzPreis1 = "Standard VK" Then
                                 endpreis = reader.Item(2)
-                            ElseIf duospiel1 = "Kundengruppe" Then
+                            ElseIf duospielErsatzPreis1 = "Kundengruppe" Then
                                 endpreis = reader.Item(9)
                             End If
                         End If
                         If endpreis = 0 Then
-                            If duospiel2 = "UVP" Then
-                                endpreis = reader.Item(3) / tnr
-                            ElseIf duospiel2 = "ebay" Then
-                                endpreis = reader.Item(4) / tnr
-                            ElseIf duospiel2 = "Amazon" Then
-                                endpreis = reader.Item(5) / tnr
-                            ElseIf duospiel2 = "Standard VK" Then
+                            If duospielErsatzPreis2 = "UVP" Then
+                                endpreis = reader.Item(3) / steuerfaktor
+                            ElseIf duospielErsatzPreis2 = "ebay" Then
+                                endpreis = reader.Item(4) / steuerfaktor
+                            ElseIf duospielErsatzPreis2 = "Amazon" Then
+                                endpreis = reader.Item(5) / steuerfaktor
+                            ElseIf duospielErsatzPreis2 = "Standard VK" Then
                                 endpreis = reader.Item(2)
-                            ElseIf duospiel2 = "Kundengruppe" Then
+                            ElseIf duospielErsatzPreis2 = "Kundengruppe" Then
                                 endpreis = reader.Item(9)
                             End If
                         End If
                         If endpreis = 0 Then
-                            If duospiel3 = "UVP" Then
-                                endpreis = reader.Item(3) / tnr
-                            ElseIf duospiel3 = "ebay" Then
-                                endpreis = reader.Item(4) / tnr
-                            ElseIf duospiel3 = "Amazon" Then
-                                endpreis = reader.Item(5) / tnr
-                            ElseIf duospiel3 = "Standard VK" Then
+                            If duospielErsatzPreis3 = "UVP" Then
+                                endpreis = reader.Item(3) / steuerfaktor
+                            ElseIf duospielErsatzPreis3 = "ebay" Then
+                                endpreis = reader.Item(4) / steuerfaktor
+                            ElseIf duospielErsatzPreis3 = "Amazon" Then
+                                endpreis = reader.Item(5) / steuerfaktor
+                            ElseIf duospielErsatzPreis3 = "Standard VK" Then
                                 endpreis = reader.Item(2)
-                            ElseIf duospiel3 = "Kundengruppe" Then
+                            ElseIf duospielErsatzPreis3 = "Kundengruppe" Then
                                 endpreis = reader.Item(9)
                             End If
                         End If
                         If endpreis = 0 Then
-                            If duospiel4 = "UVP" Then
-                                endpreis = reader.Item(3) / tnr
-                            ElseIf duospiel4 = "ebay" Then
-                                endpreis = reader.Item(4) / tnr
-                            ElseIf duospiel4 = "Amazon" Then
-                                endpreis = reader.Item(5) / tnr
-                            ElseIf duospiel4 = "Standard VK" Then
+                            If duospielErsatzPreis4 = "UVP" Then
+                                endpreis = reader.Item(3) / steuerfaktor
+                            ElseIf duospielErsatzPreis4 = "ebay" Then
+                                endpreis = reader.Item(4) / steuerfaktor
+                            ElseIf duospielErsatzPreis4 = "Amazon" Then
+                                endpreis = reader.Item(5) / steuerfaktor
+                            ElseIf duospielErsatzPreis4 = "Standard VK" Then
                                 endpreis = reader.Item(2)
-                            ElseIf duospiel4 = "Kundengruppe" Then
+                            ElseIf duospielErsatzPreis4 = "Kundengruppe" Then
                                 endpreis = reader.Item(9)
                             End If
                         End If
                         If endpreis = 0 Then
-                            If duospiel5 = "UVP" Then
-                                endpreis = reader.Item(3) / tnr
-                            ElseIf duospiel5 = "ebay" Then
-                                endpreis = reader.Item(4) / tnr
-                            ElseIf duospiel5 = "Amazon" Then
-                                endpreis = reader.Item(5) / tnr
-                            ElseIf duospiel5 = "Standard VK" Then
+                            If duospielErsatzPreis5 = "UVP" Then
+                                endpreis = reader.Item(3) / steuerfaktor
+                            ElseIf duospielErsatzPreis5 = "ebay" Then
+                                endpreis = reader.Item(4) / steuerfaktor
+                            ElseIf duospielErsatzPreis5 = "Amazon" Then
+                                endpreis = reader.Item(5) / steuerfaktor
+                            ElseIf duospielErsatzPreis5 = "Standard VK" Then
                                 endpreis = reader.Item(2)
-                            ElseIf duospiel5 = "Kundengruppe" Then
+                            ElseIf duospielErsatzPreis5 = "Kundengruppe" Then
                                 endpreis = reader.Item(9)
                             End If
                         End If
                         If endpreis > 0.01 Then
-                            Dim nch8 As Integer = CInt(Convert.ToDouble(reader.Item(8)))
-                            Dim nch9 As Integer = nch8.ToString("0,00")
+                            Dim bestand As Integer = CInt(Convert.ToDouble(reader.Item(8)))
+                            Dim menge As Integer = bestand.ToString("0,00")
                             ' Tax is applied again, so a gross source comes out unchanged (20.00 *
                             ' 1.19 = 23.80) and a net one gains tax (10.00 gives 11.90).
-                            endpreis2 = endpreis * tnr
+                            bruttopreis = endpreis * steuerfaktor
                             ' The round trip through a "0.00" string rounds the price to two
                             ' decimals, e.g. 11.9049 gives 11.90.
-                            endpreis2 = endpreis2.ToString("0.00")
-                            sw.WriteLine("EAN" & vbTab & "{0}" & vbTab & "{1}" & vbTab & "NEW" & vbTab & "{2}" & vbTab & nch9 & vbTab & endpreis2 & vbTab & tn, reader.Item(6), reader.Item(7), reader.Item(1))
+                            bruttopreis = bruttopreis.ToString("0.00")
+                            sw.WriteLine("EAN" & vbTab & "{0}" & vbTab & "{1}" & vbTab & "NEW" & vbTab & "{2}" & vbTab & menge & vbTab & bruttopreis & vbTab & steuersatz, reader.Item(6), reader.Item(7), reader.Item(1))
                         End If
                     End While
                     reader.Close()

@@ -96,13 +96,11 @@ Public Class DBUpdaten
             ' have no WHERE, so they rely on SYLADOR_version holding a single row.
             Dim sql As String = "IF  NOT EXISTS (SELECT * FROM sys.objects WHERE object_id = OBJECT_ID(N'[dbo].[SYLADOR_version]') AND type in (N'U')) BEGIN CREATE TABLE [dbo].[SYLADOR_version](" + " version varchar(64) not null" + ") END"
             Dim Command As SqlCommand = New SqlCommand(sql, Connection)
-            Command.Connection = Connection
-            Dim Recordcount As Integer = Command.ExecuteNonQuery()
+            Command.ExecuteNonQuery()
 
             Dim sql1 As String = "INSERT INTO dbo.SYLADOR_version (version) VALUES ('0.2.3')"
             Dim Command1 As SqlCommand = New SqlCommand(sql1, Connection)
-            Command1.Connection = Connection
-            Dim Recordcount1 As Integer = Command1.ExecuteNonQuery()
+            Command1.ExecuteNonQuery()
         End Using
         V2()
     End Sub
@@ -111,18 +109,15 @@ Public Class DBUpdaten
             Connection.Open()
             Dim sql As String = "IF  NOT EXISTS (SELECT * FROM sys.objects WHERE object_id = OBJECT_ID(N'[dbo].[SYLADOR_schnittstellen]') AND type in (N'U')) BEGIN CREATE TABLE [dbo].[SYLADOR_schnittstellen]( name varchar(250) not null, var1 varchar(250) NULL, var2 varchar(250) NULL, var3 varchar(250) NULL, var4 varchar(250) NULL, var5 varchar(250) NULL, var6 varchar(250) NULL, var7 varchar(250) NULL, var8 varchar(250) NULL, var9 varchar(250) NULL, var10 varchar(250) NULL, var11 varchar(250) NULL, var12 varchar(250) NULL, var13 varchar(250) NULL, var14 varchar(250) NULL, var15 varchar(250) NULL, var16 varchar(250) NULL, var17 varchar(250) NULL, var18 varchar(250) NULL, var19 varchar(250) NULL, var20 varchar(250) NULL, var21 varchar(250) NULL) END"
             Dim Command As SqlCommand = New SqlCommand(sql, Connection)
-            Command.Connection = Connection
-            Dim Recordcount As Integer = Command.ExecuteNonQuery()
+            Command.ExecuteNonQuery()
 
             Dim sql1 As String = "IF  NOT EXISTS (SELECT * FROM sys.objects WHERE object_id = OBJECT_ID(N'[dbo].[SYLADOR_lics]') AND type in (N'U')) BEGIN CREATE TABLE [dbo].[SYLADOR_lics]( hwid varchar(250) NULL, schnittstelle varchar(250) NULL, schluessel varchar(250) NULL) END"
             Dim Command1 As SqlCommand = New SqlCommand(sql1, Connection)
-            Command1.Connection = Connection
-            Dim Recordcount1 As Integer = Command1.ExecuteNonQuery()
+            Command1.ExecuteNonQuery()
 
             Dim sql2 As String = "UPDATE dbo.SYLADOR_version SET version='0.2.5'"
             Dim Command2 As SqlCommand = New SqlCommand(sql2, Connection)
-            Command2.Connection = Connection
-            Dim Recordcount2 As Integer = Command2.ExecuteNonQuery()
+            Command2.ExecuteNonQuery()
         End Using
         V3()
     End Sub
@@ -133,13 +128,11 @@ Public Class DBUpdaten
             ' only var1 to var21 from V2. Afterwards the table has name plus var1 to var42.
             Dim sql As String = "ALTER TABLE dbo.SYLADOR_schnittstellen ADD var22 varchar(250) NULL, var23 varchar(250) NULL, var24 varchar(250) NULL, var25 varchar(250) NULL, var26 varchar(250) NULL, var27 varchar(250) NULL, var28 varchar(250) NULL, var29 varchar(250) NULL, var30 varchar(250) NULL, var31 varchar(250) NULL, var32 varchar(250) NULL, var33 varchar(250) NULL, var34 varchar(250) NULL, var35 varchar(250) NULL, var36 varchar(250) NULL, var37 varchar(250) NULL, var38 varchar(250) NULL, var39 varchar(250) NULL, var40 varchar(250) NULL, var41 varchar(250) NULL, var42 varchar(250) NULL"
             Dim Command As SqlCommand = New SqlCommand(sql, Connection)
-            Command.Connection = Connection
-            Dim Recordcount As Integer = Command.ExecuteNonQuery()
+            Command.ExecuteNonQuery()
 
             Dim sql1 As String = "UPDATE dbo.SYLADOR_version SET version='0.2.6'"
             Dim Command1 As SqlCommand = New SqlCommand(sql1, Connection)
-            Command1.Connection = Connection
-            Dim Recordcount1 As Integer = Command1.ExecuteNonQuery()
+            Command1.ExecuteNonQuery()
         End Using
         V4()
     End Sub
@@ -150,13 +143,11 @@ Public Class DBUpdaten
             ' var28 to var42 stay NULL. Running this step twice adds a second 'duo-spiel' row.
             Dim sql As String = "INSERT INTO SYLADOR_schnittstellen (name, var1, var2, var3, var4, var5, var6, var7, var8, var9, var10, var11, var12, var13, var14, var15, var16, var17, var18, var19, var20, var21, var22, var23, var24, var25, var26, var27) VALUES ('duo-spiel', '0', 'username', 'passwort', 'adresse', 'bitte wählen', '1', 'bitte wählen', 'bitte wählen', '1', 'username', 'kennwort', 'adresse', 'verzeichnis', 'bitte wählen', 'bitte wählen', 'bitte wählen', 'bitte wählen', 'bitte wählen', 'bitte wählen', 'bitte wählen', 'bitte wählen', '', '', '', '', '', '')"
             Dim Command As SqlCommand = New SqlCommand(sql, Connection)
-            Command.Connection = Connection
-            Dim Recordcount As Integer = Command.ExecuteNonQuery()
+            Command.ExecuteNonQuery()
 
             Dim sql1 As String = "UPDATE dbo.SYLADOR_version SET version='0.2.7'"
             Dim Command1 As SqlCommand = New SqlCommand(sql1, Connection)
-            Command1.Connection = Connection
-            Dim Recordcount1 As Integer = Command1.ExecuteNonQuery()
+            Command1.ExecuteNonQuery()
 
         End Using
         V5()
@@ -167,8 +158,7 @@ Public Class DBUpdaten
             ' The schema does not change for 0.3.0; only the version string moves.
             Dim sql As String = "UPDATE dbo.SYLADOR_version SET version='0.3.0'"
             Dim Command As SqlCommand = New SqlCommand(sql, Connection)
-            Command.Connection = Connection
-            Dim Recordcount As Integer = Command.ExecuteNonQuery()
+            Command.ExecuteNonQuery()
         End Using
         V6()
     End Sub
@@ -178,13 +168,11 @@ Public Class DBUpdaten
             ' Only var1 to var6 are set; all other var columns stay NULL.
             Dim sql As String = "INSERT INTO SYLADOR_schnittstellen (name, var1, var2, var3, var4, var5, var6) VALUES ('intrastat', 'Bitte Wählen', '12345678901', '123', 'Bitte Wählen', '00', 'Bitte Wählen')"
             Dim Command As SqlCommand = New SqlCommand(sql, Connection)
-            Command.Connection = Connection
-            Dim Recordcount As Integer = Command.ExecuteNonQuery()
+            Command.ExecuteNonQuery()
 
             Dim sql1 As String = "UPDATE dbo.SYLADOR_version SET version='0.3.1'"
             Dim Command1 As SqlCommand = New SqlCommand(sql1, Connection)
-            Command1.Connection = Connection
-            Dim Recordcount1 As Integer = Command1.ExecuteNonQuery()
+            Command1.ExecuteNonQuery()
         End Using
         V7()
     End Sub
@@ -194,15 +182,15 @@ Public Class DBUpdaten
             ' There is no IF EXISTS, so this requires SYLADOR_lics, created in V2, to still exist.
             Dim sql As String = "DROP TABLE SYLADOR_lics"
             Dim Command As SqlCommand = New SqlCommand(sql, Connection)
-            Dim Recordcount As Integer = Command.ExecuteNonQuery()
+            Command.ExecuteNonQuery()
 
             Dim sql1 As String = "IF  NOT EXISTS (SELECT * FROM sys.objects WHERE object_id = OBJECT_ID(N'[dbo].[SYLADOR_api]') AND type in (N'U')) BEGIN CREATE TABLE [dbo].[SYLADOR_api]( email varchar(250) not null, apikey varchar(250) not null) END"
             Dim Command1 As SqlCommand = New SqlCommand(sql1, Connection)
-            Dim Recordcount1 As Integer = Command1.ExecuteNonQuery()
+            Command1.ExecuteNonQuery()
 
             Dim sql2 As String = "UPDATE dbo.SYLADOR_version SET version='0.3.2'"
             Dim Command2 As SqlCommand = New SqlCommand(sql2, Connection)
-            Dim Recordcount2 As Integer = Command2.ExecuteNonQuery()
+            Command2.ExecuteNonQuery()
         End Using
         V8()
     End Sub

@@ -1,7 +1,5 @@
 Imports System.Data.SqlClient
 
-Imports garleDor.ePlattformen
-Imports hnLoginJTL
 Imports pelmeRa.Basis
 Partial Public Class vbShopDelete
     Inherits System.Windows.Forms.Form
