@@ -22,8 +22,8 @@ Public Class Basis
         dbUser = dbUserIMP
         dbPasswort = dbPasswortIMP
 
-        Dim AW As New frmAutomatikWorker
-        AW.ShowDialog()
+        Dim Worker As New frmAutomatikWorker
+        Worker.ShowDialog()
         Return True
     End Function
     ''' <summary>
@@ -36,7 +36,7 @@ Public Class Basis
         dbUser = dbUserIMP
         dbPasswort = dbPasswortIMP
 
-        Dim AW As New frmAutomatikWorker
+        Dim Worker As New frmAutomatikWorker
         Return True
     End Function
 

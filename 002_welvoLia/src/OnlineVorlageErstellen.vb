@@ -54,21 +54,21 @@ Public Class clOne_DC
         customerdetails.output = "advanced"
         Bestellung.customerdetails = customerdetails
         Dim ReceiverDetails As New receiver
-        Dim Lieferanschrift As String = ""
+        Dim Empfaengername As String = ""
         ' The name joins columns 0, 2 and 3 with spaces and skips DBNull. ("Anna", DBNull,
         ' "Muster") gives "Anna Muster". A DBNull in column 0 leaves a leading space.
         If Not IsDBNull(OrderDeliveryAdress(0)(0)) Then
-            Lieferanschrift = OrderDeliveryAdress(0)(0)
+            Empfaengername = OrderDeliveryAdress(0)(0)
         End If
         If Not IsDBNull(OrderDeliveryAdress(0)(1)) Then
             ' A null column 1 leaves dhl_postid as Nothing, which the serializer omits.
             ReceiverDetails.dhl_postid = OrderDeliveryAdress(0)(1)
         End If
         If Not IsDBNull(OrderDeliveryAdress(0)(2)) Then
-            Lieferanschrift = Lieferanschrift & " " & OrderDeliveryAdress(0)(2)
+            Empfaengername = Empfaengername & " " & OrderDeliveryAdress(0)(2)
         End If
         If Not IsDBNull(OrderDeliveryAdress(0)(3)) Then
-            Lieferanschrift = Lieferanschrift & " " & OrderDeliveryAdress(0)(3)
+            Empfaengername = Empfaengername & " " & OrderDeliveryAdress(0)(3)
         End If
         ' An empty string keeps the postalcode and city elements present, even if empty, instead
         ' of omitting them.
@@ -95,7 +95,7 @@ Public Class clOne_DC
             ReceiverDetails.extra_email = ""
         End If
         ReceiverDetails.own_ordernumber = OrderData(0)(0)
-        ReceiverDetails.name = Lieferanschrift
+        ReceiverDetails.name = Empfaengername
         ' Column 4 holds street and house number: "Hauptstraße 12a" gives "Hauptstraße" and "12a".
         If Not IsDBNull(OrderDeliveryAdress(0)(4)) Then
             ReceiverDetails.house_nr = Tools.SplitHousenumberAndStreet(OrderDeliveryAdress(0)(4))
