@@ -191,11 +191,11 @@ Partial Public Class JTL
         Kommando.Parameters("@fRabatt").Value = fRabatt
         Kommando.Parameters("@kInetBestellung").Value = kInetBestellung
         Kommando.Parameters("@cVersandInfo").Value = cVersandInfo
-        Kommando.Parameters("@dVersandt").Value = If(dVersandt = "", DBNull.Value, CObj(dVersandt))
+        Kommando.Parameters("@dVersandt").Value = DatumOderNull(dVersandt)
         Kommando.Parameters("@cIdentCode").Value = cIdentCode
         Kommando.Parameters("@cBeschreibung").Value = cBeschreibung
         Kommando.Parameters("@cInet").Value = cInet
-        Kommando.Parameters("@dLieferdatum").Value = If(dLieferdatum = "", DBNull.Value, CObj(dLieferdatum))
+        Kommando.Parameters("@dLieferdatum").Value = DatumOderNull(dLieferdatum)
         Kommando.Parameters("@kBestellHinweis").Value = kBestellHinweis
         Kommando.Parameters("@cErloeskonto").Value = cErloeskonto
         Kommando.Parameters("@cWaehrung").Value = cWaehrung
@@ -206,8 +206,8 @@ Partial Public Class JTL
         Kommando.Parameters("@nPlatform").Value = nPlatform
         Kommando.Parameters("@kSprache").Value = kSprache
         Kommando.Parameters("@fGutschein").Value = fGutschein
-        Kommando.Parameters("@dGedruckt").Value = If(dGedruckt = "", DBNull.Value, CObj(dGedruckt))
-        Kommando.Parameters("@dMailVersandt").Value = If(dMailVersandt = "", DBNull.Value, CObj(dMailVersandt))
+        Kommando.Parameters("@dGedruckt").Value = DatumOderNull(dGedruckt)
+        Kommando.Parameters("@dMailVersandt").Value = DatumOderNull(dMailVersandt)
         Kommando.Parameters("@cInetBestellnr").Value = cInetBestellnr
         Kommando.Parameters("@kZahlungsArt").Value = kZahlungsArt
         Kommando.Parameters("@kLieferAdresse").Value = kLieferAdresse
@@ -215,8 +215,8 @@ Partial Public Class JTL
         Kommando.Parameters("@nIGL").Value = nIGL
         Kommando.Parameters("@nUStFrei").Value = nUSTFrei
         Kommando.Parameters("@cStatus").Value = cStatus
-        Kommando.Parameters("@dVersandMail").Value = If(dVersandMail = "", DBNull.Value, CObj(dVersandMail))
-        Kommando.Parameters("@dZahlungsMail").Value = If(dZahlungsMail = "", DBNull.Value, CObj(dZahlungsMail))
+        Kommando.Parameters("@dVersandMail").Value = DatumOderNull(dVersandMail)
+        Kommando.Parameters("@dZahlungsMail").Value = DatumOderNull(dZahlungsMail)
         Kommando.Parameters("@cUserName").Value = cUserName
         Kommando.Parameters("@cVerwendungszweck").Value = cVerwendungszweck
         Kommando.Parameters("@fSkonto").Value = fSkonto
@@ -227,7 +227,7 @@ Partial Public Class JTL
         Kommando.Parameters("@nHatUpload").Value = nHatUpload
         Kommando.Parameters("@fZusatzGewicht").Value = fZusatzGewicht
         Kommando.Parameters("@nKomplettAusgeliefert").Value = nKomplettAusgeliefert
-        Kommando.Parameters("@dBezahlt").Value = If(dBezahlt = "", DBNull.Value, CObj(dBezahlt))
+        Kommando.Parameters("@dBezahlt").Value = DatumOderNull(dBezahlt)
         Kommando.Parameters("@kSplitBestellung").Value = kSplitBestellung
         Kommando.Parameters("@cPUIZahlungsdaten").Value = cPUIZahlungsdaten
         Kommando.Parameters("@nPrio").Value = nPrio

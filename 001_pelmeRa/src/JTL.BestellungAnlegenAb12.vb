@@ -124,11 +124,11 @@ Partial Public Class JTL
         cmd.Parameters("@kInetBestellung").Value = kInetBestellung
         cmd.Parameters("@cVersandInfo").Value = cVersandInfo
         ' An empty or Nothing date string is sent as SQL NULL, here and for the dates below.
-        cmd.Parameters("@dVersandt").Value = If(dVersandt = "", DBNull.Value, CObj(dVersandt))
+        cmd.Parameters("@dVersandt").Value = DatumOderNull(dVersandt)
         cmd.Parameters("@cIdentCode").Value = cIdentCode
         cmd.Parameters("@cBeschreibung").Value = cBeschreibung
         cmd.Parameters("@cInet").Value = cInet
-        cmd.Parameters("@dLieferdatum").Value = If(dLieferdatum = "", DBNull.Value, CObj(dLieferdatum))
+        cmd.Parameters("@dLieferdatum").Value = DatumOderNull(dLieferdatum)
         cmd.Parameters("@kBestellHinweis").Value = kBestellHinweis
         cmd.Parameters("@cErloeskonto").Value = cErloeskonto
         cmd.Parameters("@cWaehrung").Value = cWaehrung
@@ -139,8 +139,8 @@ Partial Public Class JTL
         cmd.Parameters("@nPlatform").Value = nPlatform
         cmd.Parameters("@kSprache").Value = kSprache
         cmd.Parameters("@fGutschein").Value = fGutschein
-        cmd.Parameters("@dGedruckt").Value = If(dGedruckt = "", DBNull.Value, CObj(dGedruckt))
-        cmd.Parameters("@dMailVersandt").Value = If(dMailVersandt = "", DBNull.Value, CObj(dMailVersandt))
+        cmd.Parameters("@dGedruckt").Value = DatumOderNull(dGedruckt)
+        cmd.Parameters("@dMailVersandt").Value = DatumOderNull(dMailVersandt)
         cmd.Parameters("@cInetBestellnr").Value = cInetBestellnr
         cmd.Parameters("@kZahlungsArt").Value = kZahlungsArt
         cmd.Parameters("@kLieferAdresse").Value = kLieferAdresse
@@ -148,8 +148,8 @@ Partial Public Class JTL
         cmd.Parameters("@nIGL").Value = nIGL
         cmd.Parameters("@nUStFrei").Value = nUSTFrei
         cmd.Parameters("@cStatus").Value = cStatus
-        cmd.Parameters("@dVersandMail").Value = If(dVersandMail = "", DBNull.Value, CObj(dVersandMail))
-        cmd.Parameters("@dZahlungsMail").Value = If(dZahlungsMail = "", DBNull.Value, CObj(dZahlungsMail))
+        cmd.Parameters("@dVersandMail").Value = DatumOderNull(dVersandMail)
+        cmd.Parameters("@dZahlungsMail").Value = DatumOderNull(dZahlungsMail)
         cmd.Parameters("@cUserName").Value = cUserName
         cmd.Parameters("@cVerwendungszweck").Value = cVerwendungszweck
         cmd.Parameters("@fSkonto").Value = fSkonto
@@ -160,7 +160,7 @@ Partial Public Class JTL
         cmd.Parameters("@nHatUpload").Value = nHatUpload
         cmd.Parameters("@fZusatzGewicht").Value = fZusatzGewicht
         cmd.Parameters("@nKomplettAusgeliefert").Value = nKomplettAusgeliefert
-        cmd.Parameters("@dBezahlt").Value = If(dBezahlt = "", DBNull.Value, CObj(dBezahlt))
+        cmd.Parameters("@dBezahlt").Value = DatumOderNull(dBezahlt)
         cmd.Parameters("@kSplitBestellung").Value = kSplitBestellung
         cmd.Parameters("@cPUIZahlungsdaten").Value = cPUIZahlungsdaten
         cmd.Parameters("@nPrio").Value = nPrio

@@ -193,11 +193,11 @@ Partial Public Class JTL
         objCommand.Parameters("@fRabatt").Value = fRabatt
         objCommand.Parameters("@kInetBestellung").Value = kInetBestellung
         objCommand.Parameters("@cVersandInfo").Value = cVersandInfo
-        objCommand.Parameters("@dVersandt").Value = If(dVersandt = "", DBNull.Value, CObj(dVersandt))
+        objCommand.Parameters("@dVersandt").Value = DatumOderNull(dVersandt)
         objCommand.Parameters("@cIdentCode").Value = cIdentCode
         objCommand.Parameters("@cBeschreibung").Value = cBeschreibung
         objCommand.Parameters("@cInet").Value = cInet
-        objCommand.Parameters("@dLieferdatum").Value = If(dLieferdatum = "", DBNull.Value, CObj(dLieferdatum))
+        objCommand.Parameters("@dLieferdatum").Value = DatumOderNull(dLieferdatum)
         objCommand.Parameters("@kBestellHinweis").Value = kBestellHinweis
         objCommand.Parameters("@cErloeskonto").Value = cErloeskonto
         objCommand.Parameters("@cWaehrung").Value = cWaehrung
@@ -208,8 +208,8 @@ Partial Public Class JTL
         objCommand.Parameters("@nPlatform").Value = nPlatform
         objCommand.Parameters("@kSprache").Value = kSprache
         objCommand.Parameters("@fGutschein").Value = fGutschein
-        objCommand.Parameters("@dGedruckt").Value = If(dGedruckt = "", DBNull.Value, CObj(dGedruckt))
-        objCommand.Parameters("@dMailVersandt").Value = If(dMailVersandt = "", DBNull.Value, CObj(dMailVersandt))
+        objCommand.Parameters("@dGedruckt").Value = DatumOderNull(dGedruckt)
+        objCommand.Parameters("@dMailVersandt").Value = DatumOderNull(dMailVersandt)
         objCommand.Parameters("@cInetBestellnr").Value = cInetBestellnr
         objCommand.Parameters("@kZahlungsArt").Value = kZahlungsArt
         objCommand.Parameters("@kLieferAdresse").Value = kLieferAdresse
@@ -217,8 +217,8 @@ Partial Public Class JTL
         objCommand.Parameters("@nIGL").Value = nIGL
         objCommand.Parameters("@nUStFrei").Value = nUSTFrei
         objCommand.Parameters("@cStatus").Value = cStatus
-        objCommand.Parameters("@dVersandMail").Value = If(dVersandMail = "", DBNull.Value, CObj(dVersandMail))
-        objCommand.Parameters("@dZahlungsMail").Value = If(dZahlungsMail = "", DBNull.Value, CObj(dZahlungsMail))
+        objCommand.Parameters("@dVersandMail").Value = DatumOderNull(dVersandMail)
+        objCommand.Parameters("@dZahlungsMail").Value = DatumOderNull(dZahlungsMail)
         objCommand.Parameters("@cUserName").Value = cUserName
         objCommand.Parameters("@cVerwendungszweck").Value = cVerwendungszweck
         objCommand.Parameters("@fSkonto").Value = fSkonto
@@ -229,7 +229,7 @@ Partial Public Class JTL
         objCommand.Parameters("@nHatUpload").Value = nHatUpload
         objCommand.Parameters("@fZusatzGewicht").Value = fZusatzGewicht
         objCommand.Parameters("@nKomplettAusgeliefert").Value = nKomplettAusgeliefert
-        objCommand.Parameters("@dBezahlt").Value = If(dBezahlt = "", DBNull.Value, CObj(dBezahlt))
+        objCommand.Parameters("@dBezahlt").Value = DatumOderNull(dBezahlt)
         objCommand.Parameters("@kSplitBestellung").Value = kSplitBestellung
         objCommand.Parameters("@cPUIZahlungsdaten").Value = cPUIZahlungsdaten
         objCommand.Parameters("@nPrio").Value = nPrio

@@ -1,6 +1,14 @@
 Imports System.Data.SqlClient
 
 Partial Public Class JTL
+    ''' <summary>
+    ''' A date argument of the order procedures: "" or Nothing goes as SQL NULL, anything else as
+    ''' given.
+    ''' </summary>
+    Private Shared Function DatumOderNull(ByVal datum As String) As Object
+        Return If(datum = "", DBNull.Value, CObj(datum))
+    End Function
+
 #Region "JTL - Version"
 
     ''' <summary>
@@ -173,11 +181,11 @@ Partial Public Class JTL
         command.Parameters("@cVersandInfo").Value = cVersandInfo
         ' An empty or Nothing date string goes to the procedure as NULL. The same holds for
         ' @dLieferdatum, @dGedruckt, @dMailVersandt, @dVersandMail, @dZahlungsMail and @dBezahlt.
-        command.Parameters("@dVersandt").Value = If(dVersandt = "", DBNull.Value, CObj(dVersandt))
+        command.Parameters("@dVersandt").Value = DatumOderNull(dVersandt)
         command.Parameters("@cIdentCode").Value = cIdentCode
         command.Parameters("@cBeschreibung").Value = cBeschreibung
         command.Parameters("@cInet").Value = cInet
-        command.Parameters("@dLieferdatum").Value = If(dLieferdatum = "", DBNull.Value, CObj(dLieferdatum))
+        command.Parameters("@dLieferdatum").Value = DatumOderNull(dLieferdatum)
         command.Parameters("@kBestellHinweis").Value = kBestellHinweis
         command.Parameters("@cErloeskonto").Value = cErloeskonto
         command.Parameters("@cWaehrung").Value = cWaehrung
@@ -188,8 +196,8 @@ Partial Public Class JTL
         command.Parameters("@nPlatform").Value = nPlatform
         command.Parameters("@kSprache").Value = kSprache
         command.Parameters("@fGutschein").Value = fGutschein
-        command.Parameters("@dGedruckt").Value = If(dGedruckt = "", DBNull.Value, CObj(dGedruckt))
-        command.Parameters("@dMailVersandt").Value = If(dMailVersandt = "", DBNull.Value, CObj(dMailVersandt))
+        command.Parameters("@dGedruckt").Value = DatumOderNull(dGedruckt)
+        command.Parameters("@dMailVersandt").Value = DatumOderNull(dMailVersandt)
         command.Parameters("@cInetBestellnr").Value = cInetBestellnr
         command.Parameters("@kZahlungsArt").Value = kZahlungsArt
         command.Parameters("@kLieferAdresse").Value = kLieferAdresse
@@ -197,8 +205,8 @@ Partial Public Class JTL
         command.Parameters("@nIGL").Value = nIGL
         command.Parameters("@nUStFrei").Value = nUSTFrei
         command.Parameters("@cStatus").Value = cStatus
-        command.Parameters("@dVersandMail").Value = If(dVersandMail = "", DBNull.Value, CObj(dVersandMail))
-        command.Parameters("@dZahlungsMail").Value = If(dZahlungsMail = "", DBNull.Value, CObj(dZahlungsMail))
+        command.Parameters("@dVersandMail").Value = DatumOderNull(dVersandMail)
+        command.Parameters("@dZahlungsMail").Value = DatumOderNull(dZahlungsMail)
         command.Parameters("@cUserName").Value = cUserName
         command.Parameters("@cVerwendungszweck").Value = cVerwendungszweck
         command.Parameters("@fSkonto").Value = fSkonto
@@ -209,7 +217,7 @@ Partial Public Class JTL
         command.Parameters("@nHatUpload").Value = nHatUpload
         command.Parameters("@fZusatzGewicht").Value = fZusatzGewicht
         command.Parameters("@nKomplettAusgeliefert").Value = nKomplettAusgeliefert
-        command.Parameters("@dBezahlt").Value = If(dBezahlt = "", DBNull.Value, CObj(dBezahlt))
+        command.Parameters("@dBezahlt").Value = DatumOderNull(dBezahlt)
         command.Parameters("@kSplitBestellung").Value = kSplitBestellung
         command.Parameters("@nGesperrt").Value = nGesperrt
         command.Parameters("@cPUIZahlungsdaten").Value = cPUIZahlungsdaten
