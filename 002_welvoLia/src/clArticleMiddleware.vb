@@ -331,9 +331,8 @@ Public Class clArticleMiddleware
 
             ' The queue entry and the local sync row are removed only when the shop deleted the
             ' offer or no longer lists it, so a failed call can be repeated.
-            If SendStatus = "200" OrElse SendStatus = "888" Then ArtikelDBDelete(ArticleInternalID, ShopSystem.Item(0).Item(3), ArtikelData)
             If SendStatus = "200" Then
-                dbUpdate(Basis.dbString, "DELETE FROM dbo.SYLADOR_tArtikel WHERE kWawiArtikel = '" & SqlWert(ArticleInternalID) & "' AND kShop = '" & SqlWert(ShopSystem.Item(0).Item(3)) & "' ")
+                ArtikelDBDelete(ArticleInternalID, ShopSystem.Item(0).Item(3), ArtikelData)
                 If AbgleichType = "Manuell" Then
                     MessageBox.Show("Artikel erfolgreich deaktiviert.")
                 Else
@@ -360,7 +359,7 @@ Public Class clArticleMiddleware
                     Return False
                 End If
             ElseIf SendStatus = "888" Then
-                dbUpdate(Basis.dbString, "DELETE FROM dbo.SYLADOR_tArtikel WHERE kWawiArtikel = '" & SqlWert(ArticleInternalID) & "' AND kShop = '" & SqlWert(ShopSystem.Item(0).Item(3)) & "' ")
+                ArtikelDBDelete(ArticleInternalID, ShopSystem.Item(0).Item(3), ArtikelData)
                 If AbgleichType = "Manuell" Then
                     MessageBox.Show("Artikel entfernt.")
                 Else
