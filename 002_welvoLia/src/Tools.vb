@@ -327,8 +327,6 @@ Public Class Tools
         Dim Brutto As Decimal = NettoFloat * div
         ' Auf den zweiten Platz genau runden
         Brutto = Math.Round(Brutto, 2)
-        ' Komma durch Punkt ersetzen
-        Brutto = Convert.ToDecimal(Replace(CStr(Brutto), ",", "."), Globalization.CultureInfo.InvariantCulture)
         ' Als Zahl zurückgeben
         Return Brutto
     End Function
